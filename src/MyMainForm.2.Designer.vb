@@ -1,0 +1,57 @@
+Partial Class MyMainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents AccountListIDDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents AccountNumberDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents AccountNameDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents StandardAccountIdDataGridViewTextBoxColumn As DataGridViewComboBoxColumn
+    Friend WithEvents DescDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents AccountTypeDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents EditSequenceDataGridViewTextBoxColumn As DataGridViewTextBoxColumn
+    Friend WithEvents MenuStrip1 As MenuStrip
+    Friend WithEvents FileToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CloseToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuTools As ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CheckForUpdatesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents txtGuidForCompanyFile As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents OpenFileDialog1 As OpenFileDialog
+    Friend WithEvents ss As StatusStrip
+    Friend WithEvents statusbar As ToolStripStatusLabel
+    Friend WithEvents LastTime As ToolStripStatusLabel
+    Friend WithEvents MyImageList As ImageList
+    Friend WithEvents mnuToolsSyncQuickBooksLists As ToolStripMenuItem
+    Friend WithEvents ManageServersToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents mnuAdmin As ToolStripMenuItem
+    Friend WithEvents LicensesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents IsSampleFile As RadioButton
+    Friend WithEvents OptionsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents IsLogginOn As RadioButton
+    Friend WithEvents ReleaseNotesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents AttachToQBToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DetachFromAQBFileToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents mnuPartner As ToolStripMenuItem
+    Friend WithEvents NewActivationToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents IssuePartnerActivationsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ActivationsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ManageServersToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents UpdateLicenseToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents picUnmappedStatus As PictureBox
+    Friend WithEvents lblWelcome As Label
+    Friend WithEvents btnOpenCyteza As Button
+    Friend WithEvents btnUpdate As Button
+    Friend WithEvents cboCompanies As ComboBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents myTabs As TabControl
+    Friend WithEvents TabUpdate As TabPage
+    Friend WithEvents TabQBdata As TabPage
+    Friend WithEvents SplitContainer1 As SplitContainer
+    Friend WithEvents Label3 As Label
+    Friend WithEvents dgQBdata As DataGridView
+    Friend WithEvents tabMappingstats As TabPage
+    Friend WithEvents Label7 As Label
+End Class

@@ -1,0 +1,59 @@
+Partial Class frmCYTEZA
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tvDataSource As System.Windows.Forms.TreeView
+    Friend WithEvents tvMapping As System.Windows.Forms.TreeView
+    Friend WithEvents ckInactive As System.Windows.Forms.CheckBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cboFilter As System.Windows.Forms.ComboBox
+    Friend WithEvents ckCollapseRollup As System.Windows.Forms.CheckBox
+    Friend WithEvents lblMappingSource As System.Windows.Forms.Label
+    Friend WithEvents btnSaveMappingFile As System.Windows.Forms.Button
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClose As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents Statusbar As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents LastTime As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents lblSource As System.Windows.Forms.Label
+    Friend WithEvents lblModel As System.Windows.Forms.Label
+    Friend WithEvents lblRollupDef As System.Windows.Forms.Label
+    Friend WithEvents lblRollupDefName As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents cboSource As System.Windows.Forms.ComboBox
+    Friend WithEvents cboRollupDef As System.Windows.Forms.ComboBox
+    Friend WithEvents mnuNewModel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblMappingSourceName As System.Windows.Forms.Label
+    Friend WithEvents lblRepository As System.Windows.Forms.Label
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOpenExistingModelFromCloud As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitForm As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitFormBody As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitModelArea As System.Windows.Forms.SplitContainer
+    Friend WithEvents lblDemo As System.Windows.Forms.Label
+    Friend WithEvents lblMode As System.Windows.Forms.Label
+    Friend WithEvents lblCloud As System.Windows.Forms.Label
+    Friend WithEvents gbFilters As System.Windows.Forms.GroupBox
+    Friend WithEvents lblCategory As System.Windows.Forms.Label
+    Friend WithEvents cboSourceFilter As System.Windows.Forms.ComboBox
+    Friend WithEvents btnMultiSelect As System.Windows.Forms.Button
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents BtnMultiCancel As System.Windows.Forms.Button
+    Friend WithEvents ckCollapseSource As System.Windows.Forms.CheckBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FindToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAutoMap As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUnmap As System.Windows.Forms.ToolStripMenuItem
+
+    Friend WithEvents txtMappingFile As System.Windows.Forms.TextBox
+    Friend WithEvents lblSaveMappings As System.Windows.Forms.Label
+    Friend WithEvents txtReadModelsFrom As System.Windows.Forms.TextBox
+    Friend WithEvents lblReadModels As System.Windows.Forms.Label
+    Friend WithEvents btnReadFilesFrom As System.Windows.Forms.Button
+End Class
