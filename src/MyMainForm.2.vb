@@ -83,6 +83,7 @@ Partial Public Class MyMainForm
                 myHelpFrm.ShowDialog()
                 myHelpFrm.Dispose()
                 Application.Exit()
+                Exit Sub
             End If
             SetEnvMode()
 

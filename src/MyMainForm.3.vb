@@ -287,7 +287,7 @@ Partial Public Class MyMainForm
             strsqlstatement = "Select guidtype from company where activefileguid = '" & Replace(Trim(strActiveFileGuid), "'", "''") & "'"
             dtTable = getDatabaseRecordsSQL(lPartnerSettings.cytezaRepositoryConnectionString, strsqlstatement)
             If dtTable.Rows.Count = 1 Then
-                strguidType = dtTable(0).Item("GuidType")
+                strguidType = dtTable.Rows(0).Item("GuidType")
             End If
             If strActiveFileGuid = "" Then
                 UpdateStatus(cboCompanies.Text & " company was not found", "red")

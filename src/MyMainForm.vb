@@ -61,7 +61,6 @@ Partial Public Class MyMainForm
     Private strahadatabase As String = ""
     Private strSummaryLevel As String = ""
     Private frmisInitized As Boolean = False
-    Private strEnv As String = ""
     Private cytezaAutoloadModel As Boolean = False
     Private strOrderBy As String = "DESC" 'default for this form to show last year data at top of grid
     Private strUpdateVersion As String

@@ -1,3 +1,4 @@
+Namespace TrialBalanceReport
 Public Class Header
     Public Property ReportName As String
     ''' <summary>
@@ -38,3 +39,12 @@ Public Class Report
     Public Property Rows As Rows
     Public Property Columns As Columns
 End Class
+Public Class ColData
+    Public Property value As String
+    Public Property id As String
+End Class
+Public Class [Option]
+    Public Property Name As String
+    Public Property Value As String
+End Class
+End Namespace

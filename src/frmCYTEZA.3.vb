@@ -155,7 +155,7 @@ Partial Public Class frmCYTEZA
             End If
 
             updateStatus("Map items by dragging them from your accounts on the right to the tree on the left")
-            updateMappingdataModelName()
+            CYTEZAMgmt.updateMappingdataModelName()
             showRollupFileInUse()
          End If
       Catch ex As Exception
@@ -190,12 +190,12 @@ Partial Public Class frmCYTEZA
          If newMap.strSourceDataLoaded <> "" Then
             lblSource.Visible = False
             lblMappingSourceName.Text = newMap.strSourceDataLoaded
-            BuildMappingData()
-            checkForOrphanedandNewMappings(Nothing)
+            CYTEZAMgmt.BuildMappingData()
+            CYTEZAMgmt.checkForOrphanedandNewMappings(Nothing)
             LoadCYTEZARollupsToMemory()
             LoadCYTEZAMappingToMemory(True)
             ReloadSourceTree()
-            updateMappingdataModelName()
+            CYTEZAMgmt.updateMappingdataModelName()
          End If
          Me.Cursor = Cursors.Arrow
          ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
@@ -586,7 +586,7 @@ Partial Public Class frmCYTEZA
          Try
             writeOutToLog("User selected to push mapping data to: '" & lblCloud.Text & "'")
             If myStatus Is Nothing Then myStatus = New frmMultiStepStatus()
-            strRetMsg = pushCYTEZADataToRepository(strCYTEZARepositorydsn, myStatus)
+            strRetMsg = CYTEZAMgmt.pushCYTEZADataToRepository(strCYTEZARepositorydsn, myStatus)
             ' A non-empty message means the push failed. Licensing and transformation run only
             ' after a push with no message.
             If strRetMsg <> "" Then
@@ -605,9 +605,9 @@ Partial Public Class frmCYTEZA
                ' Only a COA source is transformed after saving.
                If UCase(myCYTEZAPointer.SourceType) = "COA" Then
                   'would not need to do this if just compares but in this case performing a write
-                  TransformMapping(strLicGuid, strCYTEZARepositorydsn, lPartnerSettings.glxRepositoryConnectionString, myStatus)
+                  CYTEZAMgmt.TransformMapping(strLicGuid, strCYTEZARepositorydsn, lPartnerSettings.glxRepositoryConnectionString, myStatus)
                Else
-                  writeOutToLog("Skipped over transformation for " & sModelType)
+                  writeOutToLog("Skipped over transformation for " & CYTEZAMgmt.sModelType)
                End If
                updateStatus("Data saved... ")
                myStatus.Close()

@@ -57,16 +57,6 @@ Partial Class frmCYTEZA
     Public draggedFrom As System.Windows.Forms.TreeNode
     Private mahaMultistepStatus As frmMultiStepStatus
     Public lPartnerSettings As PartnerSettings
-    Private strDsn As String
-    Private iPartnerId As Integer
-    Private iConsultantid As Integer
-    Private strLicGuid As String
-    Private strModuleId As String
-    Private strActivationCode As String
-    Private strGuidType As String
-    Private strModelVersion As String
-    Private dtCYTEZA As System.Data.DataTable
-    Private dtCytezaFilters As System.Data.DataTable
     ''' <summary>
     ''' These mapping lists are Nothing, not empty, until they are assigned, so counting or looping
     ''' over them only works once they have been created.

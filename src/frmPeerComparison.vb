@@ -577,7 +577,7 @@ Public Class frmPeerComparison
             ' On cancel the local GL table is emptied, so a partial month cannot be pushed.
             If QBGL.getIsCanceled() = True Or lMultistepStatus.getIsCanceled() Then
                 Dim strsql As String = "Delete from tblCurrentGLData"
-                Dim sqllocThere = ExecuteSqlinTempDB(strsql, "default")
+                ExecuteSqlinTempDB(strsql, "default")
                 QBGL.Dispose()
                 Exit Sub
             Else
@@ -628,7 +628,7 @@ Public Class frmPeerComparison
 
                     Dim iRes As Integer = 0
 
-                    iRes = Update_UsersCOA()
+                    iRes = modSQLFunctions.Update_UsersCOA(lPartnerSettings, lMultistepStatus)
                     If iRes <> 0 Then
                         Return iRes
                     End If
@@ -654,7 +654,7 @@ Public Class frmPeerComparison
                 Case "GLDATA"
                     Dim iRes As Integer = 0
 
-                    iRes = Update_GeneralLedger(sdt, edt)
+                    iRes = modSQLFunctions.Update_GeneralLedger(lPartnerSettings, "QBD", sdt, edt)
 
                     If iRes <> 0 Then
                         Return iRes
@@ -850,85 +850,6 @@ Public Class frmPeerComparison
     End Function
 
     ''' <summary>
-    ''' Replaces this file's ChartOfAccounts rows with the local tblAccounts. Returns True on
-    ''' failure. The check compares row counts only, not balances.
-    ''' </summary>
-    Public Function Update_UsersCOA() As Boolean
-
-        Dim sqllocThere As String = ""
-
-        Dim strsql As String = ""
-        Dim actualData As DataTable
-
-        Try
-
-            lMultistepStatus.MyProgressBar.Minimum = 0
-            lMultistepStatus.lblDataType.Text = "Updating your accounts...."
-            lMultistepStatus.lblDataType.Visible = False
-            lMultistepStatus.MyProgressBar.Value = 1
-            ' The cancel button is hidden for this stage.
-            lMultistepStatus.btnCancel.Visible = False
-            lMultistepStatus.Refresh()
-
-            sqllocThere = "Delete from Sql ChartOfAccounts"
-            Dim sqlConn As SqlConnection = New SqlConnection(strDestinationConnectionString)
-            Dim sqlComm As SqlCommand = sqlConn.CreateCommand()
-            strsql = "Delete from ChartOfAccounts where ActiveFileGUID = @ActiveFileGUID"
-            sqlComm.CommandText = strsql
-            sqlComm.Parameters.AddWithValue("@ActiveFileGUID", If(getActiveGuid(), ""))
-            sqlConn.Open()
-            Me.Cursor = Cursors.WaitCursor
-            Dim myDataReader As SqlDataReader = sqlComm.ExecuteReader()
-
-            sqlConn.Close()
-            sqlConn.Dispose()
-
-            ' Null account names are sent as empty strings, and FullName is always sent empty.
-            strsql = "Select ActiveFileGUID , 
-                            AccountListID , 
-                            AccountNumber ,                             
-                            case when AccountName is null then '' else AccountName end as AccountName,
-                            AccountType,
-                            '' as FullName,
-                            Sublevel ,
-                            Descr ,
-                            Balance, 
-                            Balance_asofdate , '" & Now() & "', 
-                            Active ,
-                            ParentRefListId  ,
-                            EditSequence , 
-                            TimeModified From tblAccounts"
-
-            actualData = getDatabaseRecords(strsql, My.Settings.dsTmpFile)
-
-            sqllocThere = "Loading Sql ChartOfAccounts"
-            Dim sqlres As Boolean = ImportBulkCopy(strDestinationConnectionString, "ChartOfAccounts", actualData)
-
-            If sqlres = True Then
-                sqllocThere = "Validating ChartOfAccounts Load"
-                Dim scntSql As String = "Select count(*) as cnt from chartofaccounts where activeFileGuid = '" & getActiveGuid() & "'"
-                Dim srecCnt As DataTable = getDatabaseRecordsSQL(strDestinationConnectionString, scntSql)
-                If srecCnt.Rows(0)("Cnt") <> actualData.Rows.Count Then
-                    writeOutToLog("ChartOfAccounts out of balance: Vista Count = " & actualData.Rows.Count & " SQL Count = " & srecCnt.Rows(0)("Cnt"))
-                    Return True
-                End If
-            Else
-                Return True
-            End If
-
-
-            Return False
-
-        Catch ex As Exception
-            writeOutToLog(ex, True, sqllocThere)
-            Return True
-
-        Finally
-            Me.Cursor = Cursors.Arrow
-        End Try
-
-    End Function
-    ''' <summary>
     ''' An empty color means black text. LastTime shows when the status last changed.
     ''' </summary>
     Public Sub UpdateStatus(ByVal strNewStatus As String, Optional ByVal strcolor As String = "")
@@ -943,128 +864,6 @@ Public Class frmPeerComparison
         LastTime.Text = Now.ToShortTimeString
     End Sub
 
-    ''' <summary>
-    ''' Pushes one date chunk of GL rows through GeneralLedger_upload and the transform
-    ''' procedure. Returns True on failure. A chunk with no local rows in range returns False
-    ''' and leaves the repository rows for that range as they were.
-    ''' </summary>
-    Public Function Update_GeneralLedger(ByVal sdt As Date, ByVal edt As Date) As Boolean
-        Dim strMethodname As String = ""
-        Dim iresult As Integer = 0
-        Dim strsql As String = ""
-        Dim sqlGets As String = "Select '" & getActiveGuid() & "' as ActiveFileGuid, TransId as TransactionId,
-                                       AccountListId as Accountpk,
-                                       TxnType,
-                                       TxnDate as TransactionDate,
-                                       RefNumber as ReferenceNumber,
-                                       Name,
-                                       Class,
-                                       Amount,
-                                       Item,
-                                       Memo,
-                                       ModifiedTime,
-                                       LastModifiedby,
-                                       TxnNumber from tblCurrentGLData"
-
-        ' The checksum counts only rows dated between sdt and edt, while sqlGets has no date
-        ' filter.
-        Dim sqlCheck As String = "Select count(*) as cnt, sum(amount) as checkSum from tblCurrentGLData where  TxnDate between '" & sdt & "' and '" & edt & "'"
-        Dim dtcheckresults As DataTable
-        Dim sqlres As Boolean
-
-
-        Dim dtResults As DataTable
-
-        Dim checksum As Double = 0
-
-        Try
-
-            dtcheckresults = getDatabaseRecords(sqlCheck, My.Settings.dsTmpFile)
-            If dtcheckresults.Rows.Count <> 0 Then
-                If dtcheckresults.Rows(0)("cnt") <> 0 Then
-                    checksum = dtcheckresults.Rows(0)("checkSum")
-                Else
-                    Return False
-                End If
-            Else
-                Return False
-
-            End If
-
-
-            strMethodname = "Extracting from Local GL Table"
-
-            dtResults = getDatabaseRecords(sqlGets, My.Settings.dsTmpFile)
-            If dtResults.Rows.Count = 0 Then
-                Return False
-            End If
-
-            Me.Cursor = Cursors.WaitCursor
-
-
-            strMethodname = "Deleting from SQL GL"
-            Dim sqlConn As SqlConnection = New SqlConnection(strDestinationConnectionString)
-            Dim sqlComm As SqlCommand = sqlConn.CreateCommand()
-            ' Clears the upload table for this file and range first, so a retried chunk does
-            ' not add duplicate rows.
-            strsql = "Delete from GeneralLedger_upload where ActiveFileGUID = @ActiveFileGUID And [TransactionDate] between @StartDate and @EndDate"
-            sqlComm.CommandText = strsql
-            sqlComm.Parameters.AddWithValue("@ActiveFileGUID", If(getActiveGuid(), ""))
-            sqlComm.Parameters.AddWithValue("@StartDate", CStr(sdt))
-            sqlComm.Parameters.AddWithValue("@EndDate", CStr(edt))
-            sqlConn.Open()
-            Dim myDataReader As SqlDataReader = sqlComm.ExecuteReader()
-            sqlConn.Close()
-            sqlConn.Dispose()
-
-            Me.Cursor = Cursors.Arrow
-
-
-            strMethodname = "Loading Sql General Ledger"
-            sqlres = ImportBulkCopy(strDestinationConnectionString, "GeneralLedger_upload", dtResults)
-
-            If sqlres = True Then
-                Dim strActiveFileguid As String = dtResults.Rows(0)("Activefileguid").ToString
-
-                Dim pParms As List(Of SqlClient.SqlParameter) = Nothing
-                pParms = New List(Of SqlClient.SqlParameter)
-                pParms.Add(New SqlClient.SqlParameter("@ActiveFileGUID", strActiveFileguid))
-                pParms.Add(New SqlClient.SqlParameter("@Startdate", sdt.ToString))
-                pParms.Add(New SqlClient.SqlParameter("@EndDate", edt.ToString))
-                pParms.Add(New SqlClient.SqlParameter("@SOURCEdata", "QBD"))
-                ' The summary level comes from partner settings and is passed to the procedure
-                ' that writes GeneralLedger.
-                pParms.Add(New SqlClient.SqlParameter("@SummaryLevel", _StrSummaryLevel))
-
-                Dim strsqlResult As String = "Exec usp_TransformandLoadGeneralLedgerfromUpload @ActiveFileGUID, @StartDate, @EndDate, @SOURCEdata, @SummaryLevel"
-
-                Dim NonqueryResults As String = CStr(ExecuteNonQuery(strDestinationConnectionString, strsqlResult, pParms))
-
-                Dim strchkGL As String = "Select count(*) as scnt, sum(amount) as sbalance from GeneralLedger where ActiveFileGuid = '" & getActiveGuid() & "' and [TransactionDate] between '" & sdt & "' and '" & edt & "'"
-                Dim checkResult As DataTable = getDatabaseRecordsSQL(strDestinationConnectionString, strchkGL)
-                ' Only the amount sum in GeneralLedger is compared with the local total.
-                If checkResult.Rows(0)("sbalance") <> checksum Then
-                    writeOutToLog("General Ledger Load Error : Vista Balance = " & checksum & " SQL Balance = " & checkResult.Rows(0)("sbalance"))
-                    Return True
-                Else
-                    Return False
-                End If
-
-            Else
-                Return True
-            End If
-
-
-        Catch ex As Exception
-            writeOutToLog(ex, True, strMethodname)
-            ' Any exception becomes -4, so the function returns True.
-            iresult = -4
-
-        End Try
-
-        Return iresult <> 0
-
-    End Function
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         lMultistepStatus.Dispose()

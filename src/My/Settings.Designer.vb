@@ -155,6 +155,15 @@ Namespace My
             End Set
         End Property
         
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Server=127.0.0.1,1;Database=ElveNixLicense;Uid=elvenix;Pwd=elvenix;Connection Timeout=10;")>  _
+        Public ReadOnly Property LicenseServerdsn() As String
+            Get
+                Return CType(Me("LicenseServerdsn"),String)
+            End Get
+        End Property
+        
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("select  ActiveFileGuid, AccountListId , ParentRefListId , AccountNumber ,  AccountName " & _ 

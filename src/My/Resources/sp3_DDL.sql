@@ -1,0 +1,1 @@
+-- Service pack 3 schema change (ServicePacks.RunSP3Update drops lookup_AccountTypes in code)

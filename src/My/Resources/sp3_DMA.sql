@@ -1,0 +1,1 @@
+-- Service pack 3 data change (none)

@@ -1,0 +1,1 @@
+-- Stored procedures of pctmpData.dat (none, the program calls no procedure by name)

@@ -1,0 +1,64 @@
+Imports System.IO
+
+''' <summary>
+''' Places the tests share: the repository, temporary folders, the SQL Server stand-in (started
+''' once, in this process) and the program's local databases built the way its start-up builds
+''' them.
+''' </summary>
+Public Module TestEnvironment
+    Private mServer As SqlServerStandIn.TdsServer
+    Private miPort As Integer
+    Private ReadOnly mLock As New Object
+
+    Public ReadOnly Property RepoRoot As String
+        Get
+            Dim strDir As String = AppDomain.CurrentDomain.BaseDirectory
+            While Not File.Exists(Path.Combine(strDir, "ElveNix.sln"))
+                strDir = Path.GetDirectoryName(strDir.TrimEnd("/"c))
+            End While
+            Return strDir
+        End Get
+    End Property
+
+    Public Function NewTempDir() As String
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "elvenix-tests", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(strDir)
+        Return strDir
+    End Function
+
+    ''' <summary>
+    ''' A new, empty database on the SQL Server stand-in, made from src/Database like any database
+    ''' the stand-in meets for the first time.
+    ''' </summary>
+    Public Function NewSqlDatabase(ByVal strPrefix As String) As String
+        SyncLock mLock
+            If mServer Is Nothing Then
+                mServer = New SqlServerStandIn.TdsServer
+                miPort = mServer.Start(0, NewTempDir(), Path.Combine(RepoRoot, "src", "Database"))
+            End If
+        End SyncLock
+        Return "Server=127.0.0.1," & miPort & ";Database=" & strPrefix & Guid.NewGuid.ToString("N").Substring(0, 8) & ";Uid=tester;Pwd=tester;Connection Timeout=10;"
+    End Function
+
+    Public ReadOnly Property SqlServerPort As Integer
+        Get
+            Return miPort
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Points the program at fresh PC.dat / pctmpData.dat files in a new folder and builds them with
+    ''' the program's own start-up routines.
+    ''' </summary>
+    Public Sub UseNewLocalDatabases()
+        GlobalVars.strRoamPath = Path.Combine(NewTempDir(), "DesktopToolkit")
+        Directory.CreateDirectory(GlobalVars.strRoamPath)
+        Global.ObraLio.My.MySettings.Default.dsInformationWarehouse = "Data Source=" & GlobalVars.strRoamPath & "\" & Global.ObraLio.My.MySettings.Default.ArchiveDBName
+        Global.ObraLio.My.MySettings.Default.dsTmpFile = "Data Source=" & GlobalVars.strRoamPath & "\" & Global.ObraLio.My.MySettings.Default.TmpDBName
+        GlobalVars.strGuidForCompanyFile = ""
+        CreatePermanantDatabase()
+        ExecuteSqlInPermDB("Insert into tblSysparms (ActiveFileGuid, ParmName, ParmValue, ParmDesc) Values('MACHINE','LicenseRoot','PC','Check db is valid for App')", False)
+        ServicePacks.CheckForVersionUpdates()
+        CreateTempDataBase("default")
+    End Sub
+End Module
