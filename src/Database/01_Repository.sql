@@ -256,18 +256,18 @@ CREATE PROCEDURE usp_CompanyUpsert
     @QBCurrency nvarchar(50)
 AS
 BEGIN
-    SET NOCOUNT ON
+    SET NOCOUNT ON;
     UPDATE company SET GUIDType = @GuidType, CompanyName = @CompanyName,
         QBClosingDate = CASE WHEN @QBClosingDate = '' THEN NULL ELSE @QBClosingDate END,
         IsUsingAccountNumbers = @IsUsingAccountNumbers, IsRequiringAccounts = @IsRequiringAccounts,
         IsUsingClassTracking = @IsUsingClassTracking, ReportBasis = @ReportBasis,
         QBCountry = @QBCountry, QBCurrency = @QBCurrency
-    WHERE ActiveFileGUID = @ActiveFileGUID
+    WHERE ActiveFileGUID = @ActiveFileGUID;
     INSERT INTO company (ActiveFileGUID, CompanyName, QBClosingDate, IsUsingAccountNumbers, IsRequiringAccounts,
         IsUsingClassTracking, ReportBasis, QBCountry, QBCurrency, GUIDType)
     SELECT @ActiveFileGUID, @CompanyName, CASE WHEN @QBClosingDate = '' THEN NULL ELSE @QBClosingDate END,
         @IsUsingAccountNumbers, @IsRequiringAccounts, @IsUsingClassTracking, @ReportBasis, @QBCountry, @QBCurrency, @GuidType
-    WHERE NOT EXISTS (SELECT 1 FROM company WHERE ActiveFileGUID = @ActiveFileGUID)
+    WHERE NOT EXISTS (SELECT 1 FROM company WHERE ActiveFileGUID = @ActiveFileGUID);
 END
 GO
 
@@ -276,15 +276,15 @@ CREATE PROCEDURE usp_UpdateCOAfromUpload
     @ActiveFileGUID nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM ChartOfAccounts WHERE ActiveFileGUID = @ActiveFileGUID
+    SET NOCOUNT ON;
+    DELETE FROM ChartOfAccounts WHERE ActiveFileGUID = @ActiveFileGUID;
     INSERT INTO ChartOfAccounts (ActiveFileGUID, AccountListID, AccountNumber, AccountName, AccountType, FullName, Sublevel,
         Descr, Balance, Balance_asofdate, LastUpdated, Active, ParentRefListId, EditSequence, DateTimeModified)
     SELECT ActiveFileGUID, Accountpk, Account_Number, Account_Name, Account_Type, FullName, 0,
         Account_Description, TRY_CONVERT(decimal(18, 2), Balance), TRY_CONVERT(datetime, Balance_asofdate), GETDATE(),
         CASE Active WHEN 'true' THEN 1 WHEN '1' THEN 1 ELSE 0 END, ParentAccountpk, '', GETDATE()
     FROM ChartOfAccounts_upload
-    WHERE ActiveFileGUID = @ActiveFileGUID
+    WHERE ActiveFileGUID = @ActiveFileGUID;
 END
 GO
 
@@ -295,14 +295,14 @@ CREATE PROCEDURE usp_UpdateGLfromUpload
     @enddate datetime
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @ActiveFileGUID AND TransactionDate BETWEEN @startdate AND @enddate
+    SET NOCOUNT ON;
+    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @ActiveFileGUID AND TransactionDate BETWEEN @startdate AND @enddate;
     INSERT INTO GeneralLedger (ActiveFileGUID, TransactionID, Accountpk, TxnType, TransactionDate, ReferenceNumber, Name, Class,
         Amount, Item, Memo, ModifiedTime, Lastmodifiedby, TxnNumber, SourceData)
     SELECT ActiveFileGUID, TransactionID, Accountpk, TxnType, TRY_CONVERT(datetime, TransactionDate), ReferenceNumber, Name, Class,
         ISNULL(TRY_CONVERT(decimal(18, 2), Amount), 0), Item, Memo, TRY_CONVERT(datetime, ModifiedTime), Lastmodifiedby, TxnNumber, 'UPL'
     FROM GeneralLedger_upload
-    WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @startdate AND @enddate
+    WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @startdate AND @enddate;
 END
 GO
 
@@ -317,31 +317,31 @@ CREATE PROCEDURE usp_TransformandLoadGeneralLedgerfromUpload
     @SummaryLevel nvarchar(20)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @ActiveFileGUID AND TransactionDate BETWEEN @StartDate AND @EndDate
+    SET NOCOUNT ON;
+    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @ActiveFileGUID AND TransactionDate BETWEEN @StartDate AND @EndDate;
     INSERT INTO GeneralLedger (ActiveFileGUID, TransactionID, Accountpk, TxnType, TransactionDate, ReferenceNumber, Name, Class,
         Amount, Item, Memo, ModifiedTime, Lastmodifiedby, TxnNumber, SourceData)
     SELECT ActiveFileGUID, TransactionID, Accountpk, TxnType, TRY_CONVERT(datetime, TransactionDate), ReferenceNumber, Name, Class,
         ISNULL(TRY_CONVERT(decimal(18, 2), Amount), 0), Item, Memo, TRY_CONVERT(datetime, ModifiedTime), Lastmodifiedby, TxnNumber, @SOURCEdata
     FROM GeneralLedger_upload
     WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @StartDate AND @EndDate
-        AND ISNULL(@SummaryLevel, '') NOT IN ('Day', 'Month')
+        AND ISNULL(@SummaryLevel, '') NOT IN ('Day', 'Month');
     INSERT INTO GeneralLedger (ActiveFileGUID, Accountpk, TxnType, TransactionDate, Amount, ModifiedTime, SourceData)
     SELECT ActiveFileGUID, Accountpk, 'Summary', MIN(TRY_CONVERT(datetime, TransactionDate)),
         SUM(ISNULL(TRY_CONVERT(decimal(18, 2), Amount), 0)), GETDATE(), @SOURCEdata
     FROM GeneralLedger_upload
     WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @StartDate AND @EndDate
         AND @SummaryLevel = 'Day'
-    GROUP BY ActiveFileGUID, Accountpk, CONVERT(date, TRY_CONVERT(datetime, TransactionDate))
+    GROUP BY ActiveFileGUID, Accountpk, CONVERT(date, TRY_CONVERT(datetime, TransactionDate));
     INSERT INTO GeneralLedger (ActiveFileGUID, Accountpk, TxnType, TransactionDate, Amount, ModifiedTime, SourceData)
     SELECT ActiveFileGUID, Accountpk, 'Summary', MIN(TRY_CONVERT(datetime, TransactionDate)),
         SUM(ISNULL(TRY_CONVERT(decimal(18, 2), Amount), 0)), GETDATE(), @SOURCEdata
     FROM GeneralLedger_upload
     WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @StartDate AND @EndDate
         AND @SummaryLevel = 'Month'
-    GROUP BY ActiveFileGUID, Accountpk, YEAR(TRY_CONVERT(datetime, TransactionDate)), MONTH(TRY_CONVERT(datetime, TransactionDate))
+    GROUP BY ActiveFileGUID, Accountpk, YEAR(TRY_CONVERT(datetime, TransactionDate)), MONTH(TRY_CONVERT(datetime, TransactionDate));
     DELETE FROM GeneralLedger_upload
-    WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @StartDate AND @EndDate
+    WHERE ActiveFileGUID = @ActiveFileGUID AND TRY_CONVERT(datetime, TransactionDate) BETWEEN @StartDate AND @EndDate;
 END
 GO
 
@@ -351,10 +351,10 @@ CREATE PROCEDURE usp_UpdateTransactionYear
     @MaxYear int
 AS
 BEGIN
-    SET NOCOUNT ON
-    DECLARE @Shift int
-    SELECT @Shift = @MaxYear - MAX(YEAR(TransactionDate)) FROM GeneralLedger
-    UPDATE GeneralLedger SET TransactionDate = DATEADD(year, @Shift, TransactionDate) WHERE @Shift IS NOT NULL
+    SET NOCOUNT ON;
+    DECLARE @Shift int;
+    SELECT @Shift = @MaxYear - MAX(YEAR(TransactionDate)) FROM GeneralLedger;
+    UPDATE GeneralLedger SET TransactionDate = DATEADD(year, @Shift, TransactionDate) WHERE @Shift IS NOT NULL;
 END
 GO
 
@@ -363,19 +363,19 @@ CREATE PROCEDURE sp_DeleteCompanyGL
     @guid nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @guid
-    DELETE FROM GeneralLedger_upload WHERE ActiveFileGUID = @guid
-    DELETE FROM TrialBalance WHERE ActiveFileGUID = @guid
-    DELETE FROM TrialBalance_upload WHERE ActiveFileGUID = @guid
-    DELETE FROM ChartOfAccounts WHERE ActiveFileGUID = @guid
-    DELETE FROM ChartOfAccounts_upload WHERE ActiveFileGUID = @guid
-    DELETE FROM Balance_Sheet WHERE ActiveFileGUID = @guid
-    DELETE FROM Accounts WHERE ActiveFileGUID = @guid
-    DELETE FROM miscCounts WHERE PeerComparisonGUID = @guid
-    DELETE FROM MappingData WHERE Sourcepk = @guid
-    DELETE FROM company WHERE ActiveFileGUID = @guid
-    SELECT 0
+    SET NOCOUNT ON;
+    DELETE FROM GeneralLedger WHERE ActiveFileGUID = @guid;
+    DELETE FROM GeneralLedger_upload WHERE ActiveFileGUID = @guid;
+    DELETE FROM TrialBalance WHERE ActiveFileGUID = @guid;
+    DELETE FROM TrialBalance_upload WHERE ActiveFileGUID = @guid;
+    DELETE FROM ChartOfAccounts WHERE ActiveFileGUID = @guid;
+    DELETE FROM ChartOfAccounts_upload WHERE ActiveFileGUID = @guid;
+    DELETE FROM Balance_Sheet WHERE ActiveFileGUID = @guid;
+    DELETE FROM Accounts WHERE ActiveFileGUID = @guid;
+    DELETE FROM miscCounts WHERE PeerComparisonGUID = @guid;
+    DELETE FROM MappingData WHERE Sourcepk = @guid;
+    DELETE FROM company WHERE ActiveFileGUID = @guid;
+    SELECT 0;
 END
 GO
 
@@ -384,11 +384,11 @@ CREATE PROCEDURE sp_DeleteCompanyCYTEZA
     @guid nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM MappingData WHERE Sourcepk = @guid
-    DELETE FROM ahapointers WHERE Sourcepk = @guid
-    DELETE FROM company WHERE ActiveFileGUID = @guid
-    SELECT 0
+    SET NOCOUNT ON;
+    DELETE FROM MappingData WHERE Sourcepk = @guid;
+    DELETE FROM ahapointers WHERE Sourcepk = @guid;
+    DELETE FROM company WHERE ActiveFileGUID = @guid;
+    SELECT 0;
 END
 GO
 
@@ -398,8 +398,8 @@ CREATE PROCEDURE sp_DeleteModelRdefGL
     @ModelName nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM Accounts WHERE Model = @ModelName OR Model LIKE @ModelName + '~%'
+    SET NOCOUNT ON;
+    DELETE FROM Accounts WHERE Model = @ModelName OR Model LIKE @ModelName + '~%';
 END
 GO
 
@@ -408,10 +408,10 @@ CREATE PROCEDURE sp_DeleteModelRdefCYTEZA
     @ModelName nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
-    DELETE FROM MappingData WHERE ModelName = @ModelName
-    DELETE FROM ahapointers WHERE ModelName = @ModelName
-    DELETE FROM RollupDef WHERE ModelName = @ModelName
+    SET NOCOUNT ON;
+    DELETE FROM MappingData WHERE ModelName = @ModelName;
+    DELETE FROM ahapointers WHERE ModelName = @ModelName;
+    DELETE FROM RollupDef WHERE ModelName = @ModelName;
 END
 GO
 
@@ -424,11 +424,11 @@ CREATE PROCEDURE sp_DeleteReportingModelCYTEZA
     @SQLSourceName nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
+    SET NOCOUNT ON;
     DELETE FROM MappingData WHERE ModelName = @ModelName AND ModelVersion = @ModelVersion AND Sourcepk = @FileGuid
-        AND SourceName = @SourceType + '^' + @SQLSourceName
+        AND SourceName = @SourceType + '^' + @SQLSourceName;
     DELETE FROM ahapointers WHERE ModelName = @ModelName AND ModelVersion = @ModelVersion AND Sourcepk = @FileGuid
-        AND SourceType = @SourceType AND SQLSourceName = @SQLSourceName
+        AND SourceType = @SourceType AND SQLSourceName = @SQLSourceName;
 END
 GO
 
@@ -439,8 +439,8 @@ CREATE PROCEDURE sp_DeleteReportingModelGL
     @FileGuid nvarchar(100)
 AS
 BEGIN
-    SET NOCOUNT ON
+    SET NOCOUNT ON;
     DELETE FROM Accounts WHERE ActiveFileGUID = @FileGuid
-        AND (Model = @ModelName OR Model = @ModelName + '~' + CONVERT(nvarchar(10), @ModelVersion))
+        AND (Model = @ModelName OR Model = @ModelName + '~' + CONVERT(nvarchar(10), @ModelVersion));
 END
 GO

@@ -159,12 +159,12 @@ GO
 CREATE PROCEDURE usp_ResyncActivationCodes
 AS
 BEGIN
-    SET NOCOUNT ON
+    SET NOCOUNT ON;
     INSERT INTO tblPartnerLicenses (PartnerId, ModuleId, GuidType, CustomerID, LicenseGuid, ActivationDate, Notes)
     SELECT l.PartnerId, l.ModuleID, l.GUIDType, l.Customerid, l.LicenseGuid, ISNULL(l.DateCreated, GETDATE()), 'Resync'
     FROM tblCustomerLicenses l
     WHERE l.ModuleID NOT IN ('Computer', 'PartnerMgt')
         AND NOT EXISTS (SELECT 1 FROM tblPartnerLicenses p WHERE p.LicenseGuid = l.LicenseGuid AND p.ModuleId = l.ModuleID
-                        AND p.DeactivationDate IS NULL)
+                        AND p.DeactivationDate IS NULL);
 END
 GO

@@ -31,13 +31,21 @@ Public Module TestEnvironment
     ''' the stand-in meets for the first time.
     ''' </summary>
     Public Function NewSqlDatabase(ByVal strPrefix As String) As String
+        Return SqlConnectionString(NewSqlDatabaseName(strPrefix))
+    End Function
+
+    Public Function NewSqlDatabaseName(ByVal strPrefix As String) As String
         SyncLock mLock
             If mServer Is Nothing Then
                 mServer = New SqlServerStandIn.TdsServer
                 miPort = mServer.Start(0, NewTempDir(), Path.Combine(RepoRoot, "src", "Database"))
             End If
         End SyncLock
-        Return "Server=127.0.0.1," & miPort & ";Database=" & strPrefix & Guid.NewGuid.ToString("N").Substring(0, 8) & ";Uid=tester;Pwd=tester;Connection Timeout=10;"
+        Return strPrefix & Guid.NewGuid.ToString("N").Substring(0, 8)
+    End Function
+
+    Public Function SqlConnectionString(ByVal strDatabase As String) As String
+        Return "Server=127.0.0.1," & miPort & ";Database=" & strDatabase & ";Uid=tester;Pwd=tester;Connection Timeout=10;"
     End Function
 
     Public ReadOnly Property SqlServerPort As Integer

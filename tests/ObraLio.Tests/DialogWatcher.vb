@@ -1,0 +1,68 @@
+Imports System.Reflection
+
+''' <summary>
+''' Closes the modal dialogs a job opens while a test runs it (message boxes, the error dialog,
+''' help windows), answering them as the test says, and keeps what each one showed.
+''' </summary>
+Public Class DialogWatcher
+    Implements IDisposable
+
+    Public ReadOnly Seen As New List(Of String)
+    ''' <summary>Text shown by a dialog (any part of it) → text of the button to press.</summary>
+    Public ReadOnly Answers As New Dictionary(Of String, String)
+    ''' <summary>Form type name → what to do with it; True when the handler closed it itself.</summary>
+    Public ReadOnly Handlers As New Dictionary(Of String, Func(Of Form, Boolean))
+    Private WithEvents mTimer As New Timer With {.Interval = 150}
+
+    Public Sub New()
+        mTimer.Start()
+    End Sub
+
+    Public Function SawText(ByVal strText As String) As Boolean
+        Return Seen.Any(Function(s) s.Contains(strText))
+    End Function
+
+    Private Sub mTimer_Tick(sender As Object, e As EventArgs) Handles mTimer.Tick
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If Not oForm.Modal OrElse Not oForm.Visible Then Continue For
+            Dim strText As String = describe(oForm)
+            Seen.Add(strText)
+            If Handlers.ContainsKey(oForm.GetType.Name) AndAlso Handlers(oForm.GetType.Name)(oForm) Then Continue For
+            Dim strButton As String = Answers.Where(Function(a) strText.Contains(a.Key)).Select(Function(a) a.Value).FirstOrDefault
+            Dim oButton As Button = If(strButton Is Nothing, Nothing, allControls(oForm).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = strButton))
+            If oButton IsNot Nothing Then
+                oButton.PerformClick()
+                If oForm.Visible Then oForm.DialogResult = If(oButton.DialogResult = DialogResult.None, DialogResult.OK, oButton.DialogResult)
+            Else
+                oForm.DialogResult = DialogResult.Cancel
+            End If
+            If oForm.Visible Then oForm.Close()
+        Next
+    End Sub
+
+    ''' <summary>Caption, every control's text and, for message boxes, the message.</summary>
+    Private Shared Function describe(ByVal oForm As Form) As String
+        Dim strParts As New List(Of String) From {oForm.GetType.Name, oForm.Text}
+        For Each oControl As Control In allControls(oForm)
+            If oControl.Text <> "" Then strParts.Add(oControl.Text)
+        Next
+        For Each oField As FieldInfo In oForm.GetType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            If oField.FieldType Is GetType(String) Then strParts.Add(CStr(oField.GetValue(oForm)))
+        Next
+        Return String.Join(" | ", strParts.Where(Function(s) s <> ""))
+    End Function
+
+    Public Shared Function allControls(ByVal oParent As Control) As IEnumerable(Of Control)
+        Dim oList As New List(Of Control)
+        For Each oControl As Control In oParent.Controls
+            oList.Add(oControl)
+            oList.AddRange(allControls(oControl))
+        Next
+        Return oList
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mTimer.Stop()
+        mTimer.Dispose()
+    End Sub
+End Class

@@ -1,0 +1,60 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' What a licensed start leaves set, made for a test behind the licence check: new local
+''' databases, a licence database and the partner's GLX, CYTEZA and ERR repositories on the SQL
+''' Server stand-in, a customer owning this machine's computer licence, its partner's settings and
+''' servers, and the program's License and PartnerSettings pointed at them.
+''' </summary>
+Public Class LicensedSession
+    Public Const PartnerId As Integer = 5
+    Public Const CustomerId As Integer = 1
+    Public ReadOnly LicenseDsn As String
+    Public ReadOnly GlxDsn As String
+    Public ReadOnly CytezaDsn As String
+    Public ReadOnly ErrDsn As String
+    Public ReadOnly License As LicenseManagement
+    Public ReadOnly PartnerSettings As PartnerSettings
+
+    ''' <param name="bIsPartner">the customer is the partner itself (partnerid set), else a customer the partner assigned</param>
+    Public Sub New(Optional ByVal bIsPartner As Boolean = False, Optional ByVal bCytezaOnly As Boolean = False)
+        UseNewLocalDatabases()
+        GlobalVars.strEnv = "Prod"
+        LicenseDsn = NewSqlDatabase("lic")
+        Dim strGlx As String = NewSqlDatabaseName("glx"), strCyt As String = NewSqlDatabaseName("cyt"), strErr As String = NewSqlDatabaseName("err")
+        GlxDsn = SqlConnectionString(strGlx) : CytezaDsn = SqlConnectionString(strCyt) : ErrDsn = SqlConnectionString(strErr)
+
+        License = New LicenseManagement With {.strLicenseServerdsn = LicenseDsn}
+        modSQLFunctions.License = License
+        Run(LicenseDsn, "Insert into tblCustomers (Customerid, CompanyName, PartnerID, AssignedByPartnerID, Consultantid, CustomerSince, BetaOnly) values (@id, 'Test Customer', @partner, @assigned, 0, GETDATE(), 0)",
+            New SqlParameter("@id", CustomerId), New SqlParameter("@partner", If(bIsPartner, CObj(PartnerId), DBNull.Value)), New SqlParameter("@assigned", PartnerId))
+        Run(LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, 'Computer', 'test-machine', 'C', @id, GETDATE(), @partner, 0)",
+            New SqlParameter("@guid", License.MachineGUID), New SqlParameter("@id", CustomerId), New SqlParameter("@partner", PartnerId))
+        Run(LicenseDsn, "Insert into tblPartnerPCdata (PartnerId, NametoShow, logoimagename, GLXFormHeader, GLXFormLabel, glxdatabase, glxPushahabyDefault, cytezaRepositorydsn, cytezaAutoLoadModel, " &
+            "ahashowmnuNewModel, ahashowmnuDefineNewSource, ahashowmnuManagehierarchy, ahashowmnuOpenFromFile, errRepositorydsn, MinAppVersion, SummaryLevel, ahaonly, glxRDFmodeltoLoadwithQBCOA) " &
+            "values (@partner, 'Test Partner', '', 'GLX Header', 'GLX Label', 'GLXDB', 1, 'CYTDB', 0, 1, 1, 1, 1, 'ERRDB', '', 'Detail', @only, 'CYTEZARollupDef')",
+            New SqlParameter("@partner", PartnerId), New SqlParameter("@only", bCytezaOnly))
+        Dim oSecurity As New SecurityManagement
+        For Each strServer As String() In {New String() {"GLXDB", "GLX", strGlx}, New String() {"CYTDB", "CYTEZA", strCyt}, New String() {"ERRDB", "ERR", strErr}}
+            Run(LicenseDsn, "Insert into SQLServers (DSNName, ServerName, Port, DefaultDatabase, ServerType, OEMType, UserName, pword, PartnerId, ServerDestination, istrusted, ShowAsDestination) " &
+                "values (@dsn, '127.0.0.1', @port, @db, 'PROD', @oem, 'tester', @pword, @partner, 'SQL', 0, 1)",
+                New SqlParameter("@dsn", strServer(0)), New SqlParameter("@port", CStr(SqlServerPort)), New SqlParameter("@db", strServer(2)),
+                New SqlParameter("@oem", strServer(1)), New SqlParameter("@pword", oSecurity.EncryptData("tester")), New SqlParameter("@partner", PartnerId))
+        Next
+        PartnerSettings = New PartnerSettings(LicenseDsn, PartnerId)
+    End Sub
+
+    Public Shared Sub Run(ByVal strDsn As String, ByVal strSql As String, ParamArray oParams As SqlParameter())
+        Using oConn As New SqlConnection(strDsn)
+            oConn.Open()
+            Using oCmd As New SqlCommand(strSql, oConn)
+                oCmd.Parameters.AddRange(oParams)
+                oCmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Public Shared Function Query(ByVal strDsn As String, ByVal strSql As String) As DataTable
+        Return getDatabaseRecordsSQL(strDsn, strSql)
+    End Function
+End Class
