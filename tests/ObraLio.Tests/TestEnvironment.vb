@@ -69,4 +69,36 @@ Public Module TestEnvironment
         ServicePacks.CheckForVersionUpdates()
         CreateTempDataBase("default")
     End Sub
+
+    ''' <summary>
+    ''' Runs a form's own handler or method (private ones too), as the control it is wired to would.
+    ''' </summary>
+    Public Function CallMethod(ByVal oTarget As Object, ByVal strMethod As String, ParamArray oArgs As Object()) As Object
+        Dim oMethod As Reflection.MethodInfo = oTarget.GetType.GetMethods(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).
+            First(Function(m) m.Name = strMethod AndAlso m.GetParameters.Length = oArgs.Length)
+        Try
+            Return oMethod.Invoke(oTarget, oArgs)
+        Catch ex As Reflection.TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Function
+
+    ''' <summary>Reads or sets a field, private ones too.</summary>
+    Public Function GetField(ByVal oTarget As Object, ByVal strField As String) As Object
+        Return findField(oTarget, strField).GetValue(oTarget)
+    End Function
+
+    Public Sub SetField(ByVal oTarget As Object, ByVal strField As String, ByVal oValue As Object)
+        findField(oTarget, strField).SetValue(oTarget, oValue)
+    End Sub
+
+    Private Function findField(ByVal oTarget As Object, ByVal strField As String) As Reflection.FieldInfo
+        Dim oType As Type = oTarget.GetType
+        While oType IsNot Nothing
+            Dim oField As Reflection.FieldInfo = oType.GetField(strField, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.IgnoreCase)
+            If oField IsNot Nothing Then Return oField
+            oType = oType.BaseType
+        End While
+        Throw New MissingFieldException(oTarget.GetType.Name, strField)
+    End Function
 End Module
