@@ -1347,7 +1347,7 @@ skipEnd:
                 writeOutToLog("Cannot find default model.", True)
                 Return "Cannot find default model."
             End If
-            strsql = "Select * from cytezaPointers where modelName = '" & ic(strDefaultModel) & "' and sourcetype = '" & ic(strSourceType) & "' and sourcepk = '" & ic(strSourcePk) & "'"
+            strsql = "Select * from ahapointers where modelName = '" & ic(strDefaultModel) & "' and sourcetype = '" & ic(strSourceType) & "' and sourcepk = '" & ic(strSourcePk) & "'"
             tbl = getDatabaseRecordsSQL(strDestinationdsn, strsql)
             If tbl.Rows.Count = 0 Then ' this has not yet been mapped. Create the Cyteza ,odel map here and push it to QB
                 lMultistepStatus.AddStep("Creating Default Model...")

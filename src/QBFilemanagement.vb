@@ -157,13 +157,18 @@ Public Class QBFileManagement
             Dim DataExtDefAdd As IDataExtDefAdd = QBRequestMsgSet.AppendDataExtDefAddRq
             ' Populate the Request Data
             DataExtDefAdd.OwnerID.SetValue(ApplicationGUID)
-            ' The definition request is appended before the value request in the same message set,
-            ' so the value is added after its definition exists within one DoRequests call;
-            ' reversing the order would add a value for an undefined field.
             DataExtDefAdd.AssignToObjectList.Add(ENAssignToObject.atoCompany)
             DataExtDefAdd.DataExtName.SetValue(MyDataExtensionFieldName)
             ' A 255-character string field holds the file ID.
             DataExtDefAdd.DataExtType.SetValue(ENDataExtType.detSTR255TYPE)
+
+            ' The definition is sent in a message set of its own before the value, because
+            ' CheckQBResponseForErrors accepts exactly one response per set.
+            Dim response As IResponse = Nothing
+            If CheckQBResponseForErrors(mQBFunctions.QBConnection.DoRequests(QBRequestMsgSet), mQBFunctions.MyQuickBooksCountry, response) = False Then
+                Throw New System.Exception("Err in BuildDataExtDefAddRq: QuickBooks has returned the following important error:" & vbCrLf & vbCrLf & "StatusCode: " & response.StatusCode & vbCrLf & vbCrLf & "StatusMessage: " & response.StatusMessage)
+            End If
+            QBRequestMsgSet = mQBFunctions.SetRequestObject(True, 13, 0)
 
             Dim DataExtAdd As IDataExtAdd = QBRequestMsgSet.AppendDataExtAddRq()
             'Populate the Request Data
@@ -185,7 +190,7 @@ Public Class QBFileManagement
             ' Do the Request
             Dim QBResponseMsgSet As IMsgSetResponse = mQBFunctions.QBConnection.DoRequests(QBRequestMsgSet)
             'process results 
-            Dim response As IResponse = Nothing
+            response = Nothing
             Dim Validate As Boolean = CheckQBResponseForErrors(QBResponseMsgSet, mQBFunctions.MyQuickBooksCountry, response)
             If Validate = False Then
                 Dim responseStatusCode As Integer = response.StatusCode

@@ -103,6 +103,8 @@ Public Class frmPeerComparison
         End If
 
         CYTEZAMgmt = New CYTEZAManagement(lPartnerSettings, "default")
+        ' The first-run COA import below stores its rows under the active file.
+        GlobalVars.strGuidForCompanyFile = QBfm.GuidForCompanyFile
 
         If GetSysParm("LASTGLSYNCDATE", strGuid, "", False) = "" Then
             'Initial Load
