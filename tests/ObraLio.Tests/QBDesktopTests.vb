@@ -209,8 +209,16 @@ Public Class QBDesktopTests
                         Assert.Equal(If(xAccount.Element("ParentRef")?.Element("ListID")?.Value, ""), oRow("RowPkParent").ToString)
                         Assert.Equal(If(oBalances.ContainsKey(oRow("RowPk").ToString), oBalances(oRow("RowPk").ToString), 0D), CDec(oRow("AccountBalance")))
                     Next
+                    ' a model whose source is this QuickBooks file reloads its accounts from the open file
+                    ExecuteSqlinTempDB("Delete from CYTEZAMappingSource")
+                    Assert.Equal("", New CYTEZAManagement(oSession.PartnerSettings, "default").LoadCYTEZAModel(False))
+                    Assert.Equal(dtRows.Rows.Count, getDatabaseRecords("Select * from CYTEZAMappingSource", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows.Count)
                 End Using
             Next
+            ' but not from another company's file
+            Using oCompany As New OpenCompany(Companies(0), Guid.NewGuid.ToString)
+                Assert.Equal("Attached QuickBooks File does not match CYTEZA file being loaded", New CYTEZAManagement(oSession.PartnerSettings, "default").LoadCYTEZAModel(False))
+            End Using
         End Using
     End Sub
 
