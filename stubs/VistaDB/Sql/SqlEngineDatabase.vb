@@ -383,6 +383,7 @@ Namespace VistaDB.Sql
                     Dim ti As SqlTypeInfo = SqlTypeInfo.Parse(rd.GetDataTypeName(i))
                     Dim hint As String = Nothing
                     If ti Is Nothing AndAlso Not tr.HintsByName.TryGetValue(strName, hint) AndAlso tr.HintsByPos IsNot Nothing AndAlso i < tr.HintsByPos.Count Then hint = tr.HintsByPos(i)
+                    If hint IsNot Nothing AndAlso hint.StartsWith("sum:") Then hint = SumType(hint.Substring(4))
                     If ti Is Nothing Then ti = SqlTypeInfo.Parse(hint)
                     types.Add(ti)
                     res.Columns.Add(New SqlResultColumn With {.Name = strName})
@@ -409,6 +410,19 @@ Namespace VistaDB.Sql
                 Next
             Next
             Return res
+        End Function
+
+        ''' <summary>SUM over "table,….column": decimal(38, s) or money for a decimal column, else the column's type.</summary>
+        Private Function SumType(ByVal strTablesColumn As String) As String
+            Dim iDot As Integer = strTablesColumn.LastIndexOf("."c)
+            For Each strTable As String In strTablesColumn.Substring(0, iDot).Split(","c)
+                If strTable = "" Then Continue For
+                Dim col As SqlResultColumn = If(TableColumns(strTable), New List(Of SqlResultColumn)).FirstOrDefault(Function(c) String.Equals(c.Name, strTablesColumn.Substring(iDot + 1), StringComparison.OrdinalIgnoreCase))
+                If col Is Nothing Then Continue For
+                If col.SqlType = "decimal" Then Return "decimal(38," & col.Scale & ")"
+                Return If({"dec", "int", "bigint", "float"}.Contains(SqlTypeInfo.Parse(col.SqlType).Kind), col.SqlType, Nothing)
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>Rows of an internal SQLite statement, as stored.</summary>

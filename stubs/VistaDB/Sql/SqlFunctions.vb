@@ -12,7 +12,7 @@ Namespace VistaDB.Sql
             SyncLock GetType(SqlFunctions)
                 If mRegistered Then Return
                 For Each t As Type In {GetType(VdbTextCollation), GetType(FnGetDate), GetType(FnNewId), GetType(FnIsNumeric), GetType(FnLen),
-                                       GetType(FnPlus), GetType(FnConvert), GetType(FnTryConvert),
+                                       GetType(FnPlus), GetType(FnConvert), GetType(FnTryConvert), GetType(FnDateAdd),
                                        GetType(FnNorm), GetType(FnNeedsNorm), GetType(FnSum)}
                     SqliteFunction.RegisterFunction(t)
                 Next
@@ -74,6 +74,24 @@ Namespace VistaDB.Sql
         Protected Overrides Function Calc(ByVal args() As Object) As Object
             If SqlValue.IsNull(args(0)) Then Return DBNull.Value
             Return CLng(CStr(SqlValue.ConvertTo(args(0), SqlTypeInfo.Parse("nvarchar"))).TrimEnd(" "c).Length)
+        End Function
+    End Class
+
+    ''' <summary>DATEADD('year'|'month'|'day', n, date); the translator passes the date part as text.</summary>
+    <SqliteFunction(Name:="DATEADD", Arguments:=3, FuncType:=FunctionType.Scalar)>
+    Public NotInheritable Class FnDateAdd
+        Inherits VdbScalar
+        Protected Overrides Function Calc(ByVal args() As Object) As Object
+            If SqlValue.IsNull(args(1)) OrElse SqlValue.IsNull(args(2)) Then Return DBNull.Value
+            Dim d As DateTime = CDate(SqlValue.ToClr(args(2), SqlTypeInfo.Parse("datetime")))
+            Dim n As Integer = CInt(SqlValue.ToClr(args(1), SqlTypeInfo.Parse("int")))
+            Select Case CStr(args(0)).ToLowerInvariant()
+                Case "year", "yy", "yyyy" : d = d.AddYears(n)
+                Case "month", "mm", "m" : d = d.AddMonths(n)
+                Case "day", "dd", "d" : d = d.AddDays(n)
+                Case Else : Throw New SqlEngineException("'" & CStr(args(0)) & "' is not a recognized dateadd option.", 155)
+            End Select
+            Return SqlValue.Canonical(d)
         End Function
     End Class
 

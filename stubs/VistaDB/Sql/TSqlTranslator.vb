@@ -17,7 +17,7 @@ Namespace VistaDB.Sql
     Friend Class Tok
         Public Kind As TokKind
         Public Text As String
-        ''' <summary>A string literal that carries the text collation in the SQLite statement.</summary>
+        ''' <summary>A string literal or variable that carries the text collation in the SQLite statement.</summary>
         Public Collate As Boolean
 
         Public Sub New(ByVal eKind As TokKind, ByVal strText As String)
@@ -50,6 +50,7 @@ Namespace VistaDB.Sql
             Select Case Kind
                 Case TokKind.Ident : Return "[" & Text.Replace("]", "]]") & "]"
                 Case TokKind.Str : Return "'" & Text.Replace("'", "''") & "'" & If(Collate, " COLLATE VDBTEXT", "")
+                Case TokKind.Var : Return Text & If(Collate, " COLLATE VDBTEXT", "")
                 Case Else : Return Text
             End Select
         End Function
@@ -378,7 +379,7 @@ Namespace VistaDB.Sql
                         If first = "WITH" Then Return FindTop(st, 0, "SELECT", "INSERT", "UPDATE", "DELETE") >= 0
                         Return True
                     Case "INSERT", "UPDATE", "DELETE"
-                        If prev.IsWord("ON") Then Return False
+                        If prev.IsWord("ON") AndAlso first <> "SET" Then Return False
                         If first = "WITH" Then Return FindTop(st, 0, "SELECT", "INSERT", "UPDATE", "DELETE") >= 0
                         Return True
                     Case "SET"
@@ -452,12 +453,33 @@ Namespace VistaDB.Sql
                             sType = "datetime"
                         Case "NEWID"
                             sType = "uniqueidentifier"
+                        Case "SUM"
+                            sType = SumHint(l, iEnd, Part(expr, 2, expr.Count - 1))
                     End Select
                 End If
                 If sAlias IsNot Nothing AndAlso sType IsNot Nothing Then res.HintsByName(sAlias) = sType
                 If res.HintsByPos IsNot Nothing Then res.HintsByPos.Add(sType)
             Next
         End Sub
+
+        ''' <summary>
+        ''' The type of SUM(arg) as SQL Server gives it: from a decimal CONVERT/CAST in arg, or
+        ''' "sum:table,….column" for the engine to look the column's declared type up.
+        ''' </summary>
+        Private Shared Function SumHint(ByVal l As List(Of Tok), ByVal iFrom As Integer, ByVal arg As List(Of Tok)) As String
+            Dim iConv As Integer = arg.FindIndex(Function(t) t.IsWord("CONVERT", "TRY_CONVERT", "CAST"))
+            If iConv >= 0 AndAlso iConv + 1 < arg.Count AndAlso arg(iConv + 1).IsSym("(") Then
+                Dim inner As List(Of Tok) = Part(arg, iConv + 2, FindClose(arg, iConv + 1))
+                Dim ti As SqlTypeInfo = SqlTypeInfo.Parse(If(arg(iConv).IsWord("CAST"), TypeText(Part(inner, FindTop(inner, 0, "AS") + 1)), TypeText(SplitTop(inner)(0))))
+                Return If(ti.Kind = "dec", "decimal(38," & ti.Scale & ")", Nothing)
+            End If
+            If iFrom < 0 OrElse Not l(iFrom).IsWord("FROM") OrElse Not arg(arg.Count - 1).IsName OrElse Not (arg.Count = 1 OrElse (arg.Count = 3 AndAlso arg(1).IsSym("."))) Then Return Nothing
+            Dim iEnd As Integer = FindTop(l, iFrom + 1, "WHERE", "GROUP", "ORDER", "HAVING", "UNION", "EXCEPT", "INTERSECT")
+            Dim items As List(Of FromItem) = ParseFrom(Part(l, iFrom + 1, If(iEnd < 0, l.Count, iEnd)))
+            Dim k As Integer = If(arg.Count = 3, FindTarget(items, arg(0).Text), -1)
+            Dim tables As IEnumerable(Of String) = If(k >= 0, {items(k).Table}, items.Select(Function(x) x.Table))
+            Return "sum:" & String.Join(",", tables) & "." & arg(arg.Count - 1).Text
+        End Function
 
         Private Shared Function TypeText(ByVal l As List(Of Tok)) As String
             Return String.Concat(l.Select(Function(t) t.Text))
@@ -695,7 +717,7 @@ Namespace VistaDB.Sql
                     End If
                     a.Add(New Tok(TokKind.Word, If(t.IsWord("TRY_CONVERT"), "vdb_tryconvert", "vdb_convert")))
                     a.Add(New Tok(TokKind.Sym, "("))
-                    a.Add(New Tok(TokKind.Str, sType))
+                    a.Add(New Tok(TokKind.Str, sType) With {.Collate = SqlTypeInfo.Parse(sType).Kind = "text"})
                     a.Add(New Tok(TokKind.Sym, ","))
                     a.AddRange(Rewrite(value))
                     If style IsNot Nothing Then
@@ -704,6 +726,23 @@ Namespace VistaDB.Sql
                     End If
                     a.Add(New Tok(TokKind.Sym, ")"))
                     i = j + 1
+                    Continue While
+                End If
+                If bCall AndAlso t.IsWord("YEAR", "MONTH") Then
+                    ' YEAR(d) / MONTH(d) → the part of the canonical date text
+                    Dim j As Integer = FindClose(l, i + 1)
+                    a.AddRange(Tokenize("CAST ( strftime ( '" & If(t.IsWord("YEAR"), "%Y", "%m") & "' , vdb_convert ( 'datetime' ,"))
+                    a.AddRange(Rewrite(Part(l, i + 2, j)))
+                    a.AddRange(Tokenize(") ) AS INTEGER )"))
+                    i = j + 1
+                    Continue While
+                End If
+                If bCall AndAlso t.IsWord("DATEADD") AndAlso i + 2 < l.Count AndAlso l(i + 2).Kind = TokKind.Word Then
+                    ' DATEADD(year, n, d): the date part as text for the DATEADD function
+                    a.Add(t)
+                    a.Add(nxt)
+                    a.Add(New Tok(TokKind.Str, l(i + 2).Text))
+                    i += 3
                     Continue While
                 End If
                 Dim sCatalog As String = Nothing, sAlias As String = Nothing, iSkip As Integer = 0
@@ -724,7 +763,7 @@ Namespace VistaDB.Sql
                 If bCall AndAlso t.IsWord("ISNULL") Then
                     t = New Tok(TokKind.Word, "IFNULL")
                 ElseIf t.Kind = TokKind.Var Then
-                    t = If(t.U = "@@TRANCOUNT", New Tok(TokKind.Num, mTranCount.ToString()), New Tok(TokKind.Var, t.Text.ToLowerInvariant()))
+                    t = If(t.U = "@@TRANCOUNT", New Tok(TokKind.Num, mTranCount.ToString()), New Tok(TokKind.Var, t.Text.ToLowerInvariant()) With {.Collate = True})
                 ElseIf t.Kind = TokKind.Str Then
                     t = New Tok(TokKind.Str, t.Text) With {.Collate = Not (i > 0 AndAlso l(i - 1).IsWord("AS"))}
                 End If
