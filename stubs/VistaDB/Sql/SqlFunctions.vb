@@ -16,6 +16,8 @@ Namespace VistaDB.Sql
                                        GetType(FnNorm), GetType(FnNeedsNorm), GetType(FnSum)}
                     SqliteFunction.RegisterFunction(t)
                 Next
+                SqliteFunction.RegisterFunction(GetType(FnYear))
+                SqliteFunction.RegisterFunction(GetType(FnMonth))
                 mRegistered = True
             End SyncLock
         End Sub
@@ -168,6 +170,32 @@ Namespace VistaDB.Sql
             Dim t As Total = CType(contextData, Total)
             If t.AllInteger AndAlso t.Value <= Long.MaxValue AndAlso t.Value >= Long.MinValue Then Return CLng(t.Value)
             Return CDbl(t.Value)
+        End Function
+    End Class
+
+    ''' <summary>YEAR / MONTH of a date (NULL for NULL).</summary>
+    Public MustInherit Class FnDatePart
+        Inherits VdbScalar
+        Protected MustOverride Function Part(ByVal d As DateTime) As Integer
+        Protected Overrides Function Calc(ByVal args() As Object) As Object
+            Dim v As Object = SqlValue.ToClr(args(0), SqlTypeInfo.Parse("datetime"))
+            Return If(SqlValue.IsNull(v), DBNull.Value, CObj(CLng(Part(CDate(v)))))
+        End Function
+    End Class
+
+    <SqliteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Public NotInheritable Class FnYear
+        Inherits FnDatePart
+        Protected Overrides Function Part(ByVal d As DateTime) As Integer
+            Return d.Year
+        End Function
+    End Class
+
+    <SqliteFunction(Name:="MONTH", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Public NotInheritable Class FnMonth
+        Inherits FnDatePart
+        Protected Overrides Function Part(ByVal d As DateTime) As Integer
+            Return d.Month
         End Function
     End Class
 

@@ -728,15 +728,6 @@ Namespace VistaDB.Sql
                     i = j + 1
                     Continue While
                 End If
-                If bCall AndAlso t.IsWord("YEAR", "MONTH") Then
-                    ' YEAR(d) / MONTH(d) → the part of the canonical date text
-                    Dim j As Integer = FindClose(l, i + 1)
-                    a.AddRange(Tokenize("CAST ( strftime ( '" & If(t.IsWord("YEAR"), "%Y", "%m") & "' , vdb_convert ( 'datetime' ,"))
-                    a.AddRange(Rewrite(Part(l, i + 2, j)))
-                    a.AddRange(Tokenize(") ) AS INTEGER )"))
-                    i = j + 1
-                    Continue While
-                End If
                 If bCall AndAlso t.IsWord("DATEADD") AndAlso i + 2 < l.Count AndAlso l(i + 2).Kind = TokKind.Word Then
                     ' DATEADD(year, n, d): the date part as text for the DATEADD function
                     a.Add(t)
