@@ -16,6 +16,8 @@ Namespace VistaDB.Sql
                                        GetType(FnNorm), GetType(FnNeedsNorm), GetType(FnSum)}
                     SqliteFunction.RegisterFunction(t)
                 Next
+                SqliteFunction.RegisterFunction(GetType(FnYear))
+                SqliteFunction.RegisterFunction(GetType(FnMonth))
                 mRegistered = True
             End SyncLock
         End Sub
@@ -150,6 +152,25 @@ Namespace VistaDB.Sql
             Dim t As Total = CType(contextData, Total)
             If t.AllInteger AndAlso t.Value <= Long.MaxValue AndAlso t.Value >= Long.MinValue Then Return CLng(t.Value)
             Return CDbl(t.Value)
+        End Function
+    End Class
+
+    ''' <summary>YEAR(date) and MONTH(date) as integers.</summary>
+    <SqliteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Public NotInheritable Class FnYear
+        Inherits VdbScalar
+        Protected Overrides Function Calc(ByVal args() As Object) As Object
+            If SqlValue.IsNull(args(0)) Then Return DBNull.Value
+            Return CLng(CDate(SqlValue.ToClr(args(0), SqlTypeInfo.Parse("datetime"))).Year)
+        End Function
+    End Class
+
+    <SqliteFunction(Name:="MONTH", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Public NotInheritable Class FnMonth
+        Inherits VdbScalar
+        Protected Overrides Function Calc(ByVal args() As Object) As Object
+            If SqlValue.IsNull(args(0)) Then Return DBNull.Value
+            Return CLng(CDate(SqlValue.ToClr(args(0), SqlTypeInfo.Parse("datetime"))).Month)
         End Function
     End Class
 
