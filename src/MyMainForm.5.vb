@@ -87,6 +87,8 @@ Partial Public Class MyMainForm
 
             Try
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = strDirectorytoTest
+                ' Mono's writer keeps its default folder until Location says Custom.
+                My.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.Custom
                 Call writeOutToLog("User updated Temp Directory to: " & strDirectorytoTest)
                 My.Settings.BIGLogLocation = strDirectorytoTest
                 My.Settings.Save()

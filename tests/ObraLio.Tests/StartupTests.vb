@@ -20,7 +20,7 @@ Public Class StartupTests
     End Function
 
     Private Function waitForLog(ByVal strHome As String, ByVal strText As String, ByVal iOccurrence As Integer) As String
-        Dim strLog As String = Path.Combine(strHome, ".config", "ObraLio", "ElveNix", "1.0.0.0", "ObraLio.log")
+        Dim strLog As String = Path.Combine(strHome, "pcDesktop", "ObraLio.log")
         Dim dtEnd As Date = Now.AddSeconds(90)
         While Now < dtEnd
             If File.Exists(strLog) Then
