@@ -22,7 +22,12 @@ Public Class FrmOptions
     End Sub
     Private Sub btnReview_Click(sender As Object, e As EventArgs) Handles btnReview.Click
         If System.IO.File.Exists(fdtLogName) Then
-            System.Diagnostics.Process.Start(fdtLogName)
+            Try
+                System.Diagnostics.Process.Start(fdtLogName)
+            Catch ex As System.ComponentModel.Win32Exception
+                ' Mono on Linux opens no document itself, so the desktop's opener is asked (with a Unix path).
+                System.Diagnostics.Process.Start("xdg-open", """" & fdtLogName.Replace("\", "/") & """")
+            End Try
         Else
             UpdateStatus("Log File Does Not Exist", "Red")
         End If

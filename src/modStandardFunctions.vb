@@ -224,12 +224,12 @@ Module modStandardFunctions
             Dim strPcDatToBeSent As String = strMachineGuid & "_pc.dat"
 
             'backup all the error files into the Backup Directory
-            If createFileBackup(strBkupDir, strDir & "\tmpdata.dat", strBkupDir & "\" & strTmpDataToBeSent) Then
+            If createFileBackup(strBkupDir, strDir & "\" & My.Settings.TmpDBName, strBkupDir & "\" & strTmpDataToBeSent) Then
                 writeOutToLog("SendErrorFilesError: Unable to backup tmpdata Data files ***")
                 intRetVal = -1
             End If
 
-            If createFileBackup(strBkupDir, strDir & "\pc.dat", strBkupDir & "\" & strPcDatToBeSent) Then
+            If createFileBackup(strBkupDir, strDir & "\" & My.Settings.ArchiveDBName, strBkupDir & "\" & strPcDatToBeSent) Then
                 writeOutToLog("SendErrorFilesError: Unable to backup pc.dat file ***")
                 intRetVal = -1
             End If
@@ -242,10 +242,10 @@ Module modStandardFunctions
             End If
             'Backup ElveNix log file
 
-            If My.Computer.FileSystem.FileExists(My.Application.Log.DefaultFileLogWriter.CustomLocation & "\PCDesktop.log") Then
+            If My.Computer.FileSystem.FileExists(My.Application.Log.DefaultFileLogWriter.CustomLocation & "\" & My.Application.Info.AssemblyName & ".log") Then
 
                 ' A failure here is only logged and does not change the return code.
-                If createFileBackup(strBkupDir, My.Application.Log.DefaultFileLogWriter.CustomLocation & "\PCDesktop.log", strBkupDir & "\PCDesktop.log") Then
+                If createFileBackup(strBkupDir, My.Application.Log.DefaultFileLogWriter.CustomLocation & "\" & My.Application.Info.AssemblyName & ".log", strBkupDir & "\PCDesktop.log") Then
                     writeOutToLog("SendErrorFilesError: Unable to backup log files ***")
                 End If
 
