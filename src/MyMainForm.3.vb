@@ -117,7 +117,7 @@ Partial Public Class MyMainForm
 
                 ' Only non-zero modules record the company in the CYTEZA repository. A failure there
                 ' exits before the form is disposed and before the licence cache is refreshed.
-                If strModuleId <> 0 Then
+                If strModuleId <> "0" Then
                     strError = UpdateCompanyInformationinDestination(lPartnerSettings.cytezaRepositoryConnectionString, objCRFileInfo, strModuleId, strcustomerid, iPartnerId)
                     If strError <> "" Then
                         UpdateStatus(strError, "RED")
@@ -134,7 +134,7 @@ Partial Public Class MyMainForm
             ' Module 0 is the module OpenCyteza logs access for, so activating it opens CYTEZA straight
             ' away. End then shuts the whole application once that dialog closes, and the company
             ' list below is never refreshed.
-            If strModuleId = 0 Then
+            If strModuleId = "0" Then
                 OpenCyteza()
                 End
             End If
