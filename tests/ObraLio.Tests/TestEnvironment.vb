@@ -101,4 +101,23 @@ Public Module TestEnvironment
         End While
         Throw New MissingFieldException(oTarget.GetType.Name, strField)
     End Function
+
+    ''' <summary>
+    ''' Runs a job on a thread with a main thread's stack: the ODBC driver's sign-in needs more
+    ''' stack than a test thread has once the job's dialogs are open.
+    ''' </summary>
+    Public Sub RunWithLargeStack(ByVal oJob As Action)
+        Dim exFailure As Exception = Nothing
+        Dim oThread As New Threading.Thread(Sub()
+                                                Try
+                                                    oJob()
+                                                Catch ex As Exception
+                                                    exFailure = ex
+                                                End Try
+                                            End Sub, 64 * 1024 * 1024)
+        oThread.SetApartmentState(Threading.ApartmentState.STA)
+        oThread.Start()
+        oThread.Join()
+        If exFailure IsNot Nothing Then Throw New Exception(exFailure.Message, exFailure)
+    End Sub
 End Module

@@ -1,0 +1,105 @@
+Imports System.Data.Odbc
+Imports System.Data.SqlClient
+
+''' <summary>
+''' Sage 50 jobs on the ODBC stand-in (stubs/Odbc, DSN Sage50 found through ODBCINI): registration
+''' of a Sage company (activation module 22) and Update Accounting Information for it.
+''' </summary>
+Public Class SageTests
+    Public Const SageGuid As String = "7c1f2a9e-3b5d-4e8a-9c6b-2d4f1e0a8b73"
+    Public Const SageName As String = "Juniper Creek Landscaping"
+    Private Const SageConn As String = "DSN=Sage50;UID=sage;PWD=sage50;"
+
+    ''' <summary>Fills the Sage login as a user would and presses Login.</summary>
+    Public Shared Function login(ByVal strUser As String, ByVal strPassword As String) As Func(Of Form, Boolean)
+        Return Function(f)
+                   Dim oLogin As frmSageLogin = CType(f, frmSageLogin)
+                   oLogin.txtUser.Text = strUser
+                   oLogin.txtPassword.Text = strPassword
+                   oLogin.btnLogin.PerformClick()
+                   If oLogin.Visible Then oLogin.Close()
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>The main window behind the licence check, as a licensed start leaves it.</summary>
+    Private Shared Function mainWindow(ByVal oSession As LicensedSession) As MyMainForm
+        Global.ObraLio.My.MySettings.Default("LicenseServerdsn") = oSession.LicenseDsn
+        Dim oMain As New MyMainForm
+        oMain.License = oSession.License
+        oMain.lPartnerSettings = oSession.PartnerSettings
+        oMain.iCustId = LicensedSession.CustomerId
+        oMain.iPartnerId = LicensedSession.PartnerId
+        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
+        SetField(oMain, "frmisInitized", True)
+        Return oMain
+    End Function
+
+    ''' <summary>Runs Update Accounting Information for the selected Sage company over the dates given.</summary>
+    Private Shared Function runUpdate(ByVal oMain As MyMainForm, ByVal datFrom As Date, ByVal datTo As Date, ByVal strPassword As String) As List(Of String)
+        Dim oStatus As New List(Of String)
+        Dim bStarted As Boolean = False
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("frmSageLogin") = login("sage", strPassword)
+            oWatcher.Handlers("frmSage50Upload") = Function(f)
+                                                        If bStarted Then Return True
+                                                        bStarted = True
+                                                        Dim oUpload As frmSage50Upload = CType(f, frmSage50Upload)
+                                                        oUpload.dtpFrom.Value = datFrom
+                                                        oUpload.dtpTo.Value = datTo
+                                                        oUpload.BeginInvoke(Sub()
+                                                                                oUpload.btnGetData.PerformClick()
+                                                                                oStatus.Add(oUpload.statusbar.Text)
+                                                                                oUpload.Close()
+                                                                            End Sub)
+                                                        Return True
+                                                    End Function
+            CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
+            oStatus.AddRange(oWatcher.Seen)
+        End Using
+        Return oStatus
+    End Function
+
+    <Fact>
+    Public Sub UpdateAccountingInformationPullsTheSageCompanyIntoTheLocalDatabaseAndGlx()
+        Dim oSession As New LicensedSession(bIsPartner:=True)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
+                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        ' the partner's default reporting model, given to a company the first time it is pulled
+        For Each strRow As String In {"0|Unmapped|", "1000|Cash|Balance Sheet", "4000|Revenue|Income Statement", "6000|Operating Expenses|Income Statement"}
+            LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Modelfilter, StandardRollup1, Active) values ('CYTEZARollupDef', 1, @pk, @name, @filter, @name, 1)",
+                                New SqlParameter("@pk", strRow.Split("|"c)(0)), New SqlParameter("@name", strRow.Split("|"c)(1)), New SqlParameter("@filter", strRow.Split("|"c)(2)))
+        Next
+        Dim oSeen As List(Of String) = Nothing
+        RunWithLargeStack(Sub()
+                              Dim oMain As MyMainForm = mainWindow(oSession)
+                              oMain.updateCompanyList(LicensedSession.CustomerId, "P")
+                              oSeen = runUpdate(oMain, #10/1/2026#, #12/31/2026#, "sage50")
+                          End Sub)
+        Assert.True(oSeen(0) = "The Data Successfully updated", String.Join(vbLf, oSeen))
+
+        ' the chart, typed through SAGEAccountTypes, with the balance over all periods
+        Dim dtLocal As DataTable = getDatabaseRecords("Select AccountNumber, AccountName, AccountType, Active, Balance from tblAccounts order by AccountNumber", Global.ObraLio.My.MySettings.Default.dsTmpFile)
+        Assert.Equal(20, dtLocal.Rows.Count)
+        Dim oChecking As DataRow = dtLocal.Select("AccountNumber = '10200'")(0)
+        Assert.Equal("Bank", oChecking("AccountType"))
+        Assert.Equal(24398D, CDec(oChecking("Balance")))
+        Assert.False(CBool(dtLocal.Select("AccountNumber = '69000'")(0)("Active")))
+        Assert.Equal(20, LicensedSession.Query(oSession.GlxDsn, "Select * from ChartOfAccounts where ActiveFileGUID = '" & SageGuid & "'").Rows.Count)
+
+        ' the general ledger rows of October to December, sales orders left out
+        Dim dtGl As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select count(*) as cnt, sum(Amount) as total, min(TransactionDate) as first, max(TransactionDate) as last from GeneralLedger where ActiveFileGUID = '" & SageGuid & "' and SourceData = 'SAGE'")
+        Assert.Equal(51, CInt(dtGl.Rows(0)("cnt")))
+        Assert.Equal(0D, CDec(dtGl.Rows(0)("total")))
+        Assert.Equal(#10/1/2026#, CDate(dtGl.Rows(0)("first")))
+        Assert.Equal(#12/28/2026#, CDate(dtGl.Rows(0)("last")))
+        Dim dtRent As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select Amount, TxnType, Memo from GeneralLedger where Accountpk = '17' and TransactionDate = '2026-11-01'")
+        Assert.Equal(1650D, CDec(dtRent.Rows(0)("Amount")))
+        Assert.Equal("Cash Disbursements (Payments) Journal", dtRent.Rows(0)("TxnType"))
+        Assert.Equal("Rent - Oak Plaza", dtRent.Rows(0)("Memo"))
+
+        ' the default model was given to the company and the main window transformed its accounts
+        Assert.Equal(20, LicensedSession.Query(oSession.CytezaDsn, "Select * from MappingData where Sourcepk = '" & SageGuid & "' and ModelName = 'CYTEZARollupDef'").Rows.Count)
+        Assert.Equal(20, LicensedSession.Query(oSession.GlxDsn, "Select * from Accounts where ActiveFileGUID = '" & SageGuid & "'").Rows.Count)
+    End Sub
+End Class
