@@ -102,4 +102,96 @@ Public Class SageTests
         Assert.Equal(20, LicensedSession.Query(oSession.CytezaDsn, "Select * from MappingData where Sourcepk = '" & SageGuid & "' and ModelName = 'CYTEZARollupDef'").Rows.Count)
         Assert.Equal(20, LicensedSession.Query(oSession.GlxDsn, "Select * from Accounts where ActiveFileGUID = '" & SageGuid & "'").Rows.Count)
     End Sub
+    <Fact>
+    Public Sub ActivationOfModule22RegistersTheSageCompanyInGlx()
+        Dim oSession As New LicensedSession()
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values ('2F9619FF-8B86-D011-B42D-00C04FC964AA', 5, '22', 'P')")
+        Dim oActivation As frmActivation = Nothing
+        RunWithLargeStack(Sub()
+                              oActivation = New frmActivation(oSession.PartnerSettings) With {.License = oSession.License, .Customerid = CStr(LicensedSession.CustomerId)}
+                              oActivation.txtActivationCode.Text = "2f9619ff-8b86-d011-b42d-00c04fc964aa"
+                              Using oWatcher As New DialogWatcher
+                                  oWatcher.Handlers("frmSageLogin") = login("sage", "sage50")
+                                  CallMethod(oActivation, "BtnActivate_Click", oActivation.BtnActivate, EventArgs.Empty)
+                              End Using
+                          End Sub)
+        Assert.True(oActivation.ActivationOK)
+        Assert.Equal(SageGuid, oActivation.ActlicGuid)
+        Assert.Equal(SageName, oActivation.ActLicName)
+        Dim dtCompany As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select CompanyName, ReportBasis, GUIDType from company where ActiveFileGUID = '" & SageGuid & "'")
+        Assert.Equal(SageName, dtCompany.Rows(0)("CompanyName"))
+        Assert.Equal("P", dtCompany.Rows(0)("GUIDType"))
+        Assert.Equal(1, LicensedSession.Query(oSession.LicenseDsn, "Select * from tblCustomerLicenses where LicenseGuid = '" & SageGuid & "' and ModuleID = '22' and GUIDType = 'P' and Customerid = 1").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SageLoginAcceptsOnlyTheSelectedCompanyWithItsPassword()
+        UseNewLocalDatabases()
+        For Each oCase As String() In {New String() {"new", "Sage50", "sage", "wrong", "Unable to log in to Sage 50"},
+                                        New String() {Guid.NewGuid.ToString, "Sage50", "sage", "sage50", "not the company selected"},
+                                        New String() {SageGuid.ToUpper, "Sage50", "sage", "sage50", ""}}
+            Dim oLogin As New frmSageLogin(oCase(0))
+            oLogin.txtDSN.Text = oCase(1)
+            oLogin.txtUser.Text = oCase(2)
+            oLogin.txtPassword.Text = oCase(3)
+            CallMethod(oLogin, "btnLogin_Click", oLogin.btnLogin, EventArgs.Empty)
+            Assert.Equal(oCase(4) = "", oLogin.isvalidCompany)
+            If oCase(4) = "" Then
+                Assert.Equal(SageGuid, oLogin.strCompanyGuid)
+                Assert.Equal(SageName, oLogin.strCompanyName)
+                Assert.Equal(SageConn, oLogin.strConn)
+            Else
+                Assert.Contains(oCase(4), oLogin.lblStatus.Text)
+                Assert.Equal("", oLogin.strConn)
+            End If
+            oLogin.Dispose()
+        Next
+    End Sub
+    ''' <summary>Runs a statement on the Sage 50 company database, values passed as ODBC parameters.</summary>
+    Private Shared Sub runSage(ByVal strSql As String, ParamArray oValues As Object())
+        Using oConn As New OdbcConnection(SageConn)
+            oConn.Open()
+            Using oCmd As New OdbcCommand(strSql, oConn)
+                For Each oValue As Object In oValues
+                    oCmd.Parameters.AddWithValue("?", oValue)
+                Next
+                oCmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SagePullTakesTheRangeMonthByMonthAndKeepsTheRowsAsWritten()
+        Dim oSession As New LicensedSession(bIsPartner:=True)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
+                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        ' a company already mapped: no default model is given
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, Sourcepk, Standardpk, RowPk) values ('Own', 1, @guid, '0', '2')", New SqlParameter("@guid", SageGuid))
+        runSage("Insert into chartaccount values (21, '99000', 'Suspense-O''Brien', 99, 0)")
+        Try
+            runSage("Insert into jrnlrow values (21, ?, 1, ?, 9001, 75.25, 1), (2, ?, 1, ?, 9001, -75.25, 1), (21, ?, 0, 'After the range', 9002, 10, 1), (2, ?, 0, 'After the range', 9002, -10, 1)",
+                    #11/16/2026#, "Refund to O'Brien", #11/16/2026#, "Refund to O'Brien", #12/11/2026#, #12/11/2026#)
+            Dim oSeen As List(Of String) = Nothing
+            RunWithLargeStack(Sub()
+                                  Dim oMain As MyMainForm = mainWindow(oSession)
+                                  oMain.updateCompanyList(LicensedSession.CustomerId, "P")
+                                  oSeen = runUpdate(oMain, #11/15/2026#, #12/10/2026#, "sage50")
+                              End Sub)
+            Assert.True(oSeen(0) = "The Data Successfully updated", String.Join(vbLf, oSeen))
+            Dim dtSuspense As DataTable = getDatabaseRecords("Select AccountName, AccountType, Balance from tblAccounts where AccountNumber = '99000'", Global.ObraLio.My.MySettings.Default.dsTmpFile)
+            Assert.Equal("Suspense-O'Brien", dtSuspense.Rows(0)("AccountName"))
+            Assert.Equal("", dtSuspense.Rows(0)("AccountType"))
+            Assert.Equal(85.25D, CDec(dtSuspense.Rows(0)("Balance")))
+            ' 15 November to 4 December (payroll, refund, receipt, electric bill, invoice, rent, cost of sales, purchase); not 11 December
+            Dim dtGl As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select Accountpk, TransactionDate, Memo, Amount from GeneralLedger where ActiveFileGUID = '" & SageGuid & "' order by TransactionDate")
+            Assert.Equal(17, dtGl.Rows.Count)
+            Assert.Equal(#11/15/2026#, CDate(dtGl.Rows(0)("TransactionDate")))
+            Assert.Equal(#12/4/2026#, CDate(dtGl.Rows(16)("TransactionDate")))
+            Assert.Equal(75.25D, CDec(dtGl.Select("Memo = 'Refund to O''Brien' and Accountpk = '21'")(0)("Amount")))
+            Assert.Equal(0D, dtGl.Rows.Cast(Of DataRow).Sum(Function(r) CDec(r("Amount"))))
+        Finally
+            runSage("Delete from jrnlrow where postorder > 9000")
+            runSage("Delete from chartaccount where glacntnumber = 21")
+        End Try
+    End Sub
 End Class
