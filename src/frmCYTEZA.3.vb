@@ -312,7 +312,7 @@ Partial Public Class frmCYTEZA
          'Set Default filter if possible.
 
          strStartSourceFilter = "Income Statement"
-         dtSourceFilter = getDatabaseRecords("Select distinct modelFilter from ahamappingsource where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
+         dtSourceFilter = getDatabaseRecords("Select distinct modelFilter from CYTEZAMappingSource where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
          dtDefFilter = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
          ' Income Statement becomes the default only if both the source and the definitions
          ' contain it. Otherwise the filter falls back to None.

@@ -482,7 +482,7 @@ Partial Public Class frmCYTEZA
     ''' </summary>
     Private Sub showMappingFileInUse()
         Try
-            Dim rstCYTEZA As DataTable = getDatabaseRecords("Select SourceSql,sourcetype,sourcename, Sourcepk from ahadatasource", My.Settings.dsTmpFile)
+            Dim rstCYTEZA As DataTable = getDatabaseRecords("Select SourceSql,sourcetype,sourcename, Sourcepk from CYTEZADataSource", My.Settings.dsTmpFile)
             ' Exactly one row is required, so the loop below runs once.
             If rstCYTEZA.Rows.Count <> 1 Then
                 UpdateStatus("Unable To determine Source data from CYTEZADatasource", "Red")

@@ -322,7 +322,7 @@ Partial Public Class frmCYTEZA
         Try
             ' The union removes duplicate filters across both tables, and the list is ordered
             ' descending.
-            dt = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef union Select distinct modelFilter from ahamappingsource order by modelFilter desc", My.Settings.dsTmpFile)
+            dt = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef union Select distinct modelFilter from CYTEZAMappingSource order by modelFilter desc", My.Settings.dsTmpFile)
         Catch ex As Exception
             writeOutToLog(ex, False)
             MsgBox("Error in getCytezaFilters: " & ex.Message, MsgBoxStyle.Critical)
