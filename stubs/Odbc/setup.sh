@@ -36,6 +36,7 @@ cat > "$dir/odbc.ini" <<INI
 Driver=$driver
 Servername=$dir/socket
 Database=sage50
+CommLog=0
 
 [QQubeFinancials]
 Driver=$driver
@@ -43,5 +44,6 @@ Servername=$dir/socket
 Database=qqube
 Username=qqube
 Password=qqube
+CommLog=0
 INI
 echo "export ODBCINI=$dir/odbc.ini"
