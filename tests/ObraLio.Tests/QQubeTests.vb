@@ -82,14 +82,14 @@ Public Class QQubeTests
     <Fact>
     Public Sub OlderQQubeIsReadThroughItsOwnAccountIds()
         ' an older QQube names the account ids LinkForAccountID / LinkForParentAccountID
-        runQQube("Alter table qqubeuser.vl_account add linkforaccountid integer, add linkforparentaccountid integer")
+        runQQube("Alter table qqubeuser.vl_account add if not exists linkforaccountid integer, add if not exists linkforparentaccountid integer")
         Try
             runQQube("Update qqubeuser.vl_account set linkforaccountid = linktoaccountid + 5000, linkforparentaccountid = linktoparentaccountid + 5000")
             Assert.Equal({"Operating Account", "Flour and Supplies", "Owner Equity", "Bakery Sales", "Ingredients", "Utilities", "--"}, pickSource("QQube Accounts", "Harbor Point Bakery"))
             Assert.Equal({"5201", "5202", "5203", "5204", "5205", "5206"}, localAccounts.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("AccountListId"))))
             Assert.Equal("QQUBECOA_OLD", getDatabaseRecords("Select SQLSourceName from CYTEZADataSource", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows(0)(0))
         Finally
-            runQQube("Alter table qqubeuser.vl_account drop linkforaccountid, drop linkforparentaccountid")
+            runQQube("Alter table qqubeuser.vl_account drop if exists linkforaccountid, drop if exists linkforparentaccountid")
         End Try
     End Sub
 End Class
