@@ -40,7 +40,7 @@ Public Class SageTests
         Dim oStatus As New List(Of String)
         Dim bStarted As Boolean = False
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("frmSageLogin") = login("sage", strPassword)
+            If strPassword IsNot Nothing Then oWatcher.Handlers("frmSageLogin") = login("sage", strPassword)
             oWatcher.Handlers("frmSage50Upload") = Function(f)
                                                         If bStarted Then Return True
                                                         bStarted = True
@@ -193,5 +193,23 @@ Public Class SageTests
             runSage("Delete from jrnlrow where postorder > 9000")
             runSage("Delete from chartaccount where glacntnumber = 21")
         End Try
+    End Sub
+    <Fact>
+    Public Sub SageUpdateStopsBeforePullingWhenTheDatesOrTheLoginAreRefused()
+        Dim oSession As New LicensedSession(bIsPartner:=True)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
+                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        Dim oReversed As List(Of String) = Nothing, oCancelled As List(Of String) = Nothing
+        RunWithLargeStack(Sub()
+                              Dim oMain As MyMainForm = mainWindow(oSession)
+                              oMain.updateCompanyList(LicensedSession.CustomerId, "P")
+                              oReversed = runUpdate(oMain, #12/31/2026#, #10/1/2026#, "sage50")
+                              oCancelled = runUpdate(oMain, #10/1/2026#, #12/31/2026#, Nothing)
+                          End Sub)
+        Assert.Equal("Invalid Dates entered", oReversed(0))
+        Assert.DoesNotContain(oReversed, Function(s) s.StartsWith("frmSageLogin"))
+        Assert.Equal("Unable to login to Sage - No data loaded", oCancelled(0))
+        Assert.Equal(0, LicensedSession.Query(oSession.GlxDsn, "Select * from ChartOfAccounts").Rows.Count)
+        Assert.False(GlobalVars.okToRunTransformation)
     End Sub
 End Class
