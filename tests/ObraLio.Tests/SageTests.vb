@@ -6,12 +6,12 @@ Imports System.Data.SqlClient
 ''' of a Sage company (activation module 22) and Update Accounting Information for it.
 ''' </summary>
 Public Class SageTests
-    Public Const SageGuid As String = "7c1f2a9e-3b5d-4e8a-9c6b-2d4f1e0a8b73"
-    Public Const SageName As String = "Juniper Creek Landscaping"
+    Private Const SageGuid As String = "7c1f2a9e-3b5d-4e8a-9c6b-2d4f1e0a8b73"
+    Private Const SageName As String = "Juniper Creek Landscaping"
     Private Const SageConn As String = "DSN=Sage50;UID=sage;PWD=sage50;"
 
     ''' <summary>Fills the Sage login as a user would and presses Login.</summary>
-    Public Shared Function login(ByVal strUser As String, ByVal strPassword As String) As Func(Of Form, Boolean)
+    Private Shared Function login(ByVal strUser As String, ByVal strPassword As String) As Func(Of Form, Boolean)
         Return Function(f)
                    Dim oLogin As frmSageLogin = CType(f, frmSageLogin)
                    oLogin.txtUser.Text = strUser
