@@ -653,7 +653,7 @@ Public Class QBODAL
         Return records
     End Function
     ''' <summary>
-    ''' Returns uploaded chart rows whose Balance won't convert to decimal(10,2) or whose as-of date
+    ''' Returns the company's uploaded chart rows whose Balance won't convert to decimal(10,2) or whose as-of date
     ''' won't convert to datetime. A failed conversion gives NULL, COALESCE turns it into the
     ''' sentinel, and the equality test then marks the row. Because decimal(10,2) tops out at
     ''' 99,999,999.99, a balance of 123456789.00 is flagged too, as is a NULL as-of date.
@@ -661,11 +661,11 @@ Public Class QBODAL
     Public Function GetCOAValidationResults(connectionString As String, strguid As String) As DataTable
         Try
             Dim strSql As String = "With ValidationQuery As ( Select   [Accountpk], Account_Number, Account_Name, Account_Type, FullName,'' as sublevel ,Account_Description ,Balance ," &
-                   "Balance_asofdate , case Active when 'true' then 1  when '1' then 1   Else 0 End As Active_acct  , [ParentAccountpk] From ChartOfAccounts_upload )  " &
+                   "Balance_asofdate , case Active when 'true' then 1  when '1' then 1   Else 0 End As Active_acct  , [ParentAccountpk] From ChartOfAccounts_upload Where ActiveFileGUID = @ActiveFileGUID )  " &
                    "Select * From ValidationQuery Where   COALESCE(TRY_CONVERT(Decimal(10, 2), Balance), 99999999999.23) = 99999999999.23 Or   " &
                    "COALESCE(TRY_CONVERT(DateTime,Balance_asofdate),'08/21/1902') = '08/21/1902' "
 
-            Return getDatabaseRecordsSQL(connectionString, strSql)
+            Return getParameterizedRecordsSQL(connectionString, strSql, New List(Of SqlParameter) From {New SqlParameter("@ActiveFileGUID", strguid)})
 
         Catch ex As Exception
             writeOutToLog(ex)
@@ -675,16 +675,16 @@ Public Class QBODAL
 
     End Function
     ''' <summary>
-    ''' Applies the same checks to the ledger staging table, on Amount and TransactionDate.
+    ''' Applies the same checks to the company's rows of the ledger staging table, on Amount and TransactionDate.
     ''' </summary>
     Public Function GetGLValidationResults(connectionString As String, strguid As String) As DataTable
         Try
             Dim strSql As String = "With ValidationQuery As ( SELECT ActiveFileGUID, TransactionID, Accountpk, TxnType, TransactionDate, ReferenceNumber, Name, Class,  " &
-                   "Amount, Item, Memo, ModifiedTime, Lastmodifiedby, TxnNumber From GeneralLedger_upload )  " &
+                   "Amount, Item, Memo, ModifiedTime, Lastmodifiedby, TxnNumber From GeneralLedger_upload Where ActiveFileGUID = @ActiveFileGUID )  " &
                    "Select * From ValidationQuery Where   COALESCE(TRY_CONVERT(Decimal(10, 2), Amount), 99999999999.23) = 99999999999.23 Or   " &
                    "COALESCE(TRY_CONVERT(DateTime,TransactionDate),'08/21/1902') = '08/21/1902'  "
 
-            Return getDatabaseRecordsSQL(connectionString, strSql)
+            Return getParameterizedRecordsSQL(connectionString, strSql, New List(Of SqlParameter) From {New SqlParameter("@ActiveFileGUID", strguid)})
 
         Catch ex As Exception
             writeOutToLog(ex)

@@ -79,11 +79,9 @@ Public Class frmElveNixUpload
 
                 Dim lstr As String = System.IO.File.OpenText(strFileFullPath).ReadToEnd()
 
-                ' Environment.NewLine is passed where Split expects a Char, so only its first
-                ' character, the carriage return, splits the text. Every line after the first
-                ' keeps a leading line feed, which is why each value has vbLf removed when it is
-                ' copied into the row.
-                arrFile = lstr.Split(Environment.NewLine)
+                ' Lines end in CRLF or LF; CRLF is made LF first, so the text splits on line
+                ' feeds alone and no value keeps a carriage return.
+                arrFile = lstr.Replace(vbCrLf, vbLf).Split(vbLf)
                 ' This is an upper bound, not a count. A header plus three data rows ending in
                 ' CRLF splits into five elements, which gives 4.
                 intNumrows = UBound(arrFile)
@@ -143,7 +141,7 @@ Public Class frmElveNixUpload
 
                     arrColumns = nusplit(arrFile(intRow), """", ",")
 
-                    ' Blank lines, including the line-feed-only piece left after a trailing CRLF,
+                    ' Blank lines, including the empty piece left after the last line break,
                     ' parse to one field and are skipped.
                     If arrColumns.Length > 1 Then
 
