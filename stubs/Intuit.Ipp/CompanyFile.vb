@@ -41,7 +41,8 @@ Namespace Intuit.Ipp.Core
         Friend Shared Function Open() As CompanyFile
             Dim strPath = Environment.GetEnvironmentVariable("QBO_COMPANY_FILE")
             If String.IsNullOrEmpty(strPath) Then
-                strPath = Path.Combine(Path.GetDirectoryName(GetType(CompanyFile).Assembly.Location), "SampleCompany.xml")
+                ' CodeBase is where the DLL was loaded from, also when a test runner shadow-copies it.
+                strPath = Path.Combine(Path.GetDirectoryName(New Uri(GetType(CompanyFile).Assembly.CodeBase).LocalPath), "SampleCompany.xml")
             End If
             Return New CompanyFile(XDocument.Load(strPath).Root)
         End Function
