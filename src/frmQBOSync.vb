@@ -303,10 +303,12 @@ Public Class frmQBOSync
                             Dim valueamounttobeSaved As Decimal = 0
                             For Each lconcoldata In lcoldatas
 
-                                ' Every column after the first is added, with an empty value
-                                ' counted as 0. For example, "Cash", "150.00", "" gives 150.00.
+                                ' Every column after the first is added, the Credit column as a
+                                ' negative, with an empty value counted as 0. For example, "Cash",
+                                ' "150.00", "" gives 150.00 and "Loan", "", "150.00" gives -150.00.
                                 If coldatapk > 0 Then
-                                    valueamounttobeSaved += If(lcoldatas(coldatapk).value = "", 0, lcoldatas(coldatapk).value)
+                                    valueamounttobeSaved += If(lcoldatas(coldatapk).value = "", 0, lcoldatas(coldatapk).value) *
+                                        If(trialReport.Columns(coldatapk).ColTitle = "Credit", -1, 1)
                                 End If
                                 coldatapk += 1
                             Next
@@ -415,8 +417,8 @@ Public Class frmQBOSync
                 Return False
             End If
 
-            lMultistepStatus.UpdateStepstatus("Extracting Quickbooks online Transactions", "Complete")
-            lMultistepStatus.Refresh()
+            mMultistepStatus.UpdateStepstatus("Extracting Quickbooks online Transactions", "Complete")
+            mMultistepStatus.Refresh()
             writeOutToLog(" Quickbooks returned raw transactions at " & Now().ToLongTimeString())
 
             ' With no rows, nothing is saved or reconciled, and the function still returns True.
@@ -497,11 +499,11 @@ Public Class frmQBOSync
 
                 End If
             Else
-                lMultistepStatus.UpdateStepstatus("Refreshing Quickbooks online Transactions", "Complete")
+                mMultistepStatus.UpdateStepstatus("Refreshing Quickbooks online Transactions", "Complete")
 
             End If
-            lMultistepStatus.UpdateStepstatus("Refreshing Quickbooks online Transactions", "Complete")
-            lMultistepStatus.Refresh()
+            mMultistepStatus.UpdateStepstatus("Refreshing Quickbooks online Transactions", "Complete")
+            mMultistepStatus.Refresh()
             Return True
         Catch ex As Exception
             writeOutToLog(ex)
@@ -847,11 +849,10 @@ Public Class frmQBOSync
 #Region "Variables"
     Public Shared generalLedgerItems As New List(Of GeneralLedgerData)
     ''' <summary>
-    ''' Keys are Int16 while ledger ids arrive as strings. With implicit conversion, each id is
-    ''' converted on Add and on ContainsKey, so ids must be whole numbers within the Int16 range.
-    ''' The dictionary is cleared in GetGeneralLedgerData's Finally.
+    ''' Keyed by the ledger id as the report gives it. The dictionary is cleared in
+    ''' GetGeneralLedgerData's Finally.
     ''' </summary>
-    Public Shared glSummary As New Dictionary(Of Int16, Decimal)
+    Public Shared glSummary As New Dictionary(Of String, Decimal)
     Shared _glRptColumns As Column()
     Private lPartnerSettings As PartnerSettings
 #End Region
