@@ -338,8 +338,9 @@ Public Class frmActivation
 
                     fOnline.ShowDialog()
 
-                    strlicGuid = fOnline.QBOCompanyGUID.ToString
-                    strLicName = fOnline.QBOCompanyName.ToString
+                    ' No company read (a cancelled sign-in) leaves them Nothing: that is "none" too.
+                    strlicGuid = If(fOnline.QBOCompanyGUID, "none")
+                    strLicName = If(fOnline.QBOCompanyName, "none")
                     fOnline.Dispose()
 
                     If strlicGuid = "none" Then

@@ -114,9 +114,10 @@ Public Class frmQBOActivate
       ' Failures are logged rather than shown to the user.
       modStandardFunctions.writeOutToLog(ex, True, "There was an error in the QuickBooks Online authorization process")
     Finally
-      ' The form hides on every outcome inside the Try, failure included, so callers must check
-      ' QBOCompanyGUID for "none" rather than rely on the form closing.
-      Me.Hide()
+      ' The form closes on every outcome inside the Try, failure included, so callers must check
+      ' QBOCompanyGUID for "none". Closing (not hiding) ends the dialog and gives its owner back
+      ' on every platform; Mono leaves the owner of a hidden dialog disabled.
+      Me.Close()
     End Try
   End Sub
 End Class
