@@ -57,4 +57,16 @@ Public Class LicensedSession
     Public Shared Function Query(ByVal strDsn As String, ByVal strSql As String) As DataTable
         Return getDatabaseRecordsSQL(strDsn, strSql)
     End Function
+
+    ''' <summary>The main window as a licensed start leaves it (not shown: its Load runs the real start-up).</summary>
+    Public Function NewMainWindow() As MyMainForm
+        Dim oMain As New MyMainForm
+        oMain.License = License
+        oMain.lPartnerSettings = PartnerSettings
+        oMain.iCustId = CustomerId
+        oMain.iPartnerId = PartnerId
+        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(PartnerSettings, "default"))
+        SetField(oMain, "frmisInitized", True)
+        Return oMain
+    End Function
 End Class
