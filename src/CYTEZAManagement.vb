@@ -760,10 +760,10 @@ Public Class CYTEZAManagement
                             Return "Process cancelled by user"
                         End If
                     Next
-                    strSql = "Select Count(*) as cnt from AHAdatasource"
+                    strSql = "Select Count(*) as cnt from CYTEZADataSource"
                     tbl = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
                     If tbl.Rows(0)("cnt") <> 1 Then
-                        ExecuteSqlinTempDB("Delete from AHAdatasource")
+                        ExecuteSqlinTempDB("Delete from CYTEZADataSource")
                         SourceSql = Replace(SourceSql, "'", Chr(34))
 
                         strSql = "Insert into CYTEZADataSource (SQLsourcename,dsnName ,SourceType,Sourcepk,SourceName) values('" & ic(strSQLSourceName) & "','" & ic(UCase(strSourceType)) & "','SRC','" & ic(strSourcePk) & "','" & ic(strCompanyName) & "')"
@@ -1167,7 +1167,7 @@ skipEnd:
             Dim myCYTEZAPointer As New CYTEZAPointer
             Dim iSourcePointer, iModelData, iRollupDef, iMappingData As Integer
 
-            tbl = getDatabaseRecords("select cytezaDataSource.*, CytezaModelData.modelName, ahamodeldata.modelversion, CytezaModelData.sourcefile, CytezaModelData.sourceType as modelSourceType from cytezaDataSource , CytezaModelData", My.Settings.dsTmpFile)
+            tbl = getDatabaseRecords("select cytezaDataSource.*, CytezaModelData.modelName, CytezaModelData.modelversion, CytezaModelData.sourcefile, CytezaModelData.sourceType as modelSourceType from cytezaDataSource , CytezaModelData", My.Settings.dsTmpFile)
             If tbl.Rows.Count <> 1 Then
                 writeOutToLog("Issue creating a single CYTEZAPointer record, cannot continue.", True)
                 Return "Issue creating a single CYTEZAPointer record, cannot continue."
@@ -1251,7 +1251,7 @@ skipEnd:
     Public Sub BuildMappingData()
         Try
             ExecuteSqlinTempDB("Delete from CYTEZAMappingData")
-            ExecuteSqlinTempDB("insert into CYTEZAMappingData  (select a.SourcePk,  a.RowPk , '0' as StandardPk,  '' as ModelName, 0 as modelVersion, (select sourceName  from AhadataSource) as sourcename from CYTEZAMappingSource a Left outer join CYTEZAMappingData s on s.SourcePk = a.SourcePk And s.RowPk = a.RowPk where s.StandardPk is null)")
+            ExecuteSqlinTempDB("insert into CYTEZAMappingData  (select a.SourcePk,  a.RowPk , '0' as StandardPk,  '' as ModelName, 0 as modelVersion, (select sourceName  from CYTEZADataSource) as sourcename from CYTEZAMappingSource a Left outer join CYTEZAMappingData s on s.SourcePk = a.SourcePk And s.RowPk = a.RowPk where s.StandardPk is null)")
         Catch ex As Exception
             writeOutToLog(ex, False)
             MsgBox("Error On Save: " & ex.Message, MsgBoxStyle.Critical)
@@ -1276,10 +1276,10 @@ skipEnd:
 
         Dim strSql As String
         Try
-            strSql = "select * from ahamappingsource, ahamodeldata, (select distinct sourcename from ahamappingdata) where rowpk not in (select rowpk from ahamappingdata)"
+            strSql = "select * from CYTEZAMappingSource, CYTEZAModelData, (select distinct sourcename from CYTEZAMappingData) where rowpk not in (select rowpk from CYTEZAMappingData)"
             Dim tbl As DataTable = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
             For Each dr1 In tbl.Rows
-                strSql = "Insert into ahamappingdata ( sourcepk, rowpk, standardpk, modelname, modelversion, sourcename) values('" & ic(dr1("sourcepk").ToString) & "','" & ic(dr1("rowpk").ToString) & "','" & "0" & "','" & ic(dr1("modelName")) & "'," & dr1("ModelVersion") & ",'" & ic(dr1("sourcename")) & "')"
+                strSql = "Insert into CYTEZAMappingData ( sourcepk, rowpk, standardpk, modelname, modelversion, sourcename) values('" & ic(dr1("sourcepk").ToString) & "','" & ic(dr1("rowpk").ToString) & "','" & "0" & "','" & ic(dr1("modelName")) & "'," & dr1("ModelVersion") & ",'" & ic(dr1("sourcename")) & "')"
                 ExecuteSqlinTempDB(strSql)
             Next
         Catch ex As Exception
@@ -1347,7 +1347,7 @@ skipEnd:
                 writeOutToLog("Cannot find default model.", True)
                 Return "Cannot find default model."
             End If
-            strsql = "Select * from cytezaPointers where modelName = '" & ic(strDefaultModel) & "' and sourcetype = '" & ic(strSourceType) & "' and sourcepk = '" & ic(strSourcePk) & "'"
+            strsql = "Select * from ahapointers where modelName = '" & ic(strDefaultModel) & "' and sourcetype = '" & ic(strSourceType) & "' and sourcepk = '" & ic(strSourcePk) & "'"
             tbl = getDatabaseRecordsSQL(strDestinationdsn, strsql)
             If tbl.Rows.Count = 0 Then ' this has not yet been mapped. Create the Cyteza ,odel map here and push it to QB
                 lMultistepStatus.AddStep("Creating Default Model...")
@@ -1431,14 +1431,14 @@ skipEnd:
         Try
             strsql = "delete CYTEZAMappingData from CYTEZAMappingData As m left outer join CYTEZAMappingSource a On m.RowPk = a.RowPk where a.RowPk Is null"
             ExecuteSqlinTempDB(strsql)
-            Dim tblsource As DataTable = getDatabaseRecords("Select sourcename from ahadatasource", My.Settings.dsTmpFile)
+            Dim tblsource As DataTable = getDatabaseRecords("Select sourcename from CYTEZADataSource", My.Settings.dsTmpFile)
             If tblsource.Rows.Count = 1 Then
                 sourceFileName = tblsource.Rows(0)("Sourcename").ToString
             End If
 
             'first lets find the new records
-            strsql = "select s.*,m.modelname, m.modelversion from ahamappingsource s , ahamodeldata m
-                        where s.rowpk not in ( select rowpk from ahamappingdata)"
+            strsql = "select s.*,m.modelname, m.modelversion from CYTEZAMappingSource s , CYTEZAModelData m
+                        where s.rowpk not in ( select rowpk from CYTEZAMappingData)"
             Dim tblTemp As DataTable = getDatabaseRecords(strsql, My.Settings.dsTmpFile)
             If tblTemp.Rows.Count > 0 Then
                 If lMultistepStatus IsNot Nothing Then

@@ -205,12 +205,12 @@ Partial Public Class frmCYTEZA
             CYTEZAMgmt.checkForOrphanedandNewMappings(Nothing)
             ' Saved mappings are restored by Rowpk only after the model is rebuilt and orphans are
             ' checked, so the user's existing assignments survive the reload.
-            ExecuteSqlinTempDB(" update ahamappingdata set a.standardpk = b.standardpk from CYTEZAMappingData a  inner join CYTEZAMappingData_Save b on a.rowpk = b.rowpk", "default")
+            ExecuteSqlinTempDB(" update a set a.standardpk = b.standardpk from CYTEZAMappingData a  inner join CYTEZAMappingData_Save b on a.rowpk = b.rowpk", "default")
 
             CYTEZAMgmt.updateMappingdataModelName()   'Cross Check Model Names.  Set mismatched mappings model ID to zero
             ' This must run after the restore above. A restored StandardPk that the newly loaded
             ' rollup definition no longer contains is reset to '0', which means unmapped.
-            ExecuteSqlinTempDB("update ahamappingdata set a.standardpk = '0' where StandardPk <> '0' and standardpk not in  (Select distinct standardpk from CYTEZARollupdef)", "default")
+            ExecuteSqlinTempDB("update CYTEZAMappingData set standardpk = '0' where StandardPk <> '0' and standardpk not in  (Select distinct standardpk from CYTEZARollupdef)", "default")
 
             ' The in-memory lists are reloaded after the SQL updates, so both trees show the
             ' restored and reset StandardPk values.

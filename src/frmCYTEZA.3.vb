@@ -312,7 +312,7 @@ Partial Public Class frmCYTEZA
          'Set Default filter if possible.
 
          strStartSourceFilter = "Income Statement"
-         dtSourceFilter = getDatabaseRecords("Select distinct modelFilter from ahamappingsource where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
+         dtSourceFilter = getDatabaseRecords("Select distinct modelFilter from CYTEZAMappingSource where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
          dtDefFilter = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef where modelfilter = '" & strStartSourceFilter & "'", My.Settings.dsTmpFile)
          ' Income Statement becomes the default only if both the source and the definitions
          ' contain it. Otherwise the filter falls back to None.
@@ -368,7 +368,7 @@ Partial Public Class frmCYTEZA
       Try
          For Each Row In dtCYTEZA.Rows
             If Row("RowPkParent") = strRowPk And Row("Standardpk") = "0" And (Row("accounttype") = cboSourceFilter.Text Or cboSourceFilter.Text = "No Filter") Then
-               ExecuteSqlinTempDB("Update AHAmappingdata set standardpk = '" & Replace(strDestName, "'", "''") & "' " &
+               ExecuteSqlinTempDB("Update CYTEZAMappingData set standardpk = '" & Replace(strDestName, "'", "''") & "' " &
                                   " where rowpk = '" & Replace(Row("Rowpk").ToString, "'", "''") & "'", "default")
                ' The in-memory row is updated along with the database. A row seen again in this
                ' pass then no longer has Standardpk "0" and is not mapped twice.

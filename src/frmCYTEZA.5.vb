@@ -478,11 +478,12 @@ Partial Public Class frmCYTEZA
     End Sub
 
     ''' <summary>
-    ''' Shows the data source from the single CYTEZADataSource row; its Sourcepk is kept in strLicGuid.
+    ''' Shows the data source from the single CYTEZADataSource row; its Sourcepk is kept in strLicGuid
+    ''' and its source type in myCYTEZAPointer, which decides the transformation after a save.
     ''' </summary>
     Private Sub showMappingFileInUse()
         Try
-            Dim rstCYTEZA As DataTable = getDatabaseRecords("Select SourceSql,sourcetype,sourcename, Sourcepk from ahadatasource", My.Settings.dsTmpFile)
+            Dim rstCYTEZA As DataTable = getDatabaseRecords("Select SourceSql,sourcetype,sourcename, Sourcepk from CYTEZADataSource", My.Settings.dsTmpFile)
             ' Exactly one row is required, so the loop below runs once.
             If rstCYTEZA.Rows.Count <> 1 Then
                 UpdateStatus("Unable To determine Source data from CYTEZADatasource", "Red")
@@ -491,6 +492,7 @@ Partial Public Class frmCYTEZA
             For Each rstAHArow In rstCYTEZA.Rows
                 lblMappingSourceName.Text = rstAHArow("sourcename").ToString
                 strLicGuid = rstAHArow("Sourcepk").ToString
+                myCYTEZAPointer.SourceType = rstAHArow("sourcetype").ToString
             Next
 
             ckInactive.Enabled = True

@@ -117,7 +117,7 @@ Partial Public Class frmCYTEZA
 
             ' This joins the two tables with no condition and only row 0 is read, so each table is
             ' expected to hold a single row.
-            strSQL = "Select md.modelversion As RDEFVersion, mds.modelversion As modelVersion from ahamodeldata md, ahamodeldata_save mds"
+            strSQL = "Select md.modelversion As RDEFVersion, mds.modelversion As modelVersion from CYTEZAModelData md, CYTEZAModelData_Save mds"
 
             dt = getDatabaseRecords(strSQL, My.Settings.dsTmpFile)
 
@@ -322,7 +322,7 @@ Partial Public Class frmCYTEZA
         Try
             ' The union removes duplicate filters across both tables, and the list is ordered
             ' descending.
-            dt = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef union Select distinct modelFilter from ahamappingsource order by modelFilter desc", My.Settings.dsTmpFile)
+            dt = getDatabaseRecords("Select distinct modelFilter from CytezaRollupDef union Select distinct modelFilter from CYTEZAMappingSource order by modelFilter desc", My.Settings.dsTmpFile)
         Catch ex As Exception
             writeOutToLog(ex, False)
             MsgBox("Error in getCytezaFilters: " & ex.Message, MsgBoxStyle.Critical)

@@ -534,7 +534,7 @@ Partial Public Class frmCYTEZA
     End Sub
 
     ''' <summary>
-    ''' Needs exactly one row in ahadatasource, whose source name picks the file type, subfolder and
+    ''' Needs exactly one row in CYTEZADataSource, whose source name picks the file type, subfolder and
     ''' view. Any other count, or an unrecognised name, exits with a red status.
     ''' </summary>
     Private Sub writeOutTransformationFile(strDir As String, strFname As String)
@@ -549,7 +549,7 @@ Partial Public Class frmCYTEZA
         Dim strRollup1 As String
         Dim strSourcetype As String = ""
         Try
-            Dim dtSource As DataTable = getDatabaseRecords("select SqlSourcename, sourcetype from ahadatasource", My.Settings.dsTmpFile)
+            Dim dtSource As DataTable = getDatabaseRecords("select SqlSourcename, sourcetype from CYTEZADataSource", My.Settings.dsTmpFile)
             If dtSource.Rows.Count = 1 Then
                 Dim strSqlSourceName As String = UCase(dtSource.Rows(0).Item("SqlSourcename").ToString)
                 strSourcetype = UCase(dtSource.Rows(0)("sourcetype").ToString)

@@ -887,7 +887,7 @@ Public Class frmCYTEZAModel
                     'Now check for some repititions
                     'Check for Rollup1 values in Rollup2 
 
-                    strSql = "Select * from cytezaRollupDef where [standard-rollup-2] in (Select distinct [standard-rollup-1] from aharollupDef where [standard-rollup-1] <> '')"
+                    strSql = "Select * from cytezaRollupDef where [standard-rollup-2] in (Select distinct [standard-rollup-1] from CYTEZARollupDef where [standard-rollup-1] <> '')"
 
                     ods = getDatabaseRecords(strSql, dbToUse)
                     If ods.Rows.Count > 0 Then
@@ -897,7 +897,7 @@ Public Class frmCYTEZAModel
                         Next
                     End If
 
-                    strSql = "Select * from cytezaRollupDef where [standard-rollup-3] in (Select distinct [standard-rollup-2] from aharollupDef where [standard-rollup-2] <> '')"
+                    strSql = "Select * from cytezaRollupDef where [standard-rollup-3] in (Select distinct [standard-rollup-2] from CYTEZARollupDef where [standard-rollup-2] <> '')"
 
                     ods = getDatabaseRecords(strSql, dbToUse)
                     If ods.Rows.Count > 0 Then
@@ -907,7 +907,7 @@ Public Class frmCYTEZAModel
                         Next
                     End If
 
-                    strSql = "Select * from cytezaRollupDef where [standard-rollup-3] in (Select distinct [standard-rollup-1] from aharollupDef where [standard-rollup-1] <> '')"
+                    strSql = "Select * from cytezaRollupDef where [standard-rollup-3] in (Select distinct [standard-rollup-1] from CYTEZARollupDef where [standard-rollup-1] <> '')"
 
                     ods = getDatabaseRecords(strSql, dbToUse)
                     If ods.Rows.Count > 0 Then

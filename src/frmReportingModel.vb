@@ -364,7 +364,7 @@ Public Class frmReportingModel
         'RowPk, RowMask, RowPkParent, Level, Description, Source, Ordering, IsDefault, version
         Dim querytext2 = "Select  rh.nodeid as rowpk, rh.ParentNode as rowPKParent , nd.Nodetype, nd.nodedescription as description, nd.nodelevel,nd.nodesortorder  
                     from cytezaReportingHierarchy rh
-                    Left Join ahareportingNodeDetails nd on nd.nodeid = rh.nodeid
+                    Left Join CYTEZAReportingNodeDetails nd on nd.nodeid = rh.nodeid
                     order by nd.nodelevel, nd.nodesortorder"
         Dim dtAHAnodes As DataTable = getDatabaseRecords(querytext2, dbToUse)
         tvMapping.Nodes.Clear()

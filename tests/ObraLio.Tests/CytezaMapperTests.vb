@@ -1,0 +1,156 @@
+Imports System.IO
+Imports System.Data.SqlClient
+
+''' <summary>
+''' The CYTEZA mapper behind the licence check: reporting models and company charts of accounts made
+''' for the purpose on the repositories of the SQL Server stand-in, mapped through the mapper's own
+''' handlers, with the result read from its trees, the files it writes and the repository tables.
+''' </summary>
+Public Class CytezaMapperTests
+    Private Const CompanyGuid As String = "GUID-ACME"
+
+    ''' <summary>
+    ''' Model TestModel version 1 on the CYTEZA repository, company Acme Co (a bank account, sales with
+    ''' a sub-account, rent) on GLX, licensed to the customer.
+    ''' </summary>
+    Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False) As LicensedSession
+        Dim oSession As New LicensedSession(bIsPartner:=True, bCytezaOnly:=bCytezaOnly)
+        addModelVersion(oSession, 1, "6000", "Expense")
+        LicensedSession.Run(oSession.GlxDsn, "Insert into company (ActiveFileGUID, CompanyName) values (@guid, 'Acme Co')", New SqlParameter("@guid", CompanyGuid))
+        For Each strRow As String() In {New String() {"A1", "1000", "Checking", "Bank", ""},
+                                        New String() {"A2", "4000", "Sales", "Income", ""},
+                                        New String() {"A3", "4010", "Online Sales", "Income", "A2"},
+                                        New String() {"A4", "6000", "Rent", "Expense", ""}}
+            LicensedSession.Run(oSession.GlxDsn, "Insert into ChartOfAccounts (ActiveFileGUID, AccountListID, AccountNumber, AccountName, AccountType, FullName, Balance, Active, ParentRefListId, LastUpdated) values (@guid, @id, @nbr, @name, @type, @name, 10, 1, @parent, GETDATE())",
+                New SqlParameter("@guid", CompanyGuid), New SqlParameter("@id", strRow(0)), New SqlParameter("@nbr", strRow(1)), New SqlParameter("@name", strRow(2)), New SqlParameter("@type", strRow(3)), New SqlParameter("@parent", strRow(4)))
+        Next
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, '16', 'Acme Co', 'U', 1, GETDATE(), 5, 0)",
+            New SqlParameter("@guid", CompanyGuid))
+        Return oSession
+    End Function
+
+    ''' <summary>Lines Bank (1000), Revenue (4000, alternate mapping 4000) and an expense line.</summary>
+    Private Shared Sub addModelVersion(ByVal oSession As LicensedSession, ByVal iVersion As Integer, ByVal strExpensePk As String, ByVal strExpenseName As String)
+        For Each strRow As String() In {New String() {"1000", "Bank", "Balance Sheet", "", "Assets", "Current Assets"},
+                                        New String() {"4000", "Revenue", "Income Statement", "4000", "Income", ""},
+                                        New String() {strExpensePk, strExpenseName, "Income Statement", "Rent expense", "Expenses", ""}}
+            LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Modelfilter, DatalinkAccount, StandardRollup1, StandardRollup2, StandardRollup3, Active) values ('TestModel', @version, @pk, @name, @filter, @alt, @r1, @r2, '', 1)",
+                New SqlParameter("@version", iVersion), New SqlParameter("@pk", strRow(0)), New SqlParameter("@name", strRow(1)), New SqlParameter("@filter", strRow(2)),
+                New SqlParameter("@alt", strRow(3)), New SqlParameter("@r1", strRow(4)), New SqlParameter("@r2", strRow(5)))
+        Next
+    End Sub
+
+    Private Shared Function openMapper(ByVal oSession As LicensedSession) As frmCYTEZA
+        Dim frm As New frmCYTEZA(Nothing, True, "licensed", "", "PROD", LicensedSession.PartnerId, oSession.GlxDsn, oSession.CytezaDsn)
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    ''' <summary>Picks TestModel and loads Acme Co from the partner site, as the two combos do.</summary>
+    Private Shared Function openAcme(ByVal oSession As LicensedSession, ByVal oWatcher As DialogWatcher) As frmCYTEZA
+        oWatcher.Handlers("FrmCYTEZAImport") = Function(f)
+                                                   f.BeginInvoke(New Action(AddressOf DirectCast(f, FrmCYTEZAImport).BtnImport.PerformClick))
+                                                   Return True
+                                               End Function
+        Dim frm As frmCYTEZA = openMapper(oSession)
+        frm.cboRollupDef.SelectedValue = "TestModel"
+        CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+        frm.cboSource.SelectedItem = "From a Partner site"
+        CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+        Return frm
+    End Function
+
+    ''' <summary>Drops a source account on a model node, as the tree raises DragDrop over that node.</summary>
+    Private Shared Sub dragToModel(ByVal frm As frmCYTEZA, ByVal strAccount As String, ByVal strTarget As String)
+        Dim oSource As TreeNode = findNode(frm.tvDataSource.Nodes, strAccount)
+        Dim oTarget As TreeNode = findNode(frm.tvMapping.Nodes, strTarget)
+        oTarget.EnsureVisible()
+        Dim pt As Drawing.Point = frm.tvMapping.PointToScreen(New Drawing.Point(oTarget.Bounds.X + 2, oTarget.Bounds.Y + oTarget.Bounds.Height \ 2))
+        SetField(frm, "bFromSource", True)
+        CallMethod(frm, "tvMapping_DragDrop", frm.tvMapping, New DragEventArgs(New DataObject(oSource), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move))
+    End Sub
+
+    Private Shared Function findNode(ByVal oNodes As TreeNodeCollection, ByVal strText As String) As TreeNode
+        For Each oNode As TreeNode In oNodes
+            If oNode.Text = strText Then Return oNode
+            Dim oFound As TreeNode = findNode(oNode.Nodes, strText)
+            If oFound IsNot Nothing Then Return oFound
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Every node as its path, e.g. "Income/Revenue/4000 - Sales".</summary>
+    Private Shared Function nodePaths(ByVal oNodes As TreeNodeCollection) As List(Of String)
+        Dim oList As New List(Of String)
+        For Each oNode As TreeNode In oNodes
+            oList.Add(oNode.Text)
+            oList.AddRange(nodePaths(oNode.Nodes).Select(Function(s) oNode.Text & "/" & s))
+        Next
+        Return oList
+    End Function
+
+    ''' <summary>RowPk → StandardPk of the local mapping.</summary>
+    Private Shared Function localMappings() As Dictionary(Of String, String)
+        Return getDatabaseRecords("Select RowPk, StandardPk from CYTEZAMappingData", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows.Cast(Of DataRow).
+            ToDictionary(Function(r) r("RowPk").ToString, Function(r) r("StandardPk").ToString)
+    End Function
+
+    Private Shared Function rows(ByVal strDsn As String, ByVal strSql As String) As List(Of String)
+        Return LicensedSession.Query(strDsn, strSql).Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray.Select(Function(o) o.ToString))).ToList
+    End Function
+
+    <Fact>
+    Public Sub OpenMapperFromTheMainWindowStartsANewModelOnTheRepositoryModels()
+        Dim oSession As LicensedSession = newSession()
+        ExecuteSqlinTempDB("Insert into CYTEZAMappingData (SourcePk, RowPk, StandardPk) values ('OLD', 'R1', '0')")
+        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
+        SetField(oMain, "frmisInitized", True)
+        Dim oModels As New List(Of String), oSources As New List(Of String), strRepository As String = ""
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("frmCYTEZA") = Function(f)
+                                                 Dim frm As frmCYTEZA = DirectCast(f, frmCYTEZA)
+                                                 oModels.AddRange(DirectCast(frm.cboRollupDef.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) r("modelName").ToString))
+                                                 oSources.AddRange(frm.cboSource.Items.Cast(Of String))
+                                                 strRepository = frm.lblCloud.Text
+                                                 Return False
+                                             End Function
+            CallMethod(oMain, "OpenCyteza", True)
+        End Using
+        Assert.Equal({"TestModel"}, oModels)
+        Assert.Equal({"From a Partner site"}, oSources)
+        Assert.Equal("CYTDB", strRepository)
+        ' a partner's mapper starts a new model: the local model tables are emptied
+        Assert.Empty(localMappings())
+    End Sub
+
+    <Fact>
+    Public Sub PartnerCompanyMappedByDragAndDropIsSavedToTheRepositoryAndTransformedIntoGlxAccounts()
+        Dim oSession As LicensedSession = newSession()
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openAcme(oSession, oWatcher)
+            ' the model tree holds the repository model; the source tree the company's unmapped profit and loss accounts
+            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Bank", "Income", "Income/Revenue", "Expenses", "Expenses/Expense"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
+
+            ' an account dropped on a model line takes its sub-accounts with it
+            dragToModel(frm, "4000 - Sales", "Revenue")
+            dragToModel(frm, "6000 - Rent", "Expense")
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Expense", "Expenses/Expense/6000 - Rent"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal("4000", localMappings()("A3"))
+
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            Assert.Equal("Data saved... ", frm.Statusbar.Text)
+            Assert.Empty(oWatcher.Seen.Where(Function(s) Not s.StartsWith("FrmCYTEZAImport")))
+            frm.Close()
+        End Using
+        Assert.Equal({"TestModel|1|Standard|Acme Co|COA|COA|GUID-ACME"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
+        Assert.Equal({"A1|0", "A2|4000", "A3|4000", "A4|6000"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where ModelName = 'TestModel' and ModelVersion = 1 and SourceName = 'COA^COA' and Sourcepk = 'GUID-ACME' order by RowPk"))
+        Assert.Equal(1, LicensedSession.Query(oSession.CytezaDsn, "Select * from tblSourceSql where SQLSourceName = 'COA'").Rows.Count)
+        ' the mapped chart of accounts in GLX: each account with its model line and rollups
+        Assert.Equal({"GUID-ACME^A1|TestModel~1|0||", "GUID-ACME^A2|TestModel~1|4000|Revenue|Income", "GUID-ACME^A3|TestModel~1|4000|Revenue|Income", "GUID-ACME^A4|TestModel~1|6000|Expense|Expenses"},
+                     rows(oSession.GlxDsn, "Select pk, Model, Standardpk, [Standard Name of category], standardRollup1 from Accounts order by pk"))
+    End Sub
+End Class
