@@ -176,7 +176,7 @@ Partial Public Class frmCYTEZA
  ", My.Settings.dsTmpFile)
                         For Each dRow In dtTestoParent.Rows
                             For Each dRowR In dtRollupAcct.Rows
-                                If dRow("accountType") <> "TOH" AndAlso Trim(UCase(dRow("AccountNumber").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
+                                If dRow("accountType") <> "TOH" AndAlso Trim(UCase(dRow("acctnumberofparent").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
                                     ExecuteSqlinTempDB("Update CYTEZAMappingdata set standardpk = '" & Replace(dRowR("standardpk").ToString, "'", "''") & "' where rowpk = '" & Replace(dRow("accountlistid").ToString, "'", "''") & "'", "default")
                                 End If
                             Next

@@ -153,4 +153,94 @@ Public Class CytezaMapperTests
         Assert.Equal({"GUID-ACME^A1|TestModel~1|0||", "GUID-ACME^A2|TestModel~1|4000|Revenue|Income", "GUID-ACME^A3|TestModel~1|4000|Revenue|Income", "GUID-ACME^A4|TestModel~1|6000|Expense|Expenses"},
                      rows(oSession.GlxDsn, "Select pk, Model, Standardpk, [Standard Name of category], standardRollup1 from Accounts order by pk"))
     End Sub
+
+    ''' <summary>What saving Acme Co with TestModel version 1 leaves in the CYTEZA repository.</summary>
+    Private Shared Sub seedSavedMapping(ByVal oSession As LicensedSession)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('TestModel', 1, 'Standard', 'Acme Co', 'COA', 'COA', @guid)", New SqlParameter("@guid", CompanyGuid))
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into tblSourceSql (SQLSourceName, DSNName, SourceSQLStatement, SourcePKSqlStatement) values ('COA', 'CYTDB', @sql, @pksql)",
+            New SqlParameter("@sql", Global.ObraLio.My.MySettings.Default.SourceSqlStatement), New SqlParameter("@pksql", Global.ObraLio.My.MySettings.Default.SourcePKSQLStatement))
+        For Each strRow As String() In {New String() {"A1", "0"}, New String() {"A2", "4000"}, New String() {"A3", "4000"}, New String() {"A4", "6000"}}
+            LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('TestModel', 1, 'COA^COA', @guid, @pk, @row)",
+                New SqlParameter("@guid", CompanyGuid), New SqlParameter("@pk", strRow(1)), New SqlParameter("@row", strRow(0)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ModelOpenedFromTheRepositoryKeepsItsMappingsAndMovesToTheNewModelVersion()
+        Dim oSession As LicensedSession = newSession()
+        seedSavedMapping(oSession)
+        ' version 2 of the model replaces the expense line 6000 by 6100
+        addModelVersion(oSession, 2, "6100", "Occupancy")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
+            Assert.True(oWatcher.SawText("A Model Change has been detected"))
+            Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
+            Assert.Equal("TestModel.rdef - Version: 2", frm.lblRollupDefName.Text)
+            ' the saved mappings come back on the new version; the account of the dropped line is unmapped again
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Occupancy"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal("0", localMappings()("A4"))
+            Assert.Equal(1, oWatcher.Seen.Count)
+            ' saving stores the mapping under the new version
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            frm.Close()
+        End Using
+        Assert.Equal({"A1|0", "A2|4000", "A3|4000", "A4|0"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where ModelVersion = 2 order by RowPk"))
+        Assert.Equal({"TestModel|1", "TestModel|2"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion from ahapointers order by ModelVersion"))
+    End Sub
+
+    ''' <summary>Runs an Edit menu item of the mapper, confirming its question.</summary>
+    Private Shared Sub runConfirmed(ByVal frm As frmCYTEZA, ByVal oWatcher As DialogWatcher, ByVal strHandler As String)
+        oWatcher.Answers("This will reset any work") = "Yes"
+        CallMethod(frm, strHandler, frm, EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub AutoMapByNumberCategoryTaxLineAndParentThenFindAndUnmapAll()
+        Dim oSession As LicensedSession = newSession()
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openAcme(oSession, oWatcher)
+            ' by account number, within the model filter shown (Income Statement): the bank account stays unmapped
+            Assert.Equal("Income Statement", frm.cboFilter.Text)
+            runConfirmed(frm, oWatcher, "ByAccountNumberToolStripMenuItem_Click")
+            Assert.Equal({"A1=0", "A2=4000", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            Assert.Equal({"4010 - Online Sales"}, nodePaths(frm.tvDataSource.Nodes))
+
+            ' by category: the account type names the model line (each run shows the default filter again)
+            frm.cboFilter.Text = "None"
+            runConfirmed(frm, oWatcher, "ByAccountTypeToolStripMenuItem_Click")
+            Assert.Equal({"A1=1000", "A2=0", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+
+            ' by tax line: the line's alternate mapping; an account without a tax line meets the line without one
+            ExecuteSqlinTempDB("Update tblAccounts set TaxLineInfoRetTaxLineName = 'Rent expense' where AccountListID = 'A4'")
+            frm.cboFilter.Text = "None"
+            runConfirmed(frm, oWatcher, "ByTaxLineToolStripMenuItem_Click")
+            Assert.Equal({"A1=1000", "A2=1000", "A3=1000", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+
+            ' by parent: the parent's account number (the account's own at the top) against the alternate mapping
+            frm.cboFilter.Text = "None"
+            runConfirmed(frm, oWatcher, "ByParentToolStripMenuItem_Click")
+            Assert.Equal({"A1=0", "A2=4000", "A3=4000", "A4=0"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            Assert.Equal({"Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales"}, nodePaths(frm.tvMapping.Nodes).Where(Function(s) s.Contains(" - ")))
+
+            ' find highlights the model nodes whose text holds the words
+            oWatcher.Handlers("Form") = Function(f)
+                                            DialogWatcher.allControls(f).OfType(Of TextBox).First.Text = "sales"
+                                            DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                            Return True
+                                        End Function
+            CallMethod(frm, "FindToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal(Drawing.Color.SkyBlue, findNode(frm.tvMapping.Nodes, "4010 - Online Sales").BackColor)
+            Assert.Equal(Drawing.Color.White, findNode(frm.tvMapping.Nodes, "Revenue").BackColor)
+
+            ' unmap all returns every account to the source tree (shown under the default filter)
+            frm.cboFilter.Text = "None"
+            runConfirmed(frm, oWatcher, "UnmapAllAccountsToolStripMenuItem_Click")
+            Assert.True(localMappings().Values.All(Function(s) s = "0"))
+            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
+            frm.Close()
+        End Using
+    End Sub
 End Class
