@@ -49,16 +49,25 @@ Public Class CytezaMapperTests
 
     ''' <summary>Picks TestModel and loads Acme Co from the partner site, as the two combos do.</summary>
     Private Shared Function openAcme(ByVal oSession As LicensedSession, ByVal oWatcher As DialogWatcher) As frmCYTEZA
-        oWatcher.Handlers("FrmCYTEZAImport") = Function(f)
-                                                   f.BeginInvoke(New Action(AddressOf DirectCast(f, FrmCYTEZAImport).BtnImport.PerformClick))
-                                                   Return True
-                                               End Function
+        oWatcher.Handlers("FrmCYTEZAImport") = whenShown(Of FrmCYTEZAImport)(Sub(f) f.BtnImport.PerformClick())
         Dim frm As frmCYTEZA = openMapper(oSession)
         frm.cboRollupDef.SelectedValue = "TestModel"
         CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
         frm.cboSource.SelectedItem = "From a Partner site"
         CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
         Return frm
+    End Function
+
+    ''' <summary>
+    ''' A dialog handler that works a dialog once, from the dialog's own message loop (so the
+    ''' dialogs it opens in turn are answered too); the action closes the dialog or leaves it open.
+    ''' </summary>
+    Private Shared Function whenShown(Of T As Form)(ByVal oAction As Action(Of T)) As Func(Of Form, Boolean)
+        Dim oDone As New HashSet(Of Form)
+        Return Function(f)
+                   If oDone.Add(f) Then f.BeginInvoke(Sub() oAction(DirectCast(f, T)))
+                   Return True
+               End Function
     End Function
 
     ''' <summary>Drops a source account on a model node, as the tree raises DragDrop over that node.</summary>
@@ -242,5 +251,39 @@ Public Class CytezaMapperTests
             Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
             frm.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteReportingModelRemovesTheTickedPointerItsMappingsAndItsGlxAccounts()
+        Dim oSession As LicensedSession = newSession()
+        seedSavedMapping(oSession)
+        For Each strGuid As String In {CompanyGuid, "GUID-BETA"}
+            LicensedSession.Run(oSession.GlxDsn, "Insert into Accounts (pk, Model, ActiveFileGUID, AccountListID, Standardpk) values (@pk, 'TestModel~1', @guid, 'A2', '4000')", New SqlParameter("@pk", strGuid & "^A2"), New SqlParameter("@guid", strGuid))
+        Next
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('TestModel', 1, 'Standard', 'Beta Ltd', 'COA', 'COA', 'GUID-BETA')")
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('TestModel', 1, 'COA^COA', 'GUID-BETA', '4000', 'A2')")
+        Dim oListed As New List(Of String), strStatus As String = ""
+        Using oWatcher As New DialogWatcher
+            oWatcher.Answers("All data associated with these mappings will be permantly deleted") = "Yes"
+            oWatcher.Handlers("frmCYTEZADeleteReportingModel") = whenShown(Of frmCYTEZADeleteReportingModel)(
+                Sub(frmDelete)
+                    For Each oRow As DataGridViewRow In frmDelete.dgModels.Rows
+                        oListed.Add(oRow.Cells("SourceName").Value & "|" & oRow.Cells("ModelName").Value & "|" & oRow.Cells("ModelVersion").Value)
+                        oRow.Cells("chkDelete").Value = (oRow.Cells("SourcePk").Value = CompanyGuid)
+                    Next
+                    frmDelete.btnDelete.PerformClick()
+                    strStatus = frmDelete.Statusbar.Text
+                    frmDelete.Close()
+                End Sub)
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            Assert.True(frm.DeleteReportingModelToolStripMenuItem.Available)
+            CallMethod(frm, "DeleteReportingModelToolStripMenuItem_Click", frm, EventArgs.Empty)
+            frm.Close()
+        End Using
+        Assert.Equal({"Acme Co|TestModel|1", "Beta Ltd|TestModel|1"}, oListed)
+        Assert.Equal("Reporting Models Deleted", strStatus)
+        Assert.Equal({"GUID-BETA"}, rows(oSession.CytezaDsn, "Select Sourcepk from ahapointers"))
+        Assert.Equal({"GUID-BETA"}, rows(oSession.CytezaDsn, "Select distinct Sourcepk from MappingData"))
+        Assert.Equal({"GUID-BETA"}, rows(oSession.GlxDsn, "Select ActiveFileGUID from Accounts"))
     End Sub
 End Class
