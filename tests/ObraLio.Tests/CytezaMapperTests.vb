@@ -15,6 +15,9 @@ Public Class CytezaMapperTests
     ''' </summary>
     Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False) As LicensedSession
         Dim oSession As New LicensedSession(bIsPartner:=True, bCytezaOnly:=bCytezaOnly)
+        ' the folders the machine keeps its CYTEZA files and temporary databases in
+        UpdateSysParms("MACHINE", "CYTEZA File-Directory", NewTempDir())
+        UpdateSysParms("MACHINE", "TempDirectory", NewTempDir())
         addModelVersion(oSession, 1, "6000", "Expense")
         LicensedSession.Run(oSession.GlxDsn, "Insert into company (ActiveFileGUID, CompanyName) values (@guid, 'Acme Co')", New SqlParameter("@guid", CompanyGuid))
         For Each strRow As String() In {New String() {"A1", "1000", "Checking", "Bank", ""},
@@ -65,7 +68,14 @@ Public Class CytezaMapperTests
     Private Shared Function whenShown(Of T As Form)(ByVal oAction As Action(Of T)) As Func(Of Form, Boolean)
         Dim oDone As New HashSet(Of Form)
         Return Function(f)
-                   If oDone.Add(f) Then f.BeginInvoke(Sub() oAction(DirectCast(f, T)))
+                   If oDone.Add(f) Then f.BeginInvoke(Sub()
+                                                           Try
+                                                               oAction(DirectCast(f, T))
+                                                           Catch ex As Exception
+                                                               Console.WriteLine(ex)
+                                                               f.Close()
+                                                           End Try
+                                                       End Sub)
                    Return True
                End Function
     End Function
@@ -285,5 +295,67 @@ Public Class CytezaMapperTests
         Assert.Equal({"GUID-BETA"}, rows(oSession.CytezaDsn, "Select Sourcepk from ahapointers"))
         Assert.Equal({"GUID-BETA"}, rows(oSession.CytezaDsn, "Select distinct Sourcepk from MappingData"))
         Assert.Equal({"GUID-BETA"}, rows(oSession.GlxDsn, "Select ActiveFileGUID from Accounts"))
+    End Sub
+
+    ''' <summary>A partner's source server (DSN LEDGERDB) holding a general ledger's companies and accounts.</summary>
+    Private Shared Function newSourceServer(ByVal oSession As LicensedSession) As String
+        Dim strDb As String = NewSqlDatabaseName("src")
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into SQLServers (DSNName, ServerName, Port, DefaultDatabase, ServerType, OEMType, UserName, pword, PartnerId, ServerDestination, istrusted, ShowAsDestination) " &
+            "values ('LEDGERDB', '127.0.0.1', @port, @db, 'PROD', 'SRC', 'tester', @pword, @partner, 'SQL', 0, 1)",
+            New SqlParameter("@port", CStr(SqlServerPort)), New SqlParameter("@db", strDb), New SqlParameter("@pword", New SecurityManagement().EncryptData("tester")), New SqlParameter("@partner", LicensedSession.PartnerId))
+        Dim strDsn As String = SqlConnectionString(strDb)
+        LicensedSession.Run(strDsn, "Create table ledger (company nvarchar(20), acct nvarchar(20), parent nvarchar(20), title nvarchar(100), section nvarchar(50), kind nvarchar(50), isactive bit, amount decimal(18,2))")
+        LicensedSession.Run(strDsn, "Insert into ledger values ('L-1', '100', '', 'Cash on hand', 'Balance Sheet', 'Bank', 1, 25), ('L-1', '400', '', 'Fees', 'Income Statement', 'Income', 1, 90), ('L-1', '410', '400', 'Late fees', 'Income Statement', 'Income', 1, 5)")
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values ('L-1', '16', 'Ledger One', 'U', 1, GETDATE(), 5, 0)")
+        Return strDsn
+    End Function
+
+    <Fact>
+    Public Sub SourceDefinedInManageCytezaSourceIsMappedFromThePartnerSite()
+        Dim oSession As LicensedSession = newSession()
+        newSourceServer(oSession)
+        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oSamples As New List(Of String), strPkStatus As String = "", strStatus As String = ""
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("FrmCYTEZASource") = whenShown(Of FrmCYTEZASource)(
+                Sub(frmSource)
+                    frmSource.cbODBCName.SelectedItem = "LEDGERDB"
+                    frmSource.txtSQLSourceName.Text = "Ledger"
+                    frmSource.txtSourceSql.Text = "select company as SourcePk, acct as RowPk, parent as RowPkParent, title as Description, section as ModelFilter, acct as AccountNbr, kind as AccountType, isactive as Active, amount as Balance from ledger"
+                    frmSource.txtSourcePkSql.Text = "select distinct company as sourcepk, 'Ledger One' as CompanyName, 0 as PCCustomerID from ledger"
+                    frmSource.btnGetFieldName.PerformClick()
+                    oSamples.AddRange(frmSource.dgSampleData.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells("RowPk").Value) & "|" & CStr(r.Cells("Description").Value) & "|" & CStr(r.Cells("Balance").Value)))
+                    frmSource.btnVerifyPkSql.PerformClick()
+                    strPkStatus = frmSource.Statusbar.Text
+                    frmSource.btnSave.PerformClick()
+                    strStatus = frmSource.Statusbar.Text
+                    frmSource.Close()
+                End Sub)
+            CallMethod(oMain, "ManageCytezaSourceToolStripMenuItem1_Click", oMain, EventArgs.Empty)
+            Assert.Equal({"100|Cash on hand|25.00", "400|Fees|90.00", "410|Late fees|5.00"}, oSamples)
+            Assert.Equal("SQL Statement for PK Validated", strPkStatus)
+            Assert.Equal("Data Source Saved", strStatus)
+            Assert.Equal({"Ledger|LEDGERDB"}, rows(oSession.CytezaDsn, "Select SQLSourceName, DSNName from tblSourceSql"))
+
+            ' the mapper offers the new source on the partner site and loads the company's accounts
+            oWatcher.Handlers("FrmCYTEZAImport") = whenShown(Of FrmCYTEZAImport)(
+                Sub(frmImport)
+                    frmImport.cboPartnerDatabase.Text = "Ledger"
+                    frmImport.BtnImport.PerformClick()
+                End Sub)
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            frm.cboRollupDef.SelectedValue = "TestModel"
+            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+            frm.cboSource.SelectedItem = "From a Partner site"
+            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+            Assert.Equal("Ledger One", frm.lblMappingSourceName.Text)
+            Assert.Equal({"Fees", "Fees/Late fees"}, nodePaths(frm.tvDataSource.Nodes))
+            dragToModel(frm, "Fees", "Revenue")
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            Assert.Equal("Data saved... ", frm.Statusbar.Text)
+            frm.Close()
+        End Using
+        Assert.Equal({"TestModel|Ledger One|SRC|Ledger|L-1"}, rows(oSession.CytezaDsn, "Select ModelName, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
+        Assert.Equal({"100|0", "400|4000", "410|4000"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where SourceName = 'SRC^Ledger' and Sourcepk = 'L-1' order by RowPk"))
     End Sub
 End Class
