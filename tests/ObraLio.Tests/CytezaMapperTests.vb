@@ -358,4 +358,131 @@ Public Class CytezaMapperTests
         Assert.Equal({"TestModel|Ledger One|SRC|Ledger|L-1"}, rows(oSession.CytezaDsn, "Select ModelName, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
         Assert.Equal({"100|0", "400|4000", "410|4000"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where SourceName = 'SRC^Ledger' and Sourcepk = 'L-1' order by RowPk"))
     End Sub
+
+    ''' <summary>Answers a file dialog by typing the path into its file name box and pressing Open.</summary>
+    Private Shared Function pickFile(ByVal strPath As String) As Func(Of Form, Boolean)
+        Return whenShown(Of Form)(Sub(f)
+                                      DialogWatcher.allControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
+                                      DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                  End Sub)
+    End Function
+
+    Private Shared Function writeCsv(ByVal strName As String, ParamArray strLines As String()) As String
+        Dim strPath As String = Path.Combine(NewTempDir(), strName)
+        File.WriteAllLines(strPath, {"StandardPk,StandardName,ModelFilter,AlternateMapping,StandardRollup1,StandardRollup2,StandardRollup3,Active"}.Concat(strLines))
+        Return strPath
+    End Function
+
+    <Fact>
+    Public Sub ModelDefinitionImportedFromCsvIsSavedToTheRepositoryAndReopenedForANewVersion()
+        Dim oSession As LicensedSession = newSession()
+        Dim strCsv As String = writeCsv("Retail.csv", "1000,Cash,Balance Sheet,,Assets,Current Assets,,True", "4000,Sales,Income Statement,4000,Income,,,", "6000,Rent,Income Statement,,Expenses,Operating,,False")
+        Using oWatcher As New DialogWatcher
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Retail", frm.txtModelName.Text)
+            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Cash", "Income", "Income/Sales", "Expenses", "Expenses/Operating", "Expenses/Operating/Rent"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal("Save to Repository", frm.btnSave.Text)
+            frm.btnSave.PerformClick()
+            Assert.Equal("Model saved to repository", frm.Statusbar.Text)
+            ' the reserved line for unmapped accounts is added
+            Assert.Equal({"0|Unmapped|None|True", "1000|Cash|Balance Sheet|True", "4000|Sales|Income Statement|True", "6000|Rent|Income Statement|False"},
+                         rows(oSession.CytezaDsn, "Select Standardpk, StandardName, Modelfilter, Active from RollupDef where ModelName = 'Retail' and ModelVersion = 1 order by Standardpk"))
+
+            ' reopened from the repository (two models there: the user picks one) and saved as a new version
+            oWatcher.Handlers("frmSelectValue") = whenShown(Of frmSelectValue)(
+                Sub(frmSelect)
+                    frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("LicenseGuid").Value) = "Retail").Cells("LicenseGuid")
+                    frmSelect.btnSelect.PerformClick()
+                End Sub)
+            CallMethod(frm, "LoadFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Retail", frm.txtModelName.Text)
+            Assert.Equal("1", frm.lblModelVersion.Text)
+            Assert.Contains("Assets/Current Assets/Cash", nodePaths(frm.tvMapping.Nodes))
+            oWatcher.Answers("This will update the model version") = "Yes"
+            frm.chkVersion.Checked = True
+            frm.btnSave.PerformClick()
+            Assert.Equal("2", frm.lblModelVersion.Text)
+            frm.Close()
+        End Using
+        Assert.Equal(4, LicensedSession.Query(oSession.CytezaDsn, "Select * from RollupDef where ModelName = 'Retail' and ModelVersion = 2").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ModelDefinitionCsvWithFaultsShowsItsLoadErrorsAndLoadsNothing()
+        Dim oSession As LicensedSession = newSession()
+        Dim strCsv As String = writeCsv("Faulty.csv", "1000,Cash,Balance Sheet,,Assets,,,True", "1000,Cash again,Balance Sheet,,Assets,,,True", "2000,Loans,Cash Flow,,Liabilities,,,True", "3000,Equity,Balance Sheet,,Capital,Assets,,True")
+        Dim oErrors As New List(Of String)
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("frmShowLoadErrors") = whenShown(Of frmShowLoadErrors)(
+                Sub(frmErrors)
+                    Dim dg As DataGridView = DialogWatcher.allControls(frmErrors).OfType(Of DataGridView).First
+                    oErrors.AddRange(dg.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells("RowPk").Value) & "|" & CStr(r.Cells("errorMsg").Value)))
+                    frmErrors.Close()
+                End Sub)
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("myModelDefinition", frm.txtModelName.Text)
+            Assert.Empty(frm.tvMapping.Nodes)
+            frm.Close()
+        End Using
+        Assert.Equal({"Line 3 - 1000|Looks like a duplicate record", "Line 4 - 2000|Invalid Model Filter Entered", "3000|Level 2 Rollup name duplicated be in Level 1"}, oErrors)
+
+        ' a file without the eight columns is refused as a whole
+        Using oWatcher As New DialogWatcher
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            Dim strShort As String = Path.Combine(NewTempDir(), "Short.csv")
+            File.WriteAllLines(strShort, {"1000,Cash,Balance Sheet"})
+            oWatcher.Handlers("DialogForm") = pickFile(strShort)
+            CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Invalid File Format - File should contain 8 columns", frm.Statusbar.Text)
+            Assert.True(oWatcher.SawText("File should consist of 8 columns"))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteModelRdefsRemovesTheTickedModelFromBothRepositories()
+        Dim oSession As LicensedSession = newSession()
+        seedSavedMapping(oSession)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Active) values ('Retail', 1, '4000', 'Sales', 1), ('Retail', 2, '4000', 'Sales', 1)")
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('Retail', 2, 'COA^COA', @guid, '4000', 'A2')", New SqlParameter("@guid", CompanyGuid))
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('Retail', 2, 'Standard', 'Acme Co', 'COA', 'COA', @guid)", New SqlParameter("@guid", CompanyGuid))
+        For Each strModel As String In {"TestModel~1", "Retail~2"}
+            LicensedSession.Run(oSession.GlxDsn, "Insert into Accounts (pk, Model, ActiveFileGUID, AccountListID, Standardpk) values ('GUID-ACME^A2', @model, @guid, 'A2', '4000')", New SqlParameter("@model", strModel), New SqlParameter("@guid", CompanyGuid))
+        Next
+        Dim oListed As New List(Of String), strStatus As String = ""
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("frmVerifyYesNo") = whenShown(Of frmVerifyYesNo)(Sub(frmVerify)
+                                                                                  frmVerify.txtVerify.Text = "yes"
+                                                                                  frmVerify.btnConfirm.PerformClick()
+                                                                              End Sub)
+            oWatcher.Handlers("frmCYTEZADeleteModelRdefs") = whenShown(Of frmCYTEZADeleteModelRdefs)(
+                Sub(frmDelete)
+                    For Each oRow As DataGridViewRow In frmDelete.dgModelRdefs.Rows
+                        oListed.Add(CStr(oRow.Cells("ModelName").Value) & "|" & CStr(oRow.Cells("SourceCnt").Value))
+                        oRow.Cells("chkDelete").Value = (CStr(oRow.Cells("ModelName").Value) = "Retail")
+                    Next
+                    frmDelete.btnDelete.PerformClick()
+                    strStatus = frmDelete.Statusbar.Text
+                    frmDelete.Close()
+                End Sub)
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            Assert.True(frm.DeleteModelRdefsToolStripMenuItem.Available)
+            CallMethod(frm, "DeleteModelRdefsToolStripMenuItem_Click", frm, EventArgs.Empty)
+            frm.Close()
+        End Using
+        Assert.Equal({"Retail|1", "TestModel|1"}, oListed)
+        Assert.Equal("Model Deleted... ", strStatus)
+        Assert.Equal({"TestModel"}, rows(oSession.CytezaDsn, "Select distinct ModelName from RollupDef"))
+        Assert.Equal({"TestModel"}, rows(oSession.CytezaDsn, "Select distinct ModelName from MappingData"))
+        Assert.Equal({"TestModel"}, rows(oSession.CytezaDsn, "Select distinct ModelName from ahapointers"))
+        Assert.Equal({"TestModel~1"}, rows(oSession.GlxDsn, "Select Model from Accounts"))
+    End Sub
 End Class
