@@ -166,12 +166,8 @@ Partial Public Class frmCYTEZA
             If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Dim strFile As String = OpenFileDialog1.FileName
                 If strFile = "OpenFileDialog1" Then Exit Sub
-                Dim strTmp = strFile
-
                 ' This strips the directory, for example "C:\Models\acme.cyteza" becomes "acme.cyteza".
-                Do While InStr(strTmp, "\") > 0
-                    strTmp = Mid(strTmp, InStr(strTmp, "\") + 1)
-                Loop
+                Dim strTmp = Path.GetFileName(strFile)
 
 
                 Dim destDir As String = strCYTEZAPath & "\Backups"
@@ -224,7 +220,7 @@ Partial Public Class frmCYTEZA
                     Exit Sub
                 End If
 
-                txtMappingFile.Text = Mid(strFile, InStrRev(strFile, "\") + 1)
+                txtMappingFile.Text = Path.GetFileName(strFile)
                 Me.Cursor = Cursors.WaitCursor
 
                 ' Mappings are reconciled in the local tables before they are read into memory, so

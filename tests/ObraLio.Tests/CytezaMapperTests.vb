@@ -485,4 +485,127 @@ Public Class CytezaMapperTests
         Assert.Equal({"TestModel"}, rows(oSession.CytezaDsn, "Select distinct ModelName from ahapointers"))
         Assert.Equal({"TestModel~1"}, rows(oSession.GlxDsn, "Select Model from Accounts"))
     End Sub
+
+    <Fact>
+    Public Sub CytezaOnlyModelDefinitionIsSavedAsAnRdefFileAndReadBack()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        Dim strCsv As String = writeCsv("Bakery.csv", "1000,Cash,Balance Sheet,,Assets,,,True", "4000,Revenue,Income Statement,Gross receipts or sales,Income,,,True")
+        Using oWatcher As New DialogWatcher
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Save to File", frm.btnSave.Text)
+            frm.btnSave.PerformClick()
+            frm.Close()
+        End Using
+        Dim xRdef As XDocument = XDocument.Load(Path.Combine(strDir, "Bakery.rdef"))
+        Dim ns As XNamespace = "VistaDB"
+        Assert.Equal("_x002E_vdb4", xRdef.Root.Name.LocalName)
+        Assert.Equal({"Bakery|1|Bakery.rdef|Standard"}, xRdef.Root.Elements(ns + "CYTEZAModelData").Select(Function(x) String.Join("|", x.Elements.Select(Function(c) c.Value))))
+        Assert.Equal({"1000|Cash|Balance Sheet||Assets|1", "4000|Revenue|Income Statement|Gross receipts or sales|Income|1", "0|Unmapped|None||Unmapped Accounts|1"},
+                     xRdef.Root.Elements(ns + "CYTEZARollupDef").Select(Function(x) String.Join("|", {"StandardPk", "StandardName", "ModelFilter", "AlternateMapping", "Standard-Rollup-1", "ActiveFlag"}.Select(Function(c) x.Element(ns + c).Value))))
+
+        ' the file reads back into the editor
+        Using oWatcher As New DialogWatcher
+            Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
+            frm.Show()
+            oWatcher.Handlers("DialogForm") = pickFile(Path.Combine(strDir, "Bakery.rdef"))
+            CallMethod(frm, "FromRdefFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Bakery", frm.txtModelName.Text)
+            Assert.Equal({"Assets", "Assets/Cash", "Income", "Income/Revenue", "Unmapped Accounts", "Unmapped Accounts/Unmapped"}, nodePaths(frm.tvMapping.Nodes))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A reporting model file as the model editor writes it.</summary>
+    Private Shared Sub writeRdef(ByVal strDir As String, ByVal strModel As String, ByVal iVersion As Integer, ParamArray strLines As String())
+        Dim ns As XNamespace = "VistaDB"
+        Dim xRoot As New XElement(ns + "_x002E_vdb4", New XElement(ns + "CYTEZAModelData", New XElement(ns + "ModelName", strModel), New XElement(ns + "ModelVersion", iVersion),
+                                                                        New XElement(ns + "SourceFile", strModel & ".rdef"), New XElement(ns + "SourceType", "Standard")))
+        For Each strLine As String In strLines
+            Dim strField As String() = strLine.Split(","c)
+            xRoot.Add(New XElement(ns + "CYTEZARollupDef", New XElement(ns + "ModelName", strModel), New XElement(ns + "ModelVersion", iVersion), New XElement(ns + "StandardPk", strField(0)),
+                                   New XElement(ns + "StandardName", strField(1)), New XElement(ns + "ModelFilter", strField(2)), New XElement(ns + "AlternateMapping", ""),
+                                   New XElement(ns + "Standard-Rollup-1", strField(3)), New XElement(ns + "Standard-Rollup-2", ""), New XElement(ns + "Standard-Rollup-3", ""), New XElement(ns + "ActiveFlag", 1)))
+        Next
+        xRoot.Save(Path.Combine(strDir, strModel & ".rdef"))
+    End Sub
+
+    ''' <summary>
+    ''' A source definition file (as Manage Cyteza Source saves one) reading the accounts of the
+    ''' QQube stand-in over its ODBC DSN.
+    ''' </summary>
+    Private Shared Function writeSrc(ByVal strDir As String) As String
+        Dim ns As XNamespace = "VistaDB"
+        Dim strPath As String = Path.Combine(strDir, "BooksCOA.src")
+        Call New XElement(ns + "NewDataSet", New XElement(ns + "CYTEZADataSource",
+            New XElement(ns + "SQLSourceName", "BooksCOA"), New XElement(ns + "DSNName", "QQubeFinancials"),
+            New XElement(ns + "SourceSql", "select a.LinkToCompanyID as SourcePk, a.LinkToAccountID as RowPk, a.LinkToParentAccountID as RowPkParent, a.AccountFullName as Description, " &
+                         "case when a.AccountType in ('Income', 'Expense', 'Cost of Goods Sold') then 'Income Statement' else 'Balance Sheet' end as ModelFilter, a.AccountNumber as AccountNbr, " &
+                         "a.AccountType, a.AccountIsActive as Active, a.AccountIsActive as isActive, a.AccountBalance as Balance from QQubeUser.vl_Account a"),
+            New XElement(ns + "SourcePkSql", "select c.LinkToCompanyID as SourcePk, c.CompanyName, '' as PCCustomerid from QQubeUser.vd_Company c"),
+            New XElement(ns + "SourceType", "UserDefined"))).Save(strPath)
+        Return strPath
+    End Function
+
+    ''' <summary>A CYTEZA-only mapper with the Bakery model file picked and Harbor Point Bakery loaded from the source file.</summary>
+    Private Shared Function openBakery(ByVal oSession As LicensedSession, ByVal oWatcher As DialogWatcher) As frmCYTEZA
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        writeRdef(strDir, "Bakery", 1, "1000,Cash,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Utilities,Income Statement,Expenses")
+        Dim frm As frmCYTEZA = openMapper(oSession)
+        frm.cboRollupDef.SelectedValue = "Bakery.rdef"
+        CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+        oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir))
+        oWatcher.Handlers("frmCYTEZAGuidSelect") = whenShown(Of frmCYTEZAGuidSelect)(
+            Sub(frmSelect)
+                frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("companyName").Value) = "Harbor Point Bakery").Cells("companyName")
+                frmSelect.btnSelect.PerformClick()
+            End Sub)
+        frm.cboSource.SelectedItem = "From a file"
+        CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub CytezaOnlyMappingOfASourceFileIsSavedToFileWithItsCsvAndReopened()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openBakery(oSession, oWatcher)
+            Assert.Equal({"Bakery Sales", "Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
+            dragToModel(frm, "Bakery Sales", "Revenue")
+            dragToModel(frm, "Utilities", "Utilities")
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            Assert.True(oWatcher.SawText("Successfully exported mapping file for reporting"))
+            frm.Close()
+        End Using
+        ' the mapping file holds the four local tables; the transformation file one line per account
+        Dim xMapping As XDocument = XDocument.Load(Path.Combine(strDir, "Bakery-Harbor Point Bakery.cyteza"))
+        Assert.Equal({"CYTEZADataSource", "CYTEZAModelData", "CYTEZARollupDef", "CYTEZAMappingData"}, xMapping.Root.Elements.Select(Function(x) x.Name.LocalName).Distinct)
+        Dim strCsv As String() = File.ReadAllLines(Path.Combine(strDir, "AHAACCTS", "Bakery-Harbor Point Bakery.accts"))
+        Assert.Equal("LinkToAccountID,ModelName,ModelVersion,ReportlineID,ReportLineDesc,Modelfilter,userDefined,Rollup1,Rollup2,Rollup3,ActiveFlag,SourceName,AccountName", strCsv(0))
+        Assert.Equal({"201,Bakery,1,0,"""",,,unMapped,,,,""Harbor Point Bakery"",""Operating Account""",
+                      "202,Bakery,1,0,"""",,,unMapped,,,,""Harbor Point Bakery"",""Flour and Supplies""",
+                      "203,Bakery,1,0,"""",,,unMapped,,,,""Harbor Point Bakery"",""Owner Equity""",
+                      "204,Bakery,1,4000,""Revenue"",Income Statement,,Income,,,True,""Harbor Point Bakery"",""Bakery Sales""",
+                      "205,Bakery,1,0,"""",,,unMapped,,,,""Harbor Point Bakery"",""Ingredients""",
+                      "206,Bakery,1,6000,""Utilities"",Income Statement,,Expenses,,,True,""Harbor Point Bakery"",""Utilities"""},
+                     strCsv.Skip(1).OrderBy(Function(s) s))
+
+        ' reopened from the file: a backup is kept and the accounts are read again from the source
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            oWatcher.Handlers("DialogForm") = pickFile(Path.Combine(strDir, "Bakery-Harbor Point Bakery.cyteza"))
+            frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Utilities", "Expenses/Utilities/Utilities"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Single(Directory.GetFiles(Path.Combine(strDir, "Backups"), "Bakery-Harbor Point Bakery.cyteza_*"))
+            Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
+            Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
+            frm.Close()
+        End Using
+    End Sub
 End Class
