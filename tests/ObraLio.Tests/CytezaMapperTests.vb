@@ -520,7 +520,7 @@ Public Class CytezaMapperTests
     End Sub
 
     ''' <summary>A reporting model file as the model editor writes it.</summary>
-    Private Shared Sub writeRdef(ByVal strDir As String, ByVal strModel As String, ByVal iVersion As Integer, ParamArray strLines As String())
+    Private Shared Function writeRdef(ByVal strDir As String, ByVal strModel As String, ByVal iVersion As Integer, ParamArray strLines As String()) As String
         Dim ns As XNamespace = "VistaDB"
         Dim xRoot As New XElement(ns + "_x002E_vdb4", New XElement(ns + "CYTEZAModelData", New XElement(ns + "ModelName", strModel), New XElement(ns + "ModelVersion", iVersion),
                                                                         New XElement(ns + "SourceFile", strModel & ".rdef"), New XElement(ns + "SourceType", "Standard")))
@@ -530,8 +530,10 @@ Public Class CytezaMapperTests
                                    New XElement(ns + "StandardName", strField(1)), New XElement(ns + "ModelFilter", strField(2)), New XElement(ns + "AlternateMapping", ""),
                                    New XElement(ns + "Standard-Rollup-1", strField(3)), New XElement(ns + "Standard-Rollup-2", ""), New XElement(ns + "Standard-Rollup-3", ""), New XElement(ns + "ActiveFlag", 1)))
         Next
-        xRoot.Save(Path.Combine(strDir, strModel & ".rdef"))
-    End Sub
+        Dim strPath As String = Path.Combine(strDir, strModel & If(iVersion > 1, "-v" & iVersion, "") & ".rdef")
+        xRoot.Save(strPath)
+        Return strPath
+    End Function
 
     ''' <summary>
     ''' A source definition file (as Manage Cyteza Source saves one) reading the accounts of the
@@ -605,6 +607,27 @@ Public Class CytezaMapperTests
             Assert.Single(Directory.GetFiles(Path.Combine(strDir, "Backups"), "Bakery-Harbor Point Bakery.cyteza_*"))
             Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
             Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateModelFromANewRdefKeepsTheMappingsOfTheLinesThatRemain()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openBakery(oSession, oWatcher)
+            dragToModel(frm, "Bakery Sales", "Revenue")
+            dragToModel(frm, "Utilities", "Utilities")
+            ' version 2 drops the Utilities line for Energy
+            Dim strV2 As String = writeRdef(GetSysParm("CYTEZA File-Directory", "MACHINE"), "Bakery", 2, "1000,Cash,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6500,Energy,Income Statement,Expenses")
+            oWatcher.Handlers("DialogForm") = pickFile(strV2)
+            Assert.True(frm.UpdateCYTEZAModelToolStripMenuItem1.Available)
+            CallMethod(frm, "UpdateCYTEZAModelToolStripMenuItem1_Click", frm, EventArgs.Empty)
+            Assert.Equal("Model Updates Added.", frm.Statusbar.Text)
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Energy"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"201=0", "202=0", "203=0", "204=4000", "205=0", "206=0"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            Assert.Equal(2, CInt(getDatabaseRecords("Select ModelVersion from CYTEZAModelData", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows(0)(0)))
             frm.Close()
         End Using
     End Sub
