@@ -83,6 +83,8 @@ Public Class frmReportingModel
                     Dim tn As New TreeNode
                     tn.Text = it.Description
                     tn.Tag = it.Rowpk
+                    ' Name is the key the save writes and Reload finds parents by, as for the roots.
+                    tn.Name = it.Rowpk
                     ' The parent links must form a tree. A chain that loops back on itself would
                     ' recurse until the stack overflows.
                     loadMappingChildren(ovCYTEZARollupDefUser, tn, it.Rowpk)
@@ -140,7 +142,9 @@ Public Class frmReportingModel
         Dim parentnode As TreeNode
         Dim movedirection As Integer
         With tvMapping
-            ' Sorting is turned off so that the sorter does not undo the index chosen below.
+            ' Sorting is turned off so that the sorter does not undo the index chosen below. The
+            ' sorter itself goes too: while one is set, Mono keeps the tree sorted.
+            .TreeViewNodeSorter = Nothing
             .Sorted = False
             Dim selectednode As TreeNode = .SelectedNode
             ' Only nodes that have a parent can be nudged. A top-level node is left where it is.

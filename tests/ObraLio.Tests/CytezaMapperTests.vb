@@ -631,4 +631,42 @@ Public Class CytezaMapperTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NewModelFormBuildsTheReportingTreeFromAnRdefAndKeepsItsEdits()
+        Dim oSession As LicensedSession = newSession()
+        Dim strRdef As String = writeRdef(NewTempDir(), "Layout", 1, "1000,Cash,Balance Sheet,Assets", "1200,Receivables,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income")
+        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oTrees As New List(Of String())
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("DialogForm") = pickFile(strRdef)
+            oWatcher.Handlers("Form") = whenShown(Of Form)(Sub(f)
+                                                              DialogWatcher.allControls(f).OfType(Of TextBox).First.Text = "Other revenue"
+                                                              DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                                          End Sub)
+            oWatcher.Handlers("frmReportingModel") = whenShown(Of frmReportingModel)(
+                Sub(frm)
+                    CallMethod(frm, "ToolStripMenuItem6_Click", frm, EventArgs.Empty)
+                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    ' Cash nudged above Receivables; a new item under Income
+                    frm.tvMapping.SelectedNode = findNode(frm.tvMapping.Nodes, "Cash")
+                    frm.btnUP.PerformClick()
+                    frm.tvMapping.SelectedNode = findNode(frm.tvMapping.Nodes, "Income")
+                    frm.Button4.PerformClick()
+                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    ' saved, cleared and reloaded
+                    frm.cmdSave.PerformClick()
+                    frm.tvMapping.Nodes.Clear()
+                    frm.Btnreload.PerformClick()
+                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    frm.Close()
+                End Sub)
+            CallMethod(oMain, "NewModelFormToolStripMenuItem_Click", oMain, EventArgs.Empty)
+            Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
+        End Using
+        ' the model's rollups with their lines (highest key first), then the edits, then the same tree saved and reloaded
+        Assert.Equal({"Assets", "Assets/Receivables", "Assets/Cash", "Income", "Income/Revenue"}, oTrees(0))
+        Assert.Equal({"Assets", "Assets/Cash", "Assets/Receivables", "Income", "Income/Revenue", "Income/Other revenue"}, oTrees(1))
+        Assert.Equal(oTrees(1), oTrees(2))
+    End Sub
 End Class
