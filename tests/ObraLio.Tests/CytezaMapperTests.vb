@@ -669,4 +669,66 @@ Public Class CytezaMapperTests
         Assert.Equal({"Assets", "Assets/Cash", "Assets/Receivables", "Income", "Income/Revenue", "Income/Other revenue"}, oTrees(1))
         Assert.Equal(oTrees(1), oTrees(2))
     End Sub
+
+    <Fact>
+    Public Sub GoalsAreAddedUpdatedAndDeletedOnGlx()
+        Dim oSession As LicensedSession = newSession()
+        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oGrids As New List(Of String()), oGoals As New List(Of String)
+        Dim goal As Func(Of String) = Function() String.Join(";", LicensedSession.Query(oSession.GlxDsn, "Select MeasureName, Period, Goal from metricGoals").Rows.Cast(Of DataRow).
+                                                                  Select(Function(r) r("MeasureName").ToString & "|" & CDate(r("Period")).ToString("yyyy-MM-dd") & "|" & CDec(r("Goal")).ToString("0")))
+        Using oWatcher As New DialogWatcher
+            oWatcher.Answers("Record will be permantly Deleted") = "Yes"
+            oWatcher.Handlers("frmGoals") = whenShown(Of frmGoals)(
+                Sub(frm)
+                    frm.txtMeasureName.Text = "Revenue"
+                    frm.DateTimePicker1.Value = #3/31/2027#
+                    frm.txtGoal.Text = "50000"
+                    frm.btnAdd.PerformClick()
+                    oGoals.Add(goal())
+                    oGrids.Add(frm.dgMetrics.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells("MeasureName").Value) & "|" & CStr(r.Cells("Goal").Value)).ToArray)
+                    ' the same name again is refused
+                    frm.txtMeasureName.Text = "Revenue"
+                    frm.txtGoal.Text = "1"
+                    frm.btnAdd.PerformClick()
+                    oGoals.Add(frm.Statusbar.Text)
+                    ' a double-clicked goal is updated, then deleted
+                    frm.dgMetrics.CurrentCell = frm.dgMetrics.Rows(0).Cells("MeasureName")
+                    CallMethod(frm, "dgMetrics_DoubleClick", frm.dgMetrics, EventArgs.Empty)
+                    frm.txtGoal.Text = "60000"
+                    frm.DateTimePicker1.Value = #6/30/2027#
+                    frm.btnUpdate.PerformClick()
+                    oGoals.Add(goal())
+                    frm.dgMetrics.CurrentCell = frm.dgMetrics.Rows(0).Cells("MeasureName")
+                    CallMethod(frm, "dgMetrics_DoubleClick", frm.dgMetrics, EventArgs.Empty)
+                    frm.btnDelete.PerformClick()
+                    oGoals.Add(goal() & "|" & frm.Statusbar.Text)
+                    frm.Close()
+                End Sub)
+            CallMethod(oMain, "GoalsToolStripMenuItem_Click_1", oMain, EventArgs.Empty)
+        End Using
+        Assert.Equal({"Revenue|50000.00"}, oGrids(0))
+        Assert.Equal({"Revenue|2027-03-31|50000", "It Appears this Measure Name already Exist", "Revenue|2027-06-30|60000", "|Record Deleted"}, oGoals)
+    End Sub
+
+    <Fact>
+    Public Sub UploadedCompanyGetsThePartnersDefaultModelOnce()
+        Dim oSession As LicensedSession = newSession()
+        LicensedSession.Run(oSession.LicenseDsn, "Update tblPartnerPCdata set glxRDFmodeltoLoadwithQBCOA = 'TestModel'")
+        Dim oStatus As New frmMultiStepStatus
+        Using oWatcher As New DialogWatcher
+            ' as the CSV upload calls it for a company it has just sent to GLX
+            Assert.Equal("", New CYTEZAManagement(oSession.PartnerSettings, "default").checkForExistingModel(CompanyGuid, oSession.CytezaDsn, "COA", "UPL", oStatus, oSession.GlxDsn))
+            Assert.Empty(oWatcher.Seen)
+        End Using
+        Assert.Equal({"TestModel|1|Standard|Acme Co|COA|COA|GUID-ACME"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
+        ' every account starts unmapped
+        Assert.Equal({"A1|0", "A2|0", "A3|0", "A4|0"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where ModelName = 'TestModel' and SourceName = 'COA^COA' and Sourcepk = 'GUID-ACME' order by RowPk"))
+
+        ' a company that has mappings keeps them
+        LicensedSession.Run(oSession.CytezaDsn, "Update MappingData set Standardpk = '4000' where RowPk = 'A2'")
+        Assert.Equal("", New CYTEZAManagement(oSession.PartnerSettings, "default").checkForExistingModel(CompanyGuid, oSession.CytezaDsn, "COA", "UPL", oStatus, oSession.GlxDsn))
+        Assert.Equal({"A1|0", "A2|4000", "A3|0", "A4|0"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData order by RowPk"))
+        oStatus.Dispose()
+    End Sub
 End Class
