@@ -731,4 +731,26 @@ Public Class CytezaMapperTests
         Assert.Equal({"A1|0", "A2|4000", "A3|0", "A4|0"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData order by RowPk"))
         oStatus.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub DropOnAModelHeadingIsRefusedAlsoAfterTheHeadingWasClicked()
+        Dim oSession As LicensedSession = newSession()
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openAcme(oSession, oWatcher)
+            Dim oLine As TreeNode = findNode(frm.tvMapping.Nodes, "Revenue"), oHeading As TreeNode = findNode(frm.tvMapping.Nodes, "Expenses")
+            ' a model line is clicked, then a heading, as the tree raises its events for the clicks
+            For Each oNode As TreeNode In {oLine, oHeading}
+                frm.tvMapping.SelectedNode = oNode
+                CallMethod(frm, "tvMapping_NodeMouseClick", frm.tvMapping, New TreeNodeMouseClickEventArgs(oNode, MouseButtons.Left, 1, 0, 0))
+            Next
+            dragToModel(frm, "6000 - Rent", "Expenses")
+            Assert.Equal("Cannot Map to this node", frm.Statusbar.Text)
+            Assert.Equal("0", localMappings()("A4"))
+            ' a drop on a mapped account goes to the account's model line
+            dragToModel(frm, "4000 - Sales", "Revenue")
+            dragToModel(frm, "6000 - Rent", "4000 - Sales")
+            Assert.Equal("4000", localMappings()("A4"))
+            frm.Close()
+        End Using
+    End Sub
 End Class
