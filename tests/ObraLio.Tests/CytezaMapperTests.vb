@@ -43,8 +43,8 @@ Public Class CytezaMapperTests
         Next
     End Sub
 
-    Private Shared Function openMapper(ByVal oSession As LicensedSession) As frmCYTEZA
-        Dim frm As New frmCYTEZA(Nothing, True, "licensed", "", "PROD", LicensedSession.PartnerId, oSession.GlxDsn, oSession.CytezaDsn)
+    Private Shared Function openMapper(ByVal oSession As LicensedSession, Optional ByVal iPartnerId As Integer = LicensedSession.PartnerId) As frmCYTEZA
+        Dim frm As New frmCYTEZA(Nothing, True, "licensed", "", "PROD", iPartnerId, oSession.GlxDsn, oSession.CytezaDsn)
         frm.Show()
         Application.DoEvents()
         Return frm
@@ -535,21 +535,27 @@ Public Class CytezaMapperTests
         Return strPath
     End Function
 
-    ''' <summary>
-    ''' A source definition file (as Manage Cyteza Source saves one) reading the accounts of the
-    ''' QQube stand-in over its ODBC DSN.
-    ''' </summary>
-    Private Shared Function writeSrc(ByVal strDir As String) As String
+    ''' <summary>Accounts of the QQube stand-in's companies (DSN QQubeFinancials), with the columns a mapping source returns.</summary>
+    Private Const QQubeAccountsSql As String = "select a.LinkToCompanyID as SourcePk, a.LinkToAccountID as RowPk, a.LinkToParentAccountID as RowPkParent, a.AccountFullName as Description, " &
+        "case when a.AccountType in ('Income', 'Expense', 'Cost of Goods Sold') then 'Income Statement' else 'Balance Sheet' end as ModelFilter, a.AccountNumber as AccountNbr, " &
+        "a.AccountType, a.AccountIsActive as Active, a.AccountIsActive as isActive, a.AccountBalance as Balance from QQubeUser.vl_Account a"
+
+    ''' <summary>A source definition file as Manage Cyteza Source saves one, read over the QQube stand-in's ODBC DSN.</summary>
+    Private Shared Function writeSrc(ByVal strDir As String, Optional ByVal strName As String = "BooksCOA", Optional ByVal strSql As String = QQubeAccountsSql,
+                                     Optional ByVal strPkSql As String = "select c.LinkToCompanyID as SourcePk, c.CompanyName, '' as PCCustomerid from QQubeUser.vd_Company c") As String
         Dim ns As XNamespace = "VistaDB"
-        Dim strPath As String = Path.Combine(strDir, "BooksCOA.src")
-        Call New XElement(ns + "NewDataSet", New XElement(ns + "CYTEZADataSource",
-            New XElement(ns + "SQLSourceName", "BooksCOA"), New XElement(ns + "DSNName", "QQubeFinancials"),
-            New XElement(ns + "SourceSql", "select a.LinkToCompanyID as SourcePk, a.LinkToAccountID as RowPk, a.LinkToParentAccountID as RowPkParent, a.AccountFullName as Description, " &
-                         "case when a.AccountType in ('Income', 'Expense', 'Cost of Goods Sold') then 'Income Statement' else 'Balance Sheet' end as ModelFilter, a.AccountNumber as AccountNbr, " &
-                         "a.AccountType, a.AccountIsActive as Active, a.AccountIsActive as isActive, a.AccountBalance as Balance from QQubeUser.vl_Account a"),
-            New XElement(ns + "SourcePkSql", "select c.LinkToCompanyID as SourcePk, c.CompanyName, '' as PCCustomerid from QQubeUser.vd_Company c"),
-            New XElement(ns + "SourceType", "UserDefined"))).Save(strPath)
+        Dim strPath As String = Path.Combine(strDir, strName & ".src")
+        Call New XElement(ns + "NewDataSet", New XElement(ns + "CYTEZADataSource", New XElement(ns + "SQLSourceName", strName), New XElement(ns + "DSNName", "QQubeFinancials"),
+            New XElement(ns + "SourceSql", strSql), New XElement(ns + "SourcePkSql", strPkSql), New XElement(ns + "SourceType", "UserDefined"))).Save(strPath)
         Return strPath
+    End Function
+
+    Private Shared Function pickCompany(ByVal strCompany As String) As Func(Of Form, Boolean)
+        Return whenShown(Of frmCYTEZAGuidSelect)(
+            Sub(frmSelect)
+                frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("companyName").Value) = strCompany).Cells("companyName")
+                frmSelect.btnSelect.PerformClick()
+            End Sub)
     End Function
 
     ''' <summary>A CYTEZA-only mapper with the Bakery model file picked and Harbor Point Bakery loaded from the source file.</summary>
@@ -560,11 +566,7 @@ Public Class CytezaMapperTests
         frm.cboRollupDef.SelectedValue = "Bakery.rdef"
         CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
         oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir))
-        oWatcher.Handlers("frmCYTEZAGuidSelect") = whenShown(Of frmCYTEZAGuidSelect)(
-            Sub(frmSelect)
-                frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("companyName").Value) = "Harbor Point Bakery").Cells("companyName")
-                frmSelect.btnSelect.PerformClick()
-            End Sub)
+        oWatcher.Handlers("frmCYTEZAGuidSelect") = pickCompany("Harbor Point Bakery")
         frm.cboSource.SelectedItem = "From a file"
         CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
         Return frm
@@ -752,5 +754,70 @@ Public Class CytezaMapperTests
             Assert.Equal("4000", localMappings()("A4"))
             frm.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PartnerOneSavesASourceFileMappingOnAModelFileVersionToTheRepositoryAndReopensIt()
+        Dim oSession As LicensedSession = newSession()
+        For Each strTable As String In {"tblPartnerPCdata", "SQLServers", "tblCustomerLicenses"}
+            LicensedSession.Run(oSession.LicenseDsn, "Update " & strTable & " set PartnerId = 1")
+        Next
+        LicensedSession.Run(oSession.LicenseDsn, "Update tblCustomers set PartnerID = 1, AssignedByPartnerID = 1")
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession, 1)
+            Assert.Equal({"From a Partner site", "From a file", "QQube Accounts", "QQube Companies"}, frm.cboSource.Items.Cast(Of String))
+            frm.cboRollupDef.SelectedValue = "TestModel"
+            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+            oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir))
+            oWatcher.Handlers("frmCYTEZAGuidSelect") = pickCompany("Harbor Point Bakery")
+            frm.cboSource.SelectedItem = "From a file"
+            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+            dragToModel(frm, "Bakery Sales", "Revenue")
+            ' the model file's version 2 is taken in, then the whole is saved to the repository
+            oWatcher.Handlers("DialogForm") = pickFile(writeRdef(strDir, "TestModel", 2, "1000,Bank,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Expense,Income Statement,Expenses"))
+            CallMethod(frm, "UpdateCYTEZAModelToolStripMenuItem1_Click", frm, EventArgs.Empty)
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            Assert.Equal("Data saved... ", frm.Statusbar.Text)
+            frm.Close()
+        End Using
+        Assert.Equal({"TestModel|2|Standard|Harbor Point Bakery|UserDefined|BooksCOA|2"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
+        Assert.Equal({"BooksCOA|QQubeFinancials|" & QQubeAccountsSql}, rows(oSession.CytezaDsn, "Select SQLSourceName, DSNName, SourceSQLStatement from tblSourceSql where SQLSourceName <> 'COA'"))
+        Assert.Equal({"1000|Bank", "4000|Revenue", "6000|Expense"}, rows(oSession.CytezaDsn, "Select Standardpk, StandardName from RollupDef where ModelName = 'TestModel' and ModelVersion = 2 order by Standardpk"))
+        Assert.Equal({"204|4000"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where SourceName = 'UserDefined^BooksCOA' and Sourcepk = '2' and Standardpk <> '0'"))
+
+        ' partner 1 reopens it from the repository: the accounts are read again from the source
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession, 1)
+            CallMethod(frm, "FromRepositoryToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.Equal("Harbor Point Bakery", frm.lblMappingSourceName.Text)
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Expense"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CompanyMappingSavedToFileWritesTheCompanyCsv()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        writeRdef(strDir, "Groups", 1, "10,Landscaping,None,Services", "20,Food,None,Retail")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            frm.cboRollupDef.SelectedValue = "Groups.rdef"
+            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+            oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir, "CompanyMap",
+                "select 'QQUBE' as SourcePk, c.LinkToCompanyID as RowPk, '' as RowPkParent, c.CompanyName as Description, 'None' as ModelFilter, 'TOH' as AccountType, 'Active' as isActive, 0 as Balance from QQubeUser.vd_Company c",
+                "select 'QQUBE' as SourcePk, 'All companies' as CompanyName, '' as PCCustomerid"))
+            frm.cboSource.SelectedItem = "From a file"
+            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+            Assert.Equal({"Harbor Point Bakery", "Juniper Creek Landscaping"}, nodePaths(frm.tvDataSource.Nodes).OrderBy(Function(s) s))
+            dragToModel(frm, "Harbor Point Bakery", "Food")
+            CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
+            frm.Close()
+        End Using
+        Dim strCsv As String() = File.ReadAllLines(Path.Combine(strDir, "AHACOMPANIES", "Groups-All companies.company"))
+        Assert.Equal("LinkToCompanyID,ModelName,ModelVersion,ReportlineID,ReportLineDesc,Modelfilter,userDefined,Rollup1,Rollup2,Rollup3,ActiveFlag,SourceName", strCsv(0))
+        Assert.Equal({"1,Groups,1,0,"""",,,unMapped,,,,""All companies""", "2,Groups,1,20,""Food"",None,,Retail,,,True,""All companies"""}, strCsv.Skip(1).OrderBy(Function(s) s))
     End Sub
 End Class
