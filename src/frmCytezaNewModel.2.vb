@@ -13,7 +13,7 @@ Partial Public Class frmCYTEZA
                     bhasloaded = True
                     Dim frm As New frmCytezaNewModel
                     Dim bHide As Boolean
-                    bHide = modDBFunctions.GetSysParm("HideNewModel", modStandardFunctions.getActiveGuid, CStr(False), False)
+                    bHide = modDBFunctions.GetSysParm("HideNewModel", "MACHINE", CStr(False), False)
                     If lPartnerSettings.CYTEZAOnly Then
                         frm.lblSavetoCSV.Visible = True
                     Else

@@ -820,4 +820,29 @@ Public Class CytezaMapperTests
         Assert.Equal("LinkToCompanyID,ModelName,ModelVersion,ReportlineID,ReportLineDesc,Modelfilter,userDefined,Rollup1,Rollup2,Rollup3,ActiveFlag,SourceName", strCsv(0))
         Assert.Equal({"1,Groups,1,0,"""",,,unMapped,,,,""All companies""", "2,Groups,1,20,""Food"",None,,Retail,,,True,""All companies"""}, strCsv.Skip(1).OrderBy(Function(s) s))
     End Sub
+
+    <Fact>
+    Public Sub IntroductionShowsOnceAndNotAfterTheUserHidesIt()
+        Dim oSession As LicensedSession = newSession()
+        Dim iShown As Integer = 0
+        Using oWatcher As New DialogWatcher
+            oWatcher.Handlers("frmCytezaNewModel") = whenShown(Of frmCytezaNewModel)(Sub(frmIntro)
+                                                                                      iShown += 1
+                                                                                      frmIntro.chkShowform.Checked = True
+                                                                                      frmIntro.Close()
+                                                                                  End Sub)
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            For i As Integer = 1 To 2
+                CallMethod(frm, "frmCYTEZA_Activated", frm, EventArgs.Empty)
+            Next
+            Assert.Equal(1, iShown)
+            frm.Close()
+            ' hidden for this machine, also while a company file is open
+            GlobalVars.strGuidForCompanyFile = CompanyGuid
+            frm = openMapper(oSession)
+            CallMethod(frm, "frmCYTEZA_Activated", frm, EventArgs.Empty)
+            Assert.Equal(1, iShown)
+            frm.Close()
+        End Using
+    End Sub
 End Class
