@@ -669,18 +669,18 @@ Module modStandardFunctions
     Public Function getAccountType(ByVal strAccountType As String) As String
         Dim strAccountName As String = ""
         Try
-            ' Matching ignores case and surrounding spaces. "COSTOF" is an alias, and unknown
-            ' types map to "Other".
+            ' Matching ignores case and surrounding spaces. "COSTOF" is an alias, the QuickBooks
+            ' type names (OtherIncome, CostOfGoodsSold, ...) are too, and unknown types map to "Other".
             Select Case UCase(Trim(strAccountType))
                 Case "INCOME"
                     strAccountName = "Income"
-                Case "OTHER INCOME"
+                Case "OTHER INCOME", "OTHERINCOME"
                     strAccountName = "Other Income"
                 Case "EXPENSE"
                     strAccountName = "Expense"
-                Case "OTHER EXPENSE"
+                Case "OTHER EXPENSE", "OTHEREXPENSE"
                     strAccountName = "Other Expense"
-                Case "COSTOF", "COST OF GOODS SOLD"
+                Case "COSTOF", "COST OF GOODS SOLD", "COSTOFGOODSSOLD"
                     strAccountName = "Cost of Goods Sold"
                 Case "TOH"
                     strAccountName = "TOH"

@@ -845,4 +845,29 @@ Public Class CytezaMapperTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SourceTreeFiltersByCategoryAndShowsInactiveAccountsOnRequest()
+        Dim oSession As LicensedSession = newSession()
+        For Each strRow As String() In {New String() {"A5", "5000", "Materials", "CostOfGoodsSold", "1"}, New String() {"A6", "7000", "Interest", "OtherIncome", "1"}, New String() {"A7", "6100", "Old rent", "Expense", "0"}}
+            LicensedSession.Run(oSession.GlxDsn, "Insert into ChartOfAccounts (ActiveFileGUID, AccountListID, AccountNumber, AccountName, AccountType, FullName, Balance, Active, ParentRefListId) values (@guid, @id, @nbr, @name, @type, @name, 0, @active, '')",
+                New SqlParameter("@guid", CompanyGuid), New SqlParameter("@id", strRow(0)), New SqlParameter("@nbr", strRow(1)), New SqlParameter("@name", strRow(2)), New SqlParameter("@type", strRow(3)), New SqlParameter("@active", strRow(4) = "1"))
+        Next
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openAcme(oSession, oWatcher)
+            Dim filterBy = Function(strCategory As String) As List(Of String)
+                               frm.cboSourceFilter.Text = strCategory
+                               CallMethod(frm, "cboSourceFilter_SelectionChangeCommitted", frm.cboSourceFilter, EventArgs.Empty)
+                               Return nodePaths(frm.tvDataSource.Nodes)
+                           End Function
+            ' the chart's account types (QuickBooks names) fall in the mapper's categories
+            Assert.Equal({"5000 - Materials"}, filterBy("Cost of Goods Sold"))
+            Assert.Equal({"7000 - Interest"}, filterBy("Other Income"))
+            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales"}, filterBy("Income"))
+            Assert.Equal({"6000 - Rent"}, filterBy("Expense"))
+            frm.ckInactive.Checked = True
+            Assert.Equal({"6000 - Rent", "6100 - Old rent"}, filterBy("Expense"))
+            frm.Close()
+        End Using
+    End Sub
 End Class
