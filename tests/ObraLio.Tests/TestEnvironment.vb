@@ -1,5 +1,9 @@
 Imports System.IO
 
+' The program keeps its state in shared fields (GlobalVars, My.Settings, modSQLFunctions.License),
+' so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Places the tests share: the repository, temporary folders, the SQL Server stand-in (started
 ''' once, in this process) and the program's local databases built the way its start-up builds
