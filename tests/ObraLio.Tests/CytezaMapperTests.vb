@@ -756,13 +756,18 @@ Public Class CytezaMapperTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub PartnerOneSavesASourceFileMappingOnAModelFileVersionToTheRepositoryAndReopensIt()
-        Dim oSession As LicensedSession = newSession()
+    ''' <summary>The session's partner becomes partner 1, the administrator.</summary>
+    Private Shared Sub makePartnerOne(ByVal oSession As LicensedSession)
         For Each strTable As String In {"tblPartnerPCdata", "SQLServers", "tblCustomerLicenses"}
             LicensedSession.Run(oSession.LicenseDsn, "Update " & strTable & " set PartnerId = 1")
         Next
         LicensedSession.Run(oSession.LicenseDsn, "Update tblCustomers set PartnerID = 1, AssignedByPartnerID = 1")
+    End Sub
+
+    <Fact>
+    Public Sub PartnerOneSavesASourceFileMappingOnAModelFileVersionToTheRepositoryAndReopensIt()
+        Dim oSession As LicensedSession = newSession()
+        makePartnerOne(oSession)
         Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openMapper(oSession, 1)
@@ -869,5 +874,23 @@ Public Class CytezaMapperTests
             Assert.Equal({"6000 - Rent", "6100 - Old rent"}, filterBy("Expense"))
             frm.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PartnerOneExportsARepositoryModelDefinitionAsAnRdefFile()
+        Dim oSession As LicensedSession = newSession()
+        makePartnerOne(oSession)
+        Using oWatcher As New DialogWatcher
+            Dim frm As New frmCYTEZAModel(True, New PartnerSettings(oSession.LicenseDsn, 1))
+            frm.Show()
+            CallMethod(frm, "LoadFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.True(frm.btnExport.Visible AndAlso frm.btnExport.Enabled)
+            frm.btnExport.PerformClick()
+            frm.Close()
+        End Using
+        Dim ns As XNamespace = "VistaDB"
+        Dim xRdef As XDocument = XDocument.Load(Path.Combine(GetSysParm("CYTEZA File-Directory", "MACHINE"), "TestModel.rdef"))
+        Assert.Equal({"TestModel|1|TestModel.rdef|Standard"}, xRdef.Root.Elements(ns + "CYTEZAModelData").Select(Function(x) String.Join("|", x.Elements.Select(Function(c) c.Value))))
+        Assert.Equal({"1000|Bank", "4000|Revenue", "6000|Expense"}, xRdef.Root.Elements(ns + "CYTEZARollupDef").Select(Function(x) x.Element(ns + "StandardPk").Value & "|" & x.Element(ns + "StandardName").Value))
     End Sub
 End Class
