@@ -13,8 +13,8 @@ Public Class CytezaMapperTests
     ''' Model TestModel version 1 on the CYTEZA repository, company Acme Co (a bank account, sales with
     ''' a sub-account, rent) on GLX, licensed to the customer.
     ''' </summary>
-    Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False) As LicensedSession
-        Dim oSession As New LicensedSession(bIsPartner:=True, bCytezaOnly:=bCytezaOnly)
+    Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False, Optional ByVal bIsPartner As Boolean = True) As LicensedSession
+        Dim oSession As New LicensedSession(bIsPartner:=bIsPartner, bCytezaOnly:=bCytezaOnly)
         ' the folders the machine keeps its CYTEZA files and temporary databases in
         UpdateSysParms("MACHINE", "CYTEZA File-Directory", NewTempDir())
         UpdateSysParms("MACHINE", "TempDirectory", NewTempDir())
@@ -892,5 +892,22 @@ Public Class CytezaMapperTests
         Dim xRdef As XDocument = XDocument.Load(Path.Combine(GetSysParm("CYTEZA File-Directory", "MACHINE"), "TestModel.rdef"))
         Assert.Equal({"TestModel|1|TestModel.rdef|Standard"}, xRdef.Root.Elements(ns + "CYTEZAModelData").Select(Function(x) String.Join("|", x.Elements.Select(Function(c) c.Value))))
         Assert.Equal({"1000|Bank", "4000|Revenue", "6000|Expense"}, xRdef.Root.Elements(ns + "CYTEZARollupDef").Select(Function(x) x.Element(ns + "StandardPk").Value & "|" & x.Element(ns + "StandardName").Value))
+    End Sub
+
+    <Fact>
+    Public Sub CustomerOpensOnlyTheModelsOfItsLicensedCompanies()
+        Dim oSession As LicensedSession = newSession(bIsPartner:=False)
+        seedSavedMapping(oSession)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('TestModel', 1, 'Standard', 'Beta Ltd', 'COA', 'COA', 'GUID-BETA')")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            ' only the licensed company's model is there, so it opens without a choice
+            frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
+            Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
+            Assert.Contains("Income/Revenue/4010 - Online Sales", nodePaths(frm.tvMapping.Nodes))
+            Assert.False(frm.DeleteReportingModelToolStripMenuItem.Available)
+            Assert.Empty(oWatcher.Seen)
+            frm.Close()
+        End Using
     End Sub
 End Class
