@@ -362,13 +362,13 @@ Partial Public Class frmCYTEZA
                 ' failure the model load is skipped.
                 If strLoadfiletoDb <> "" Then
                     UpdateStatus("Sorry we had an issue loading the xml file to local tables", "Red")
-                    Exit Try
+                    Return strLoadfiletoDb
                 End If
                 Dim strLoadModel As String = CYTEZAMgmt.LoadCYTEZAModel(isModelUpdate, Nothing)
 
                 If strLoadModel <> "" Then
                     UpdateStatus("Sorry we had an issue loading Model data from Local repository", "Red")
-                    Exit Try
+                    Return strLoadModel
                 End If
 
 

@@ -910,4 +910,21 @@ Public Class CytezaMapperTests
             frm.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ModelFileThatCannotBeReadIsRefusedAndAnotherCanBePicked()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        File.WriteAllText(Path.Combine(strDir, "Broken.rdef"), "<_x002E_vdb4 xmlns=""VistaDB""><CYTEZAModelData><ModelName>Broken</ModelName>")
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            frm.cboRollupDef.SelectedValue = "Broken.rdef"
+            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+            Assert.Equal("Sorry we had an issue loading the xml file to local tables", frm.Statusbar.Text)
+            Assert.True(oWatcher.SawText("Unable to load data into CYTEZAModelData table"))
+            Assert.True(frm.cboRollupDef.Visible)
+            Assert.Empty(frm.tvMapping.Nodes)
+            frm.Close()
+        End Using
+    End Sub
 End Class
