@@ -7,7 +7,14 @@ Imports System.Data.SqlClient
 ''' handlers, with the result read from its trees, the files it writes and the repository tables.
 ''' </summary>
 Public Class CytezaMapperTests
+    Implements IDisposable
     Private Const CompanyGuid As String = "GUID-ACME"
+    Private ReadOnly mOldLicenseServer As String = Global.ObraLio.My.MySettings.Default.LicenseServerdsn
+
+    ''' <summary>The licence server setting goes back to the shipped one (where nothing listens) after each test.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = mOldLicenseServer
+    End Sub
 
     ''' <summary>
     ''' Model TestModel version 1 on the CYTEZA repository, company Acme Co (a bank account, sales with
@@ -15,6 +22,8 @@ Public Class CytezaMapperTests
     ''' </summary>
     Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False, Optional ByVal bIsPartner As Boolean = True) As LicensedSession
         Dim oSession As New LicensedSession(bIsPartner:=bIsPartner, bCytezaOnly:=bCytezaOnly)
+        ' as on a licensed machine: forms that make their own LicenseManagement read the setting
+        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = oSession.LicenseDsn
         ' the folders the machine keeps its CYTEZA files and temporary databases in
         UpdateSysParms("MACHINE", "CYTEZA File-Directory", NewTempDir())
         UpdateSysParms("MACHINE", "TempDirectory", NewTempDir())

@@ -25,8 +25,6 @@ Public Class LicensedSession
         GlxDsn = SqlConnectionString(strGlx) : CytezaDsn = SqlConnectionString(strCyt) : ErrDsn = SqlConnectionString(strErr)
 
         License = New LicenseManagement With {.strLicenseServerdsn = LicenseDsn}
-        ' forms that make their own LicenseManagement read the licence server from the setting
-        Global.ObraLio.My.MySettings.Default("LicenseServerdsn") = LicenseDsn
         modSQLFunctions.License = License
         Run(LicenseDsn, "Insert into tblCustomers (Customerid, CompanyName, PartnerID, AssignedByPartnerID, Consultantid, CustomerSince, BetaOnly) values (@id, 'Test Customer', @partner, @assigned, 0, GETDATE(), 0)",
             New SqlParameter("@id", CustomerId), New SqlParameter("@partner", If(bIsPartner, CObj(PartnerId), DBNull.Value)), New SqlParameter("@assigned", PartnerId))
