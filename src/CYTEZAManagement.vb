@@ -760,10 +760,10 @@ Public Class CYTEZAManagement
                             Return "Process cancelled by user"
                         End If
                     Next
-                    strSql = "Select Count(*) as cnt from AHAdatasource"
+                    strSql = "Select Count(*) as cnt from CYTEZADataSource"
                     tbl = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
                     If tbl.Rows(0)("cnt") <> 1 Then
-                        ExecuteSqlinTempDB("Delete from AHAdatasource")
+                        ExecuteSqlinTempDB("Delete from CYTEZADataSource")
                         SourceSql = Replace(SourceSql, "'", Chr(34))
 
                         strSql = "Insert into CYTEZADataSource (SQLsourcename,dsnName ,SourceType,Sourcepk,SourceName) values('" & ic(strSQLSourceName) & "','" & ic(UCase(strSourceType)) & "','SRC','" & ic(strSourcePk) & "','" & ic(strCompanyName) & "')"
@@ -1276,10 +1276,10 @@ skipEnd:
 
         Dim strSql As String
         Try
-            strSql = "select * from ahamappingsource, ahamodeldata, (select distinct sourcename from ahamappingdata) where rowpk not in (select rowpk from ahamappingdata)"
+            strSql = "select * from CYTEZAMappingSource, CYTEZAModelData, (select distinct sourcename from CYTEZAMappingData) where rowpk not in (select rowpk from CYTEZAMappingData)"
             Dim tbl As DataTable = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
             For Each dr1 In tbl.Rows
-                strSql = "Insert into ahamappingdata ( sourcepk, rowpk, standardpk, modelname, modelversion, sourcename) values('" & ic(dr1("sourcepk").ToString) & "','" & ic(dr1("rowpk").ToString) & "','" & "0" & "','" & ic(dr1("modelName")) & "'," & dr1("ModelVersion") & ",'" & ic(dr1("sourcename")) & "')"
+                strSql = "Insert into CYTEZAMappingData ( sourcepk, rowpk, standardpk, modelname, modelversion, sourcename) values('" & ic(dr1("sourcepk").ToString) & "','" & ic(dr1("rowpk").ToString) & "','" & "0" & "','" & ic(dr1("modelName")) & "'," & dr1("ModelVersion") & ",'" & ic(dr1("sourcename")) & "')"
                 ExecuteSqlinTempDB(strSql)
             Next
         Catch ex As Exception

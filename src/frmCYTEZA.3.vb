@@ -368,7 +368,7 @@ Partial Public Class frmCYTEZA
       Try
          For Each Row In dtCYTEZA.Rows
             If Row("RowPkParent") = strRowPk And Row("Standardpk") = "0" And (Row("accounttype") = cboSourceFilter.Text Or cboSourceFilter.Text = "No Filter") Then
-               ExecuteSqlinTempDB("Update AHAmappingdata set standardpk = '" & Replace(strDestName, "'", "''") & "' " &
+               ExecuteSqlinTempDB("Update CYTEZAMappingData set standardpk = '" & Replace(strDestName, "'", "''") & "' " &
                                   " where rowpk = '" & Replace(Row("Rowpk").ToString, "'", "''") & "'", "default")
                ' The in-memory row is updated along with the database. A row seen again in this
                ' pass then no longer has Standardpk "0" and is not mapped twice.

@@ -478,7 +478,8 @@ Partial Public Class frmCYTEZA
     End Sub
 
     ''' <summary>
-    ''' Shows the data source from the single CYTEZADataSource row; its Sourcepk is kept in strLicGuid.
+    ''' Shows the data source from the single CYTEZADataSource row; its Sourcepk is kept in strLicGuid
+    ''' and its source type in myCYTEZAPointer, which decides the transformation after a save.
     ''' </summary>
     Private Sub showMappingFileInUse()
         Try
@@ -491,6 +492,7 @@ Partial Public Class frmCYTEZA
             For Each rstAHArow In rstCYTEZA.Rows
                 lblMappingSourceName.Text = rstAHArow("sourcename").ToString
                 strLicGuid = rstAHArow("Sourcepk").ToString
+                myCYTEZAPointer.SourceType = rstAHArow("sourcetype").ToString
             Next
 
             ckInactive.Enabled = True

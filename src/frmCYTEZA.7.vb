@@ -362,13 +362,13 @@ Partial Public Class frmCYTEZA
                 ' failure the model load is skipped.
                 If strLoadfiletoDb <> "" Then
                     UpdateStatus("Sorry we had an issue loading the xml file to local tables", "Red")
-                    Exit Try
+                    Return strLoadfiletoDb
                 End If
                 Dim strLoadModel As String = CYTEZAMgmt.LoadCYTEZAModel(isModelUpdate, Nothing)
 
                 If strLoadModel <> "" Then
                     UpdateStatus("Sorry we had an issue loading Model data from Local repository", "Red")
-                    Exit Try
+                    Return strLoadModel
                 End If
 
 
@@ -534,7 +534,7 @@ Partial Public Class frmCYTEZA
     End Sub
 
     ''' <summary>
-    ''' Needs exactly one row in ahadatasource, whose source name picks the file type, subfolder and
+    ''' Needs exactly one row in CYTEZADataSource, whose source name picks the file type, subfolder and
     ''' view. Any other count, or an unrecognised name, exits with a red status.
     ''' </summary>
     Private Sub writeOutTransformationFile(strDir As String, strFname As String)
@@ -549,7 +549,7 @@ Partial Public Class frmCYTEZA
         Dim strRollup1 As String
         Dim strSourcetype As String = ""
         Try
-            Dim dtSource As DataTable = getDatabaseRecords("select SqlSourcename, sourcetype from ahadatasource", My.Settings.dsTmpFile)
+            Dim dtSource As DataTable = getDatabaseRecords("select SqlSourcename, sourcetype from CYTEZADataSource", My.Settings.dsTmpFile)
             If dtSource.Rows.Count = 1 Then
                 Dim strSqlSourceName As String = UCase(dtSource.Rows(0).Item("SqlSourcename").ToString)
                 strSourcetype = UCase(dtSource.Rows(0)("sourcetype").ToString)
