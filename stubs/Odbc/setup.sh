@@ -46,4 +46,10 @@ Username=qqube
 Password=qqube
 CommLog=0
 INI
+# Windows keeps machine DSNs under HKLM\Software\ODBC\ODBC.INI, where Manage Cyteza Source lists
+# them; Mono keeps that key as (lower-case) folders under /etc/mono/registry
+reg=/etc/mono/registry/LocalMachine/software/odbc/odbc.ini
+for dsn in sage50 qqubefinancials; do
+    mkdir -p "$reg/$dsn" 2>/dev/null && echo "<values/>" > "$reg/$dsn/values.xml" || true
+done
 echo "export ODBCINI=$dir/odbc.ini"
