@@ -194,7 +194,9 @@ Public Class frmLicenseMaint
             ' "F", so these rows never appear as grid rows.
             If selectedType = "C" Then selectedType = "M"
 
-            partner = License.getPartnerId(License.MachineGUID)
+            ' The licence belongs to the selected customer's partner (a partner's own id).
+            partner = CInt(ExecuteSqlScalar(License.strLicenseServerdsn, "Select coalesce(partnerid, AssignedByPartnerID, 0) from tblCustomers where customerid = @custid",
+                                            New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@custid", customerid)}))
 
             ' Each module gets a licence row and then a history row as separate statements. If one
             ' throws, the loop stops and modules already done keep their rows.
