@@ -95,9 +95,10 @@ Public Class PartnerSettings
             If Partnerid = 0 Then
                 Exit Sub
             End If
-            ' Logos are cached in the log writer's custom folder; the trailing backslash lets
-            ' the file name be appended directly.
-            Dim strImageFileLocation As String = My.Application.Log.DefaultFileLogWriter.CustomLocation & "\"
+            ' Logos are cached in the log writer's custom folder; the trailing separator lets
+            ' the file name be appended directly (the system's own, since the path reaches the
+            ' native image library).
+            Dim strImageFileLocation As String = My.Application.Log.DefaultFileLogWriter.CustomLocation & Path.DirectorySeparatorChar
             If verifySQLConnection(strLicenseServerdsn) <> enSQLConnection.Successful Then
                 Dim frmHelp As New frmHelp
                 writeOutToLog("**PartnerSettings: No internet Connection " & Now())

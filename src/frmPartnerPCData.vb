@@ -103,7 +103,7 @@ Public Class frmPartnerPCData
 
                 If dt.Rows.Count = 0 Then
                     UpdateStatus("Unable to Retrieve Partner image data.")
-                Else
+                ElseIf Not IsDBNull(dt.Rows(0)("imageBlobFile")) Then
                     Dim strLogoImageName As String = Trim(dt.Rows(0)("logoimagename").ToString)
                     strImageName = lPartnersettings.LogoFilename
 
@@ -114,20 +114,7 @@ Public Class frmPartnerPCData
                     PictureBox1.BackColor = System.Drawing.Color.White
                 End If
 
-                Dim strSql1 As String
-                Dim dtaServers As DataTable
-
-                strSql1 = "Select * from sqlServers where serverType = '" & My.Settings.DevMachine.ToString & "' and partnerid = " & iPartnerId & " order by DSNName "
-                dtaServers = getDatabaseRecordsSQL(License.strLicenseServerdsn, strSql1)
-
-
-                For Each row In dtaServers.Rows
-                    If row("OEMType").ToString = "CYTEZA" Then
-                        Dim stringval As String = cboCYTEZARepo.Items.Add("DSNName").ToString
-                    ElseIf row("OEMType").ToString = "GLX" Then
-                        Dim stringval As String = cboGLXRepo.Items.Add("DSNName").ToString
-                    End If
-                Next
+                ' The repository combos already list this mode's servers (buildServerDropDowns).
                 UpdateCYTEZAModellist(lPartnersettings.cytezaRepositoryConnectionString)
 
                 UpdateStatus("Make Desired Changes...")
@@ -228,7 +215,7 @@ Public Class frmPartnerPCData
                 End If
                 PictureBox1.Image = Image.FromFile(OpenFileDialog1.FileName)
 
-                If InStr(OpenFileDialog1.FileName, "\") Then
+                If InStr(OpenFileDialog1.FileName, Path.DirectorySeparatorChar) Then
                     strImageName = Path.GetFileName(OpenFileDialog1.FileName)
                     ImageChanged = True
                     txtLogo.Visible = False
@@ -261,8 +248,7 @@ Public Class frmPartnerPCData
             ExecuteNonQuery(License.strLicenseServerdsn, strsql, params)
 
             Dim bm As Bitmap = New Bitmap(PictureBox1.Image)
-            Dim strImagePath As String = My.Application.Log.DefaultFileLogWriter.CustomLocation _
-                            + "\" & strImagename
+            Dim strImagePath As String = Path.Combine(My.Application.Log.DefaultFileLogWriter.CustomLocation, strImagename)
 
             If File.Exists(strImagePath) Then
                 File.Delete(strImagePath)
@@ -409,7 +395,7 @@ Public Class frmPartnerPCData
 
             strsql = "Insert into tblPartnerPCdata (partnerid,NameToShow,GlxFormHeader,GLXFormLabel,CYTEZAFormHeader,glxRDFmodeltoLoadwithQBCOA,cytezaRepositorydsn,
                             logoimagename,Summarylevel,PartnerPhone,PartnerEmail,MinAppVersion,ErrRepositoryDsn,glxdatabase,
-                            glxPushahabyDefault,cytezaAutoLoadModel,ahashowmnuNewModel,ahashowmnuOpenFromFile,ahashowmnuDefineNewSource,ahashowmnuManagehierarchy,cytezaOnly) 
+                            glxPushahabyDefault,cytezaAutoLoadModel,ahashowmnuNewModel,ahashowmnuOpenFromFile,ahashowmnuDefineNewSource,ahashowmnuManagehierarchy,ahaonly) 
                      values(" & INextPartnerid & ",'" & ic(txtNameToShow.Text) & "','" & ic(txtGLXFormHeader.Text) & "','" & ic(txtGlxFormLabel.Text) & "','" & ic(txtCYTEZAFormHeader.Text) & "','" & ic(cboDefaultModel.Text) & "','" & ic(Trim(cboCYTEZARepo.Text)) & "','" & ic(strImageName) & "','" & ic(cboGLSummarylevel.Text) & "','" & ic(txtPhone.Text) & "','" & ic(txtEmail.Text) & "','" & ic(cboAppVersion.Text) & "','" & ic(Trim(cboErrorRepo.Text)) & "','" & ic(Trim(cboGLXRepo.Text)) & "'," & 1 & "," & 1 & "," & 1 & "," & 1 & "," & 1 & "," & 1 & "," & 0 & ")"
 
             If ExecuteNonQuerySql_inMSSQL(strsql, License.strLicenseServerdsn, True) <> 0 Then
