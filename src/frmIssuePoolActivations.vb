@@ -155,7 +155,7 @@ Public Class frmIssuePoolActivations
             If MsgBox("OK to assign licenses from Pool?", MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.YesNo, Application.ProductName) = vbYes Then
 
                 strsql = "Select ActivationCode  from tblPartnerLicenses where upper(moduleid) = 'POOL' " &
-                            " and partnerid = " & iPartnerid
+                            " and partnerid = " & cboPartners.SelectedValue
 
                 Dim dttemp As DataTable = modSQLFunctions.getDatabaseRecordsSQL(License.strLicenseServerdsn, strsql)
 

@@ -183,7 +183,7 @@ Public Class frmPartnerMaint
             dgActivations.Columns("LicensedGUID").Visible = False
             dgActivations.Columns("LicensedName").Visible = False
             dgActivations.Columns("Notes").Visible = False
-            dgActivations.Columns("Companyname").ReadOnly = False
+            dgActivations.Columns("CompanyName").ReadOnly = False
             Select Case strFilter
 
 
@@ -195,7 +195,7 @@ Public Class frmPartnerMaint
                        "where pl.CustomerID is null and pl.LicenseGuid Is null and pl.DeactivationDate is Null and pl.partnerId = " & CInt(strID) & " And pl.moduleid = '" & ic(strCurrentModId) & "'"
 
                 Case "AS"
-                    dgActivations.Columns("Companyname").ReadOnly = True
+                    dgActivations.Columns("CompanyName").ReadOnly = True
                     dgActivations.Columns("Notes").Visible = True
                     ' Assigned codes have a customer but no LicenseGuid yet. A missing company
                     ' name is shown as 'New Customer'.
@@ -203,7 +203,7 @@ Public Class frmPartnerMaint
                     "From [tblPartnerLicenses] pl Left Join tblcustomerLicenses cl on  pl.LicenseGuid = cl.LicenseGuid left join tblCustomers c on c.customerid = pl.customerid " &
                     "where pl.CustomerID is not null and pl.LicenseGuid Is null and pl.DeactivationDate is Null  And pl.partnerId = " & CInt(strID) & " And pl.ModuleID = '" & ic(strCurrentModId) & "'"
                 Case "AC"
-                    dgActivations.Columns("Companyname").ReadOnly = True
+                    dgActivations.Columns("CompanyName").ReadOnly = True
                     dgActivations.Columns("LicensedGUID").Visible = True
                     dgActivations.Columns("LicensedName").Visible = True
                     ' Activated codes join customer licences on module as well, skip GuidType 'C',
@@ -484,13 +484,14 @@ Public Class frmPartnerMaint
     End Sub
 
     ''' <summary>
-    ''' The guarded section runs only after a full grid build. It records the current module and
-    ''' whether it can be pooled, then reloads the codes.
+    ''' The guarded section runs only after a full grid build, and not while the form is being
+    ''' disposed (Mono clears the grid's rows then). It records the current module and whether it
+    ''' can be pooled, then reloads the codes.
     ''' </summary>
     Private Sub dgLicenseGuid_SelectionChanged(sender As Object, e As System.EventArgs) Handles dgLicenseGuid.SelectionChanged
 
         Try
-            If bGridComplete Then
+            If bGridComplete AndAlso Not Disposing Then
                 If dgLicenseGuid.CurrentRow.Cells("moduleId").Value IsNot Nothing Then
                     strCurrentModId = dgLicenseGuid.CurrentRow.Cells("moduleId").Value.ToString
 
