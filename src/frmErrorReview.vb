@@ -139,9 +139,9 @@ Public Class frmErrorReview
             cboPartners.ValueMember = "Partnerid"
 
             For X As Integer = 0 To cboPartners.Items.Count - 1
-                ' Row(0) is customerid, the first column of the query, compared against the stored
-                ' partner id; if several items match, the last one stays selected.
-                If DirectCast(cboPartners.Items(X), DataRowView).Row(0).ToString = tmpPartnerid.ToString Then
+                ' The row's partnerid is compared against the stored partner id; if several items
+                ' match, the last one stays selected.
+                If DirectCast(cboPartners.Items(X), DataRowView).Row("partnerid").ToString = tmpPartnerid.ToString Then
                     cboPartners.SelectedIndex = X
                 End If
             Next
