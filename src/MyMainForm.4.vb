@@ -206,12 +206,12 @@ Partial Public Class MyMainForm
 
             ' Every pointer row is tagged with GUIDType 'F' and module '17', whatever company type
             ' it came from.
-            sSQL = " Select distinct Sourcepk , sourcename, 'F' as GUIDType , '17' as moduleid from ahapointers" & strw
+            sSQL = " Select distinct Sourcepk as pk, sourcename as CompanyName, 'F' as GUIDType , '17' as moduleid from ahapointers" & strw
             Dim dtServer As New DataTable
             dtServer = getDatabaseRecordsSQL(lPartnerSettings.cytezaRepositoryConnectionString, sSQL)
 
             Dim dtSelect As DataTable
-            dtSelect = dtServer.Copy
+            dtSelect = dtClient.Copy
 
             dtSelect.Merge(dtServer)
 
