@@ -194,9 +194,11 @@ Public Class frmLicenseMaint
             ' "F", so these rows never appear as grid rows.
             If selectedType = "C" Then selectedType = "M"
 
-            ' The licence belongs to the selected customer's partner (a partner's own id).
-            partner = CInt(ExecuteSqlScalar(License.strLicenseServerdsn, "Select coalesce(partnerid, AssignedByPartnerID, 0) from tblCustomers where customerid = @custid",
-                                            New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@custid", customerid)}))
+            ' The licence belongs to the selected customer's partner (a partner's own id), else to
+            ' the admin machine's partner.
+            partner = CInt(ExecuteSqlScalar(License.strLicenseServerdsn, "Select coalesce(partnerid, AssignedByPartnerID, @admin) from tblCustomers where customerid = @custid",
+                                            New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@custid", customerid),
+                                                New SqlClient.SqlParameter("@admin", License.getPartnerId(License.MachineGUID))}))
 
             ' Each module gets a licence row and then a history row as separate statements. If one
             ' throws, the loop stops and modules already done keep their rows.
