@@ -146,7 +146,8 @@ Public Class LicenseManagement
             If verifyCustomerGUID(strMachineGuid) <> 0 Then Return -1
             Dim iNewCustId As Integer = toInteger(strCustId)
             If iNewCustId <> 0 Then
-                If getDatabaseRecordsSQL(strLicenseServerdsn, "Select customerid from tblCustomers where customerid = " & iNewCustId).Rows.Count = 0 Then Return -3
+                If getParameterizedRecordsSQL(strLicenseServerdsn, "Select customerid from tblCustomers where customerid = @custid",
+                                              New List(Of SqlParameter) From {New SqlParameter("@custid", iNewCustId)}).Rows.Count = 0 Then Return -3
             Else
                 iNewCustId = CInt(ExecuteSqlScalar(strLicenseServerdsn, "Select isnull(max(customerid),0) + 1 from tblCustomers", Nothing))
                 ExecuteNonQuery(strLicenseServerdsn, "Insert into tblCustomers (customerid, companyname, ContactName, ContactEmail, AssignedByPartnerID, consultantid, CustomerSince, betaOnly) " &
@@ -234,8 +235,15 @@ Public Class LicenseManagement
             If getActiveGuid() = "MACHINE" Then
                 strCompany = GetCustomerName()
             Else
-                Dim dtFile As DataTable = getDatabaseRecords("Select CompanyName from tblFilesInUse where ActiveFileGUID = '" & ic(getActiveGuid()) & "'", My.Settings.dsInformationWarehouse)
-                If dtFile.Rows.Count > 0 Then strCompany = dtFile.Rows(0)("CompanyName").ToString
+                Using cn As New VistaDB.Provider.VistaDBConnection(My.Settings.dsInformationWarehouse)
+                    cn.Open()
+                    Using cmd As New VistaDB.Provider.VistaDBCommand("Select CompanyName from tblFilesInUse where ActiveFileGUID = @guid", cn)
+                        cmd.Parameters.AddWithValue("@guid", getActiveGuid())
+                        Using rdrFile As VistaDB.Provider.VistaDBDataReader = cmd.ExecuteReader()
+                            If rdrFile.Read() Then strCompany = rdrFile("CompanyName").ToString
+                        End Using
+                    End Using
+                End Using
             End If
         Catch ex As Exception
             writeOutToLog(ex, False, "Error in CaptureLoginAccess")

@@ -247,7 +247,7 @@ Partial Public Class MyMainForm
             ' Partners and trial users always start a new model. Other users get their cloud model
             ' only when autoload is on.
             If Not License.isPartner(License.MachineGUID) And Not isTrialMode Then
-                If cytezaAutoloadModel Then
+                If lPartnerSettings.cytezaAutoLoadModel Then
                     clsCytezaForm.OpenExistingModelFromCloudToolStripMenuItem_Click(Nothing, Nothing)
                 End If
             Else

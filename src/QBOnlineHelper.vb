@@ -67,10 +67,10 @@ Public Class QBOnlineHelper
                 Dim startRow As Integer = 1
                 Dim pageSize As Integer = 100
                 Dim numberOfRows As Integer = 0
-                ' Paging needs the row count of queryTable first. queryString must not already
-                ' contain StartPosition or MaxResults, because those clauses are appended to it
-                ' here.
-                Dim countQuery = "SELECT COUNT(*) FROM " & queryTable
+                ' Paging needs the row count of queryString's rows first (its WHERE included).
+                ' queryString must not already contain StartPosition or MaxResults, because those
+                ' clauses are appended to it here.
+                Dim countQuery = "SELECT COUNT(*) " & queryString.Substring(queryString.IndexOf("FROM", StringComparison.OrdinalIgnoreCase))
                 numberOfRows = getCount(Of t)(countQuery, _authTicketInfo)
 
 
