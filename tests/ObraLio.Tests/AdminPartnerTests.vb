@@ -9,35 +9,11 @@ Imports System.IO
 Public Class AdminPartnerTests
     Implements IDisposable
 
-    Private ReadOnly mOldLicenseServer As String = Global.ObraLio.My.MySettings.Default.LicenseServerdsn
     Private ReadOnly mOldDevMachine As String = Global.ObraLio.My.MySettings.Default.DevMachine
 
-    Private ReadOnly mFailures As New List(Of Exception)
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = mOldLicenseServer
         Global.ObraLio.My.MySettings.Default.DevMachine = mOldDevMachine
-        If mFailures.Count > 0 Then Throw New AggregateException(mFailures)
     End Sub
-
-    ''' <summary>
-    ''' Works a dialog once from its own message loop, so the dialogs it opens in turn are answered
-    ''' too, then closes it; a failed check fails the test.
-    ''' </summary>
-    Private Function inDialog(Of T As Form)(ByVal oWork As Action(Of T)) As Func(Of Form, Boolean)
-        Dim oDone As New HashSet(Of Form)
-        Return Function(f)
-                   If oDone.Add(f) Then f.BeginInvoke(Sub()
-                                                           Try
-                                                               oWork(CType(f, T))
-                                                           Catch ex As Exception
-                                                               mFailures.Add(ex)
-                                                           End Try
-                                                           f.Close()
-                                                       End Sub)
-                   Return True
-               End Function
-    End Function
 
     Private Shared Sub clickMenu(ByVal oMain As MyMainForm, ByVal strHandler As String)
         CallMethod(oMain, strHandler, oMain, EventArgs.Empty)
@@ -49,15 +25,8 @@ Public Class AdminPartnerTests
     ''' session's licence database, as on a licensed machine.
     ''' </summary>
     Private Shared Function mainForm(ByVal oSession As LicensedSession) As MyMainForm
-        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = oSession.LicenseDsn
-        Dim oForms As Object = GetType(MyMainForm).Assembly.GetType("ObraLio.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
-        Dim oMain As MyMainForm = CType(oForms.GetType.GetProperty("MyMainForm").GetValue(oForms), MyMainForm)
-        oMain.License = oSession.License
-        oMain.lPartnerSettings = oSession.PartnerSettings
-        oMain.iCustId = oSession.License.GetCustomerId()
-        oMain.iPartnerId = oSession.License.getPartnerId(oSession.License.MachineGUID)
-        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-        SetField(oMain, "frmisInitized", True)
+        UseLicenceServer(oSession.LicenseDsn)
+        Dim oMain As MyMainForm = oSession.NewMainWindow(bDefaultInstance:=True)
         UpdateSysParms("MACHINE", "iPartnerId", CStr(oMain.iPartnerId), "")
         UpdateSysParms("MACHINE", "TempDirectory", NewTempDir(), "")
         Return oMain
@@ -76,10 +45,6 @@ Public Class AdminPartnerTests
 
     Private Shared Function rows(ByVal strDsn As String, ByVal strSql As String) As DataRow()
         Return LicensedSession.Query(strDsn, strSql).Rows.Cast(Of DataRow).ToArray
-    End Function
-
-    Private Shared Function cells(ByVal oGrid As DataGridView, ByVal strColumn As String) As String
-        Return String.Join(",", oGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(strColumn).Value)))
     End Function
 
     Private Shared Function items(ByVal oList As ListControl, ByVal strColumn As String) As String
@@ -114,7 +79,7 @@ Public Class AdminPartnerTests
         Dim oMain As MyMainForm = mainForm(oSession)
         Dim strOptions As String = "", strGranted As String = "", strRevoked As String = "", strFiles As String = ""
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmLicenseMaint") = inDialog(Of frmLicenseMaint)(
+            oWatch.InDialog(Of frmLicenseMaint)(
                 Sub(f)
                     strOptions = f.cboCompany.Text & ": " & items(f.lbLicenseOptions, "ModuleName")
                     f.lbLicenseOptions.SelectedIndex = f.lbLicenseOptions.FindStringExact("QuickBooks Online")
@@ -124,11 +89,11 @@ Public Class AdminPartnerTests
                     f.btnDelete.PerformClick()
                     strRevoked = items(f.lbLicenseCompany, "ModuleName")
                     f.btAdd.PerformClick()
-                    strFiles = cells(f.dgCompany, "QBCompanyName_machinename")
+                    strFiles = GridColumn(f.dgCompany, "QBCompanyName_machinename")
                 End Sub)
-            oWatch.Handlers("frmQBMaintAdd") = inDialog(Of frmQBMaintAdd)(
+            oWatch.InDialog(Of frmQBMaintAdd)(
                 Sub(f)
-                    Assert.Equal("ACME-FILE", cells(f.dgLicenseGuid, "ActiveFileGuid"))
+                    Assert.Equal("ACME-FILE", GridColumn(f.dgLicenseGuid, "ActiveFileGuid"))
                     f.cbLicenses.SelectedValue = "2"
                     f.btSave.PerformClick()
                 End Sub)
@@ -155,7 +120,7 @@ Public Class AdminPartnerTests
         Dim strStatus As String = ""
         Using oWatch As New DialogWatcher
             oWatch.Answers("OK to add Activation codes") = "Yes"
-            oWatch.Handlers("frmIssuePartnerActivations") = inDialog(Of frmIssuePartnerActivations)(
+            oWatch.InDialog(Of frmIssuePartnerActivations)(
                 Sub(f)
                     f.cboPartners.SelectedValue = 5
                     For Each strModule As String() In {New String() {"15", "3"}, New String() {"2", "1"}, New String() {"POOL", "2"}}
@@ -183,12 +148,12 @@ Public Class AdminPartnerTests
         Dim oMain As MyMainForm = mainForm(oSession)
         Dim strPartner As String = "", strStatus As String = ""
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmPartnerNew") = inDialog(Of frmPartnerNew)(
+            oWatch.InDialog(Of frmPartnerNew)(
                 Sub(f)
                     Assert.Equal("NewCo", f.cboCustomer.Text)
                     f.BtnNext.PerformClick()
                 End Sub)
-            oWatch.Handlers("frmPartnerPCData") = inDialog(Of frmPartnerPCData)(
+            oWatch.InDialog(Of frmPartnerPCData)(
                 Sub(f)
                     strPartner = f.lblPartnerName.Text & " " & f.lblPID.Text
                     CallMethod(f, "lblAddNewServer_Click", f.lblAddNewGLXDB, EventArgs.Empty)
@@ -198,7 +163,7 @@ Public Class AdminPartnerTests
                     strStatus = f.Statusbar.Text
                 End Sub)
             ' the new partner's servers, entered in the form its "Add New" links open
-            oWatch.Handlers("frmSQLServers") = inDialog(Of frmSQLServers)(
+            oWatch.InDialog(Of frmSQLServers)(
                 Sub(f)
                     For Each strServer As String() In {New String() {"NEWGLX", "GLX"}, New String() {"NEWCYT", "CYTEZA"}, New String() {"NEWERR", "ERR"}}
                         f.txtDSNName.Text = strServer(0) : f.cboServerType.Text = "PROD" : f.cboOemType.Text = strServer(1)
@@ -261,11 +226,7 @@ Public Class AdminPartnerTests
         Next
         Using oWatch As New DialogWatcher
             ' the input box
-            oWatch.Handlers("Form") = Function(f)
-                                          f.Controls.OfType(Of TextBox).Single.Text = "2024"
-                                          Return False
-                                      End Function
-            oWatch.Answers("Input Max Year for GL") = "OK"
+            oWatch.InputText("2024")
             clickMenu(oMain, "UpdateGLTransactionYearToolStripMenuItem_Click")
             Assert.True(oWatch.SawText("GL Transaction Dates Updated Successfully"))
         End Using
@@ -281,9 +242,9 @@ Public Class AdminPartnerTests
         Dim strSteps As New List(Of String)
         Using oWatch As New DialogWatcher
             oWatch.Answers("OK To Delete Note?") = "Yes"
-            oWatch.Handlers("frmReleaseNoteAdmin") = inDialog(Of frmReleaseNoteAdmin)(
+            oWatch.InDialog(Of frmReleaseNoteAdmin)(
                 Sub(f)
-                    Dim fnState As Action = Sub() strSteps.Add(String.Join(",", f.cboVersion.Items.Cast(Of Object)) & ": " & cells(f.dgNotes, "Note"))
+                    Dim fnState As Action = Sub() strSteps.Add(String.Join(",", f.cboVersion.Items.Cast(Of Object)) & ": " & GridColumn(f.dgNotes, "Note"))
                     f.cboVersion.Text = "1.1" : f.txtlistOrder.Text = "1" : f.txtNote.Text = "Faster uploads"
                     f.btnAdd.PerformClick()
                     fnState()
@@ -313,16 +274,16 @@ Public Class AdminPartnerTests
         LicensedSession.Run(oSession.GlxDsn, "Insert into miscCounts (PeerComparisonGUID, ValueName, [Date], [Value]) values ('CO-1', 'Employees', '2024-01-31', 12)")
         Dim strGrid As String = ""
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmCounts") = inDialog(Of frmCounts)(
+            oWatch.InDialog(Of frmCounts)(
                 Sub(f)
-                    Assert.Equal("Alpha: Employees", f.cboCompanies.Text & ": " & cells(f.dgValues, "ValueName"))
+                    Assert.Equal("Alpha: Employees", f.cboCompanies.Text & ": " & GridColumn(f.dgValues, "ValueName"))
                     f.cboValueName.Text = "Customers" : f.txtValue.Text = "40"
                     f.btnAdd.PerformClick()
                     f.dgValues.CurrentCell = f.dgValues.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ValueName").Value) = "Employees").Cells(0)
                     CallMethod(f, "dgValues_DoubleClick", f.dgValues, EventArgs.Empty)
                     f.txtValue.Text = "15"
                     f.btnUpdate.PerformClick()
-                    strGrid = cells(f.dgValues, "ValueName") & "/" & cells(f.dgValues, "Value")
+                    strGrid = GridColumn(f.dgValues, "ValueName") & "/" & GridColumn(f.dgValues, "Value")
                 End Sub)
             clickMenu(oMain, "MiscCountsToolStripMenuItem_Click")
             Assert.True(noErrorShown(oWatch))
@@ -347,7 +308,7 @@ Public Class AdminPartnerTests
             oWatch.Answers("License will be permanatly deleted") = "Yes"
             oWatch.Answers("Return Code to Activation Pool?") = "Yes"
             oWatch.Answers("OK to assign licenses from Pool?") = "Yes"
-            oWatch.Handlers("frmPartnerMaint") = inDialog(Of frmPartnerMaint)(
+            oWatch.InDialog(Of frmPartnerMaint)(
                 Sub(f)
                     ' each module's available / assigned / activated codes; a clicked count lists its codes
                     Dim fnWork As Action(Of String, String) = Sub(strColumn, strCode)
@@ -358,25 +319,25 @@ Public Class AdminPartnerTests
                                                                  CallMethod(f, "dgActivations_CellDoubleClick", f.dgActivations, New DataGridViewCellEventArgs(0, oRow.Index))
                                                                  strSteps.Add(String.Join("/", {"ActivationsRemaining", "Assigned", "Activated"}.Select(Function(c) f.dgLicenseGuid.Rows(0).Cells(c).Value)))
                                                              End Sub
-                    strSteps.Add(cells(f.dgLicenseGuid, "ModuleName") & " " & String.Join("/", {"ActivationsRemaining", "Assigned", "Activated"}.Select(Function(c) f.dgLicenseGuid.Rows(0).Cells(c).Value)))
+                    strSteps.Add(GridColumn(f.dgLicenseGuid, "ModuleName") & " " & String.Join("/", {"ActivationsRemaining", "Assigned", "Activated"}.Select(Function(c) f.dgLicenseGuid.Rows(0).Cells(c).Value)))
                     fnWork("ActivationsRemaining", Available)
                     fnWork("Activated", Activated)
                     fnWork("Assigned", Assigned)
                     f.PoolActivationsToolStripMenuItem.PerformClick()
                     strSteps.Add(String.Join(",", f.dgLicenseGuid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("ModuleName").Value & " " & r.Cells("ActivationsRemaining").Value)))
                 End Sub)
-            oWatch.Handlers("frmPartnerActivate") = inDialog(Of frmPartnerActivate)(
+            oWatch.InDialog(Of frmPartnerActivate)(
                 Sub(f)
                     f.cboAssignTo.SelectedValue = 2
                     f.txtNotes.Text = "second file"
                     f.btnAssign.PerformClick()
                 End Sub)
-            oWatch.Handlers("frmPartnerDeactivate") = inDialog(Of frmPartnerDeactivate)(
+            oWatch.InDialog(Of frmPartnerDeactivate)(
                 Sub(f)
                     Assert.Equal("Acme", f.lblCompanyName.Text)
                     If f.btnDeactivate.Visible Then f.btnDeactivate.PerformClick() Else f.btnPoolReturn.PerformClick()
                 End Sub)
-            oWatch.Handlers("frmIssuePoolActivations") = inDialog(Of frmIssuePoolActivations)(
+            oWatch.InDialog(Of frmIssuePoolActivations)(
                 Sub(f)
                     f.cboModules.SelectedValue = "17"
                     CallMethod(f, "cboModules_SelectionChangeCommitted", f.cboModules, EventArgs.Empty)
@@ -428,9 +389,9 @@ Public Class AdminPartnerTests
         Dim oMain As MyMainForm = mainForm(oSession)
         Dim strSteps As New List(Of String)
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmConsultantLicenses") = inDialog(Of frmConsultantLicenses)(
+            oWatch.InDialog(Of frmConsultantLicenses)(
                 Sub(f)
-                    Dim fnState As Action = Sub() strSteps.Add(f.cboConsultant.Text & ": " & cells(f.dgLicenseOptions, "CompanyName") & " / " & cells(f.dglicenseCompany, "lcCompanyName"))
+                    Dim fnState As Action = Sub() strSteps.Add(f.cboConsultant.Text & ": " & GridColumn(f.dgLicenseOptions, "CompanyName") & " / " & GridColumn(f.dglicenseCompany, "lcCompanyName"))
                     fnState()
                     f.btnAddDel.PerformClick()
                     fnState()
@@ -443,7 +404,7 @@ Public Class AdminPartnerTests
                     fnState()
                 End Sub)
             ' the partner's customer Books & Co is made a consultant
-            oWatch.Handlers("frmConsultantMaint") = inDialog(Of frmConsultantMaint)(
+            oWatch.InDialog(Of frmConsultantMaint)(
                 Sub(f)
                     Dim oRow As DataGridViewRow = f.dgCustomers.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("CompanyName").Value) = "Books & Co")
                     f.dgCustomers.CurrentCell = oRow.Cells("CompanyName")
@@ -466,13 +427,13 @@ Public Class AdminPartnerTests
         Dim strSteps As New List(Of String)
         Using oWatch As New DialogWatcher
             oWatch.Answers("permantly Deleted") = "Yes"
-            oWatch.Handlers("frmSQLServers") = inDialog(Of frmSQLServers)(
+            oWatch.InDialog(Of frmSQLServers)(
                 Sub(f)
                     Dim fnPick As Action(Of String) = Sub(strDsn)
                                                           f.dgServers.CurrentCell = f.dgServers.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("DSNName").Value) = strDsn).Cells("DSNName")
                                                           CallMethod(f, "dgServers_DoubleClick", f.dgServers, EventArgs.Empty)
                                                       End Sub
-                    strSteps.Add(cells(f.dgServers, "DSNName"))
+                    strSteps.Add(GridColumn(f.dgServers, "DSNName"))
                     ' a stored server connects with its decrypted password
                     fnPick("GLXDB")
                     f.btnTest.PerformClick()
@@ -497,7 +458,7 @@ Public Class AdminPartnerTests
                     strSteps.Add(f.statusbar.Text & " " & oSecurity.DecryptData(rows(oSession.LicenseDsn, "Select pword from SQLServers where DSNName = 'SRCDB'").Single()(0).ToString))
                     fnPick("SRCDB")
                     f.btnDelete.PerformClick()
-                    strSteps.Add(f.statusbar.Text & " " & cells(f.dgServers, "DSNName"))
+                    strSteps.Add(f.statusbar.Text & " " & GridColumn(f.dgServers, "DSNName"))
                 End Sub)
             clickMenu(oMain, "ManageServersToolStripMenuItem1_Click")
             Assert.True(noErrorShown(oWatch))
@@ -515,7 +476,7 @@ Public Class AdminPartnerTests
         File.WriteAllBytes(strNewLogo, logo(Color.Blue))
         Dim strStatus As String = "", strShownLogo As String = ""
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmPartnerPCData") = inDialog(Of frmPartnerPCData)(
+            oWatch.InDialog(Of frmPartnerPCData)(
                 Sub(f)
                     strShownLogo = colourOf(f.PictureBox1.Image)
                     Assert.Equal("GLXDB", f.cboGLXRepo.Text)
@@ -526,11 +487,7 @@ Public Class AdminPartnerTests
                     strStatus = f.Statusbar.Text
                 End Sub)
             ' the logo picked with "Update Image"
-            oWatch.Handlers("DialogForm") = inDialog(Of Form)(
-                Sub(f)
-                    DialogWatcher.allControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strNewLogo
-                    DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                End Sub)
+            oWatch.PickFile(strNewLogo)
             clickMenu(oMain, "ManagePartnerScreensToolStripMenuItem_Click")
             Assert.True(noErrorShown(oWatch))
         End Using
@@ -567,14 +524,14 @@ Public Class AdminPartnerTests
         Dim strSteps As New List(Of String)
         Using oWatch As New DialogWatcher
             oWatch.Answers("OK to Delete File(s)") = "Yes"
-            oWatch.Handlers("frmErrorReview") = inDialog(Of frmErrorReview)(
+            oWatch.InDialog(Of frmErrorReview)(
                 Sub(f)
-                    strSteps.Add(f.cboPartners.Text & ": " & String.Join(",", cells(f.dgErrors, "ErrorMsg").Split(","c).OrderBy(Function(m) m)))
+                    strSteps.Add(f.cboPartners.Text & ": " & String.Join(",", GridColumn(f.dgErrors, "ErrorMsg").Split(","c).OrderBy(Function(m) m)))
                     f.dgErrors.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("FileName").Value) = "logs.zip").Cells("Action").Value = True
                     f.btnSavetoDisk.PerformClick()
                     strSteps.Add(f.Statusbar.Text)
                     f.BtnDelete.PerformClick()
-                    strSteps.Add(f.Statusbar.Text & ": " & cells(f.dgErrors, "ErrorMsg"))
+                    strSteps.Add(f.Statusbar.Text & ": " & GridColumn(f.dgErrors, "ErrorMsg"))
                 End Sub)
             clickMenu(oMain, "ReviewErrorsToolStripMenuItem_Click")
             Assert.True(noErrorShown(oWatch))
@@ -620,8 +577,8 @@ Public Class AdminPartnerTests
         Dim oMain As MyMainForm = mainForm(oSession)
         Dim strSettings As String = "", strModel As String = ""
         Using oWatch As New DialogWatcher
-            oWatch.Handlers("frmPartnerPCData") = inDialog(Of frmPartnerPCData)(Sub(f) strSettings = f.txtNameToShow.Text & "," & f.cboGLXRepo.Text & "," & f.btnSave.Enabled)
-            oWatch.Handlers("frmCYTEZAModel") = inDialog(Of frmCYTEZAModel)(Sub(f) strModel = f.Statusbar.Text)
+            oWatch.InDialog(Of frmPartnerPCData)(Sub(f) strSettings = f.txtNameToShow.Text & "," & f.cboGLXRepo.Text & "," & f.btnSave.Enabled)
+            oWatch.InDialog(Of frmCYTEZAModel)(Sub(f) strModel = f.Statusbar.Text)
             clickMenu(oMain, "CustomizeElveNixReadOnlyToolStripMenuItem_Click")
             clickMenu(oMain, "ManageModelreadOnlyToolStripMenuItem_Click")
             Assert.True(noErrorShown(oWatch))

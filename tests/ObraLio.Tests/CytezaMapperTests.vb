@@ -7,14 +7,7 @@ Imports System.Data.SqlClient
 ''' handlers, with the result read from its trees, the files it writes and the repository tables.
 ''' </summary>
 Public Class CytezaMapperTests
-    Implements IDisposable
     Private Const CompanyGuid As String = "GUID-ACME"
-    Private ReadOnly mOldLicenseServer As String = Global.ObraLio.My.MySettings.Default.LicenseServerdsn
-
-    ''' <summary>The licence server setting goes back to the shipped one (where nothing listens) after each test.</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = mOldLicenseServer
-    End Sub
 
     ''' <summary>
     ''' Model TestModel version 1 on the CYTEZA repository, company Acme Co (a bank account, sales with
@@ -22,8 +15,7 @@ Public Class CytezaMapperTests
     ''' </summary>
     Private Shared Function newSession(Optional ByVal bCytezaOnly As Boolean = False, Optional ByVal bIsPartner As Boolean = True) As LicensedSession
         Dim oSession As New LicensedSession(bIsPartner:=bIsPartner, bCytezaOnly:=bCytezaOnly)
-        ' as on a licensed machine: forms that make their own LicenseManagement read the setting
-        Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = oSession.LicenseDsn
+        UseLicenceServer(oSession.LicenseDsn)
         ' the folders the machine keeps its CYTEZA files and temporary databases in
         UpdateSysParms("MACHINE", "CYTEZA File-Directory", NewTempDir())
         UpdateSysParms("MACHINE", "TempDirectory", NewTempDir())
@@ -36,8 +28,7 @@ Public Class CytezaMapperTests
             LicensedSession.Run(oSession.GlxDsn, "Insert into ChartOfAccounts (ActiveFileGUID, AccountListID, AccountNumber, AccountName, AccountType, FullName, Balance, Active, ParentRefListId, LastUpdated) values (@guid, @id, @nbr, @name, @type, @name, 10, 1, @parent, GETDATE())",
                 New SqlParameter("@guid", CompanyGuid), New SqlParameter("@id", strRow(0)), New SqlParameter("@nbr", strRow(1)), New SqlParameter("@name", strRow(2)), New SqlParameter("@type", strRow(3)), New SqlParameter("@parent", strRow(4)))
         Next
-        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, '16', 'Acme Co', 'U', 1, GETDATE(), 5, 0)",
-            New SqlParameter("@guid", CompanyGuid))
+        oSession.AddLicence(CompanyGuid, "16", "Acme Co", "U")
         Return oSession
     End Function
 
@@ -52,41 +43,31 @@ Public Class CytezaMapperTests
         Next
     End Sub
 
-    Private Shared Function openMapper(ByVal oSession As LicensedSession, Optional ByVal iPartnerId As Integer = LicensedSession.PartnerId) As frmCYTEZA
+    Friend Shared Function openMapper(ByVal oSession As LicensedSession, Optional ByVal iPartnerId As Integer = LicensedSession.PartnerId) As frmCYTEZA
         Dim frm As New frmCYTEZA(Nothing, True, "licensed", "", "PROD", iPartnerId, oSession.GlxDsn, oSession.CytezaDsn)
         frm.Show()
         Application.DoEvents()
         Return frm
     End Function
 
+    ''' <summary>Picks a reporting model, then a source of accounts, in the mapper's combos as the user does.</summary>
+    Private Shared Sub pickModel(ByVal frm As frmCYTEZA, ByVal strModel As String)
+        frm.cboRollupDef.SelectedValue = strModel
+        CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+    End Sub
+
+    Friend Shared Sub pickSource(ByVal frm As frmCYTEZA, ByVal strSource As String)
+        frm.cboSource.SelectedItem = strSource
+        CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+    End Sub
+
     ''' <summary>Picks TestModel and loads Acme Co from the partner site, as the two combos do.</summary>
     Private Shared Function openAcme(ByVal oSession As LicensedSession, ByVal oWatcher As DialogWatcher) As frmCYTEZA
-        oWatcher.Handlers("FrmCYTEZAImport") = whenShown(Of FrmCYTEZAImport)(Sub(f) f.BtnImport.PerformClick())
+        oWatcher.InDialog(Of FrmCYTEZAImport)(Sub(f) f.BtnImport.PerformClick())
         Dim frm As frmCYTEZA = openMapper(oSession)
-        frm.cboRollupDef.SelectedValue = "TestModel"
-        CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
-        frm.cboSource.SelectedItem = "From a Partner site"
-        CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+        pickModel(frm, "TestModel")
+        pickSource(frm, "From a Partner site")
         Return frm
-    End Function
-
-    ''' <summary>
-    ''' A dialog handler that works a dialog once, from the dialog's own message loop (so the
-    ''' dialogs it opens in turn are answered too); the action closes the dialog or leaves it open.
-    ''' </summary>
-    Private Shared Function whenShown(Of T As Form)(ByVal oAction As Action(Of T)) As Func(Of Form, Boolean)
-        Dim oDone As New HashSet(Of Form)
-        Return Function(f)
-                   If oDone.Add(f) Then f.BeginInvoke(Sub()
-                                                           Try
-                                                               oAction(DirectCast(f, T))
-                                                           Catch ex As Exception
-                                                               Console.WriteLine(ex)
-                                                               f.Close()
-                                                           End Try
-                                                       End Sub)
-                   Return True
-               End Function
     End Function
 
     ''' <summary>Drops a source account on a model node, as the tree raises DragDrop over that node.</summary>
@@ -108,16 +89,6 @@ Public Class CytezaMapperTests
         Return Nothing
     End Function
 
-    ''' <summary>Every node as its path, e.g. "Income/Revenue/4000 - Sales".</summary>
-    Private Shared Function nodePaths(ByVal oNodes As TreeNodeCollection) As List(Of String)
-        Dim oList As New List(Of String)
-        For Each oNode As TreeNode In oNodes
-            oList.Add(oNode.Text)
-            oList.AddRange(nodePaths(oNode.Nodes).Select(Function(s) oNode.Text & "/" & s))
-        Next
-        Return oList
-    End Function
-
     ''' <summary>RowPk → StandardPk of the local mapping.</summary>
     Private Shared Function localMappings() As Dictionary(Of String, String)
         Return getDatabaseRecords("Select RowPk, StandardPk from CYTEZAMappingData", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows.Cast(Of DataRow).
@@ -132,9 +103,7 @@ Public Class CytezaMapperTests
     Public Sub OpenMapperFromTheMainWindowStartsANewModelOnTheRepositoryModels()
         Dim oSession As LicensedSession = newSession()
         ExecuteSqlinTempDB("Insert into CYTEZAMappingData (SourcePk, RowPk, StandardPk) values ('OLD', 'R1', '0')")
-        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
-        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-        SetField(oMain, "frmisInitized", True)
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
         Dim oModels As New List(Of String), oSources As New List(Of String), strRepository As String = ""
         Using oWatcher As New DialogWatcher
             oWatcher.Handlers("frmCYTEZA") = Function(f)
@@ -159,14 +128,14 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openAcme(oSession, oWatcher)
             ' the model tree holds the repository model; the source tree the company's unmapped profit and loss accounts
-            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Bank", "Income", "Income/Revenue", "Expenses", "Expenses/Expense"}, nodePaths(frm.tvMapping.Nodes))
-            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Bank", "Income", "Income/Revenue", "Expenses", "Expenses/Expense"}, NodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
 
             ' an account dropped on a model line takes its sub-accounts with it
             dragToModel(frm, "4000 - Sales", "Revenue")
             dragToModel(frm, "6000 - Rent", "Expense")
-            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Expense", "Expenses/Expense/6000 - Rent"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Expense", "Expenses/Expense/6000 - Rent"}, NodePaths(frm.tvMapping.Nodes))
             Assert.Equal("4000", localMappings()("A3"))
 
             CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
@@ -206,8 +175,8 @@ Public Class CytezaMapperTests
             Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
             Assert.Equal("TestModel.rdef - Version: 2", frm.lblRollupDefName.Text)
             ' the saved mappings come back on the new version; the account of the dropped line is unmapped again
-            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Occupancy"}, nodePaths(frm.tvMapping.Nodes))
-            Assert.Equal({"6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Occupancy"}, NodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"6000 - Rent"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Equal("0", localMappings()("A4"))
             Assert.Equal(1, oWatcher.Seen.Count)
             ' saving stores the mapping under the new version
@@ -233,7 +202,7 @@ Public Class CytezaMapperTests
             Assert.Equal("Income Statement", frm.cboFilter.Text)
             runConfirmed(frm, oWatcher, "ByAccountNumberToolStripMenuItem_Click")
             Assert.Equal({"A1=0", "A2=4000", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
-            Assert.Equal({"4010 - Online Sales"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"4010 - Online Sales"}, NodePaths(frm.tvDataSource.Nodes))
 
             ' by category: the account type names the model line (each run shows the default filter again)
             frm.cboFilter.Text = "None"
@@ -250,14 +219,10 @@ Public Class CytezaMapperTests
             frm.cboFilter.Text = "None"
             runConfirmed(frm, oWatcher, "ByParentToolStripMenuItem_Click")
             Assert.Equal({"A1=0", "A2=4000", "A3=4000", "A4=0"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
-            Assert.Equal({"Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales"}, nodePaths(frm.tvMapping.Nodes).Where(Function(s) s.Contains(" - ")))
+            Assert.Equal({"Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales"}, NodePaths(frm.tvMapping.Nodes).Where(Function(s) s.Contains(" - ")))
 
             ' find highlights the model nodes whose text holds the words
-            oWatcher.Handlers("Form") = Function(f)
-                                            DialogWatcher.allControls(f).OfType(Of TextBox).First.Text = "sales"
-                                            DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-                                            Return True
-                                        End Function
+            oWatcher.InputText("sales")
             CallMethod(frm, "FindToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal(Drawing.Color.SkyBlue, findNode(frm.tvMapping.Nodes, "4010 - Online Sales").BackColor)
             Assert.Equal(Drawing.Color.White, findNode(frm.tvMapping.Nodes, "Revenue").BackColor)
@@ -266,7 +231,7 @@ Public Class CytezaMapperTests
             frm.cboFilter.Text = "None"
             runConfirmed(frm, oWatcher, "UnmapAllAccountsToolStripMenuItem_Click")
             Assert.True(localMappings().Values.All(Function(s) s = "0"))
-            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"4000 - Sales", "4000 - Sales/4010 - Online Sales", "6000 - Rent"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
             frm.Close()
         End Using
@@ -284,7 +249,7 @@ Public Class CytezaMapperTests
         Dim oListed As New List(Of String), strStatus As String = ""
         Using oWatcher As New DialogWatcher
             oWatcher.Answers("All data associated with these mappings will be permantly deleted") = "Yes"
-            oWatcher.Handlers("frmCYTEZADeleteReportingModel") = whenShown(Of frmCYTEZADeleteReportingModel)(
+            oWatcher.InDialog(Of frmCYTEZADeleteReportingModel)(
                 Sub(frmDelete)
                     For Each oRow As DataGridViewRow In frmDelete.dgModels.Rows
                         oListed.Add(oRow.Cells("SourceName").Value & "|" & oRow.Cells("ModelName").Value & "|" & oRow.Cells("ModelVersion").Value)
@@ -315,7 +280,7 @@ Public Class CytezaMapperTests
         Dim strDsn As String = SqlConnectionString(strDb)
         LicensedSession.Run(strDsn, "Create table ledger (company nvarchar(20), acct nvarchar(20), parent nvarchar(20), title nvarchar(100), section nvarchar(50), kind nvarchar(50), isactive bit, amount decimal(18,2))")
         LicensedSession.Run(strDsn, "Insert into ledger values ('L-1', '100', '', 'Cash on hand', 'Balance Sheet', 'Bank', 1, 25), ('L-1', '400', '', 'Fees', 'Income Statement', 'Income', 1, 90), ('L-1', '410', '400', 'Late fees', 'Income Statement', 'Income', 1, 5)")
-        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values ('L-1', '16', 'Ledger One', 'U', 1, GETDATE(), 5, 0)")
+        oSession.AddLicence("L-1", "16", "Ledger One", "U")
         Return strDsn
     End Function
 
@@ -323,10 +288,10 @@ Public Class CytezaMapperTests
     Public Sub SourceDefinedInManageCytezaSourceIsMappedFromThePartnerSite()
         Dim oSession As LicensedSession = newSession()
         newSourceServer(oSession)
-        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
         Dim oSamples As New List(Of String), strPkStatus As String = "", strStatus As String = ""
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("FrmCYTEZASource") = whenShown(Of FrmCYTEZASource)(
+            oWatcher.InDialog(Of FrmCYTEZASource)(
                 Sub(frmSource)
                     frmSource.cbODBCName.SelectedItem = "LEDGERDB"
                     frmSource.txtSQLSourceName.Text = "Ledger"
@@ -347,18 +312,16 @@ Public Class CytezaMapperTests
             Assert.Equal({"Ledger|LEDGERDB"}, rows(oSession.CytezaDsn, "Select SQLSourceName, DSNName from tblSourceSql"))
 
             ' the mapper offers the new source on the partner site and loads the company's accounts
-            oWatcher.Handlers("FrmCYTEZAImport") = whenShown(Of FrmCYTEZAImport)(
+            oWatcher.InDialog(Of FrmCYTEZAImport)(
                 Sub(frmImport)
                     frmImport.cboPartnerDatabase.Text = "Ledger"
                     frmImport.BtnImport.PerformClick()
                 End Sub)
             Dim frm As frmCYTEZA = openMapper(oSession)
-            frm.cboRollupDef.SelectedValue = "TestModel"
-            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
-            frm.cboSource.SelectedItem = "From a Partner site"
-            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+            pickModel(frm, "TestModel")
+            pickSource(frm, "From a Partner site")
             Assert.Equal("Ledger One", frm.lblMappingSourceName.Text)
-            Assert.Equal({"Fees", "Fees/Late fees"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Fees", "Fees/Late fees"}, NodePaths(frm.tvDataSource.Nodes))
             dragToModel(frm, "Fees", "Revenue")
             CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
             Assert.Equal("Data saved... ", frm.Statusbar.Text)
@@ -367,14 +330,6 @@ Public Class CytezaMapperTests
         Assert.Equal({"TestModel|Ledger One|SRC|Ledger|L-1"}, rows(oSession.CytezaDsn, "Select ModelName, SourceName, SourceType, SQLSourceName, Sourcepk from ahapointers"))
         Assert.Equal({"100|0", "400|4000", "410|4000"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where SourceName = 'SRC^Ledger' and Sourcepk = 'L-1' order by RowPk"))
     End Sub
-
-    ''' <summary>Answers a file dialog by typing the path into its file name box and pressing Open.</summary>
-    Private Shared Function pickFile(ByVal strPath As String) As Func(Of Form, Boolean)
-        Return whenShown(Of Form)(Sub(f)
-                                      DialogWatcher.allControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
-                                      DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                  End Sub)
-    End Function
 
     Private Shared Function writeCsv(ByVal strName As String, ParamArray strLines As String()) As String
         Dim strPath As String = Path.Combine(NewTempDir(), strName)
@@ -389,10 +344,10 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
             frm.Show()
-            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            oWatcher.PickFile(strCsv)
             CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Retail", frm.txtModelName.Text)
-            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Cash", "Income", "Income/Sales", "Expenses", "Expenses/Operating", "Expenses/Operating/Rent"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Assets", "Assets/Current Assets", "Assets/Current Assets/Cash", "Income", "Income/Sales", "Expenses", "Expenses/Operating", "Expenses/Operating/Rent"}, NodePaths(frm.tvMapping.Nodes))
             Assert.Equal("Save to Repository", frm.btnSave.Text)
             frm.btnSave.PerformClick()
             Assert.Equal("Model saved to repository", frm.Statusbar.Text)
@@ -401,7 +356,7 @@ Public Class CytezaMapperTests
                          rows(oSession.CytezaDsn, "Select Standardpk, StandardName, Modelfilter, Active from RollupDef where ModelName = 'Retail' and ModelVersion = 1 order by Standardpk"))
 
             ' reopened from the repository (two models there: the user picks one) and saved as a new version
-            oWatcher.Handlers("frmSelectValue") = whenShown(Of frmSelectValue)(
+            oWatcher.InDialog(Of frmSelectValue)(
                 Sub(frmSelect)
                     frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("LicenseGuid").Value) = "Retail").Cells("LicenseGuid")
                     frmSelect.btnSelect.PerformClick()
@@ -409,7 +364,7 @@ Public Class CytezaMapperTests
             CallMethod(frm, "LoadFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Retail", frm.txtModelName.Text)
             Assert.Equal("1", frm.lblModelVersion.Text)
-            Assert.Contains("Assets/Current Assets/Cash", nodePaths(frm.tvMapping.Nodes))
+            Assert.Contains("Assets/Current Assets/Cash", NodePaths(frm.tvMapping.Nodes))
             oWatcher.Answers("This will update the model version") = "Yes"
             frm.chkVersion.Checked = True
             frm.btnSave.PerformClick()
@@ -425,7 +380,7 @@ Public Class CytezaMapperTests
         Dim strCsv As String = writeCsv("Faulty.csv", "1000,Cash,Balance Sheet,,Assets,,,True", "1000,Cash again,Balance Sheet,,Assets,,,True", "2000,Loans,Cash Flow,,Liabilities,,,True", "3000,Equity,Balance Sheet,,Capital,Assets,,True")
         Dim oErrors As New List(Of String)
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("frmShowLoadErrors") = whenShown(Of frmShowLoadErrors)(
+            oWatcher.InDialog(Of frmShowLoadErrors)(
                 Sub(frmErrors)
                     Dim dg As DataGridView = DialogWatcher.allControls(frmErrors).OfType(Of DataGridView).First
                     oErrors.AddRange(dg.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells("RowPk").Value) & "|" & CStr(r.Cells("errorMsg").Value)))
@@ -433,7 +388,7 @@ Public Class CytezaMapperTests
                 End Sub)
             Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
             frm.Show()
-            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            oWatcher.PickFile(strCsv)
             CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("myModelDefinition", frm.txtModelName.Text)
             Assert.Empty(frm.tvMapping.Nodes)
@@ -447,7 +402,7 @@ Public Class CytezaMapperTests
             frm.Show()
             Dim strShort As String = Path.Combine(NewTempDir(), "Short.csv")
             File.WriteAllLines(strShort, {"1000,Cash,Balance Sheet"})
-            oWatcher.Handlers("DialogForm") = pickFile(strShort)
+            oWatcher.PickFile(strShort)
             CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Invalid File Format - File should contain 8 columns", frm.Statusbar.Text)
             Assert.True(oWatcher.SawText("File should consist of 8 columns"))
@@ -467,11 +422,11 @@ Public Class CytezaMapperTests
         Next
         Dim oListed As New List(Of String), strStatus As String = ""
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("frmVerifyYesNo") = whenShown(Of frmVerifyYesNo)(Sub(frmVerify)
-                                                                                  frmVerify.txtVerify.Text = "yes"
-                                                                                  frmVerify.btnConfirm.PerformClick()
-                                                                              End Sub)
-            oWatcher.Handlers("frmCYTEZADeleteModelRdefs") = whenShown(Of frmCYTEZADeleteModelRdefs)(
+            oWatcher.InDialog(Of frmVerifyYesNo)(Sub(frmVerify)
+                                                     frmVerify.txtVerify.Text = "yes"
+                                                     frmVerify.btnConfirm.PerformClick()
+                                                 End Sub)
+            oWatcher.InDialog(Of frmCYTEZADeleteModelRdefs)(
                 Sub(frmDelete)
                     For Each oRow As DataGridViewRow In frmDelete.dgModelRdefs.Rows
                         oListed.Add(CStr(oRow.Cells("ModelName").Value) & "|" & CStr(oRow.Cells("SourceCnt").Value))
@@ -503,7 +458,7 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
             frm.Show()
-            oWatcher.Handlers("DialogForm") = pickFile(strCsv)
+            oWatcher.PickFile(strCsv)
             CallMethod(frm, "FromCSVFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Save to File", frm.btnSave.Text)
             frm.btnSave.PerformClick()
@@ -520,10 +475,10 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             Dim frm As New frmCYTEZAModel(True, oSession.PartnerSettings)
             frm.Show()
-            oWatcher.Handlers("DialogForm") = pickFile(Path.Combine(strDir, "Bakery.rdef"))
+            oWatcher.PickFile(Path.Combine(strDir, "Bakery.rdef"))
             CallMethod(frm, "FromRdefFileToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Bakery", frm.txtModelName.Text)
-            Assert.Equal({"Assets", "Assets/Cash", "Income", "Income/Revenue", "Unmapped Accounts", "Unmapped Accounts/Unmapped"}, nodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Assets", "Assets/Cash", "Income", "Income/Revenue", "Unmapped Accounts", "Unmapped Accounts/Unmapped"}, NodePaths(frm.tvMapping.Nodes))
             frm.Close()
         End Using
     End Sub
@@ -559,25 +514,24 @@ Public Class CytezaMapperTests
         Return strPath
     End Function
 
-    Private Shared Function pickCompany(ByVal strCompany As String) As Func(Of Form, Boolean)
-        Return whenShown(Of frmCYTEZAGuidSelect)(
+    ''' <summary>Answers the company list by picking the company named.</summary>
+    Friend Shared Sub pickCompany(ByVal oWatcher As DialogWatcher, ByVal strCompany As String)
+        oWatcher.InDialog(Of frmCYTEZAGuidSelect)(
             Sub(frmSelect)
                 frmSelect.dgGuid.CurrentCell = frmSelect.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("companyName").Value) = strCompany).Cells("companyName")
                 frmSelect.btnSelect.PerformClick()
             End Sub)
-    End Function
+    End Sub
 
     ''' <summary>A CYTEZA-only mapper with the Bakery model file picked and Harbor Point Bakery loaded from the source file.</summary>
     Private Shared Function openBakery(ByVal oSession As LicensedSession, ByVal oWatcher As DialogWatcher) As frmCYTEZA
         Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
         writeRdef(strDir, "Bakery", 1, "1000,Cash,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Utilities,Income Statement,Expenses")
         Dim frm As frmCYTEZA = openMapper(oSession)
-        frm.cboRollupDef.SelectedValue = "Bakery.rdef"
-        CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
-        oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir))
-        oWatcher.Handlers("frmCYTEZAGuidSelect") = pickCompany("Harbor Point Bakery")
-        frm.cboSource.SelectedItem = "From a file"
-        CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+        pickModel(frm, "Bakery.rdef")
+        oWatcher.PickFile(writeSrc(strDir))
+        pickCompany(oWatcher, "Harbor Point Bakery")
+        pickSource(frm, "From a file")
         Return frm
     End Function
 
@@ -587,7 +541,7 @@ Public Class CytezaMapperTests
         Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openBakery(oSession, oWatcher)
-            Assert.Equal({"Bakery Sales", "Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Bakery Sales", "Ingredients", "Utilities"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
             dragToModel(frm, "Bakery Sales", "Revenue")
             dragToModel(frm, "Utilities", "Utilities")
@@ -611,10 +565,10 @@ Public Class CytezaMapperTests
         ' reopened from the file: a backup is kept and the accounts are read again from the source
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openMapper(oSession)
-            oWatcher.Handlers("DialogForm") = pickFile(Path.Combine(strDir, "Bakery-Harbor Point Bakery.cyteza"))
+            oWatcher.PickFile(Path.Combine(strDir, "Bakery-Harbor Point Bakery.cyteza"))
             frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
-            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Utilities", "Expenses/Utilities/Utilities"}, nodePaths(frm.tvMapping.Nodes))
-            Assert.Equal({"Ingredients"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Utilities", "Expenses/Utilities/Utilities"}, NodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Single(Directory.GetFiles(Path.Combine(strDir, "Backups"), "Bakery-Harbor Point Bakery.cyteza_*"))
             Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
             Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
@@ -631,12 +585,12 @@ Public Class CytezaMapperTests
             dragToModel(frm, "Utilities", "Utilities")
             ' version 2 drops the Utilities line for Energy
             Dim strV2 As String = writeRdef(GetSysParm("CYTEZA File-Directory", "MACHINE"), "Bakery", 2, "1000,Cash,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6500,Energy,Income Statement,Expenses")
-            oWatcher.Handlers("DialogForm") = pickFile(strV2)
+            oWatcher.PickFile(strV2)
             Assert.True(frm.UpdateCYTEZAModelToolStripMenuItem1.Available)
             CallMethod(frm, "UpdateCYTEZAModelToolStripMenuItem1_Click", frm, EventArgs.Empty)
             Assert.Equal("Model Updates Added.", frm.Statusbar.Text)
-            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Energy"}, nodePaths(frm.tvMapping.Nodes))
-            Assert.Equal({"Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Energy"}, NodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients", "Utilities"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Equal({"201=0", "202=0", "203=0", "204=4000", "205=0", "206=0"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
             Assert.Equal(2, CInt(getDatabaseRecords("Select ModelVersion from CYTEZAModelData", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows(0)(0)))
             frm.Close()
@@ -647,29 +601,26 @@ Public Class CytezaMapperTests
     Public Sub NewModelFormBuildsTheReportingTreeFromAnRdefAndKeepsItsEdits()
         Dim oSession As LicensedSession = newSession()
         Dim strRdef As String = writeRdef(NewTempDir(), "Layout", 1, "1000,Cash,Balance Sheet,Assets", "1200,Receivables,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income")
-        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
         Dim oTrees As New List(Of String())
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("DialogForm") = pickFile(strRdef)
-            oWatcher.Handlers("Form") = whenShown(Of Form)(Sub(f)
-                                                              DialogWatcher.allControls(f).OfType(Of TextBox).First.Text = "Other revenue"
-                                                              DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-                                                          End Sub)
-            oWatcher.Handlers("frmReportingModel") = whenShown(Of frmReportingModel)(
+            oWatcher.PickFile(strRdef)
+            oWatcher.InputText("Other revenue")
+            oWatcher.InDialog(Of frmReportingModel)(
                 Sub(frm)
                     CallMethod(frm, "ToolStripMenuItem6_Click", frm, EventArgs.Empty)
-                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    oTrees.Add(NodePaths(frm.tvMapping.Nodes).ToArray)
                     ' Cash nudged above Receivables; a new item under Income
                     frm.tvMapping.SelectedNode = findNode(frm.tvMapping.Nodes, "Cash")
                     frm.btnUP.PerformClick()
                     frm.tvMapping.SelectedNode = findNode(frm.tvMapping.Nodes, "Income")
                     frm.Button4.PerformClick()
-                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    oTrees.Add(NodePaths(frm.tvMapping.Nodes).ToArray)
                     ' saved, cleared and reloaded
                     frm.cmdSave.PerformClick()
                     frm.tvMapping.Nodes.Clear()
                     frm.Btnreload.PerformClick()
-                    oTrees.Add(nodePaths(frm.tvMapping.Nodes).ToArray)
+                    oTrees.Add(NodePaths(frm.tvMapping.Nodes).ToArray)
                     frm.Close()
                 End Sub)
             CallMethod(oMain, "NewModelFormToolStripMenuItem_Click", oMain, EventArgs.Empty)
@@ -684,13 +635,13 @@ Public Class CytezaMapperTests
     <Fact>
     Public Sub GoalsAreAddedUpdatedAndDeletedOnGlx()
         Dim oSession As LicensedSession = newSession()
-        Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
         Dim oGrids As New List(Of String()), oGoals As New List(Of String)
         Dim goal As Func(Of String) = Function() String.Join(";", LicensedSession.Query(oSession.GlxDsn, "Select MeasureName, Period, Goal from metricGoals").Rows.Cast(Of DataRow).
                                                                   Select(Function(r) r("MeasureName").ToString & "|" & CDate(r("Period")).ToString("yyyy-MM-dd") & "|" & CDec(r("Goal")).ToString("0")))
         Using oWatcher As New DialogWatcher
             oWatcher.Answers("Record will be permantly Deleted") = "Yes"
-            oWatcher.Handlers("frmGoals") = whenShown(Of frmGoals)(
+            oWatcher.InDialog(Of frmGoals)(
                 Sub(frm)
                     frm.txtMeasureName.Text = "Revenue"
                     frm.DateTimePicker1.Value = #3/31/2027#
@@ -781,15 +732,13 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openMapper(oSession, 1)
             Assert.Equal({"From a Partner site", "From a file", "QQube Accounts", "QQube Companies"}, frm.cboSource.Items.Cast(Of String))
-            frm.cboRollupDef.SelectedValue = "TestModel"
-            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
-            oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir))
-            oWatcher.Handlers("frmCYTEZAGuidSelect") = pickCompany("Harbor Point Bakery")
-            frm.cboSource.SelectedItem = "From a file"
-            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
+            pickModel(frm, "TestModel")
+            oWatcher.PickFile(writeSrc(strDir))
+            pickCompany(oWatcher, "Harbor Point Bakery")
+            pickSource(frm, "From a file")
             dragToModel(frm, "Bakery Sales", "Revenue")
             ' the model file's version 2 is taken in, then the whole is saved to the repository
-            oWatcher.Handlers("DialogForm") = pickFile(writeRdef(strDir, "TestModel", 2, "1000,Bank,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Expense,Income Statement,Expenses"))
+            oWatcher.PickFile(writeRdef(strDir, "TestModel", 2, "1000,Bank,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Expense,Income Statement,Expenses"))
             CallMethod(frm, "UpdateCYTEZAModelToolStripMenuItem1_Click", frm, EventArgs.Empty)
             CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
             Assert.Equal("Data saved... ", frm.Statusbar.Text)
@@ -805,8 +754,8 @@ Public Class CytezaMapperTests
             Dim frm As frmCYTEZA = openMapper(oSession, 1)
             CallMethod(frm, "FromRepositoryToolStripMenuItem_Click", frm, EventArgs.Empty)
             Assert.Equal("Harbor Point Bakery", frm.lblMappingSourceName.Text)
-            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Expense"}, nodePaths(frm.tvMapping.Nodes))
-            Assert.Equal({"Ingredients", "Utilities"}, nodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/Bakery Sales", "Expenses", "Expenses/Expense"}, NodePaths(frm.tvMapping.Nodes))
+            Assert.Equal({"Ingredients", "Utilities"}, NodePaths(frm.tvDataSource.Nodes))
             frm.Close()
         End Using
     End Sub
@@ -818,14 +767,12 @@ Public Class CytezaMapperTests
         writeRdef(strDir, "Groups", 1, "10,Landscaping,None,Services", "20,Food,None,Retail")
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openMapper(oSession)
-            frm.cboRollupDef.SelectedValue = "Groups.rdef"
-            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
-            oWatcher.Handlers("DialogForm") = pickFile(writeSrc(strDir, "CompanyMap",
+            pickModel(frm, "Groups.rdef")
+            oWatcher.PickFile(writeSrc(strDir, "CompanyMap",
                 "select 'QQUBE' as SourcePk, c.LinkToCompanyID as RowPk, '' as RowPkParent, c.CompanyName as Description, 'None' as ModelFilter, 'TOH' as AccountType, 'Active' as isActive, 0 as Balance from QQubeUser.vd_Company c",
                 "select 'QQUBE' as SourcePk, 'All companies' as CompanyName, '' as PCCustomerid"))
-            frm.cboSource.SelectedItem = "From a file"
-            CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
-            Assert.Equal({"Harbor Point Bakery", "Juniper Creek Landscaping"}, nodePaths(frm.tvDataSource.Nodes).OrderBy(Function(s) s))
+            pickSource(frm, "From a file")
+            Assert.Equal({"Harbor Point Bakery", "Juniper Creek Landscaping"}, NodePaths(frm.tvDataSource.Nodes).OrderBy(Function(s) s))
             dragToModel(frm, "Harbor Point Bakery", "Food")
             CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
             frm.Close()
@@ -840,11 +787,11 @@ Public Class CytezaMapperTests
         Dim oSession As LicensedSession = newSession()
         Dim iShown As Integer = 0
         Using oWatcher As New DialogWatcher
-            oWatcher.Handlers("frmCytezaNewModel") = whenShown(Of frmCytezaNewModel)(Sub(frmIntro)
-                                                                                      iShown += 1
-                                                                                      frmIntro.chkShowform.Checked = True
-                                                                                      frmIntro.Close()
-                                                                                  End Sub)
+            oWatcher.InDialog(Of frmCytezaNewModel)(Sub(frmIntro)
+                                                        iShown += 1
+                                                        frmIntro.chkShowform.Checked = True
+                                                        frmIntro.Close()
+                                                    End Sub)
             Dim frm As frmCYTEZA = openMapper(oSession)
             For i As Integer = 1 To 2
                 CallMethod(frm, "frmCYTEZA_Activated", frm, EventArgs.Empty)
@@ -872,7 +819,7 @@ Public Class CytezaMapperTests
             Dim filterBy = Function(strCategory As String) As List(Of String)
                                frm.cboSourceFilter.Text = strCategory
                                CallMethod(frm, "cboSourceFilter_SelectionChangeCommitted", frm.cboSourceFilter, EventArgs.Empty)
-                               Return nodePaths(frm.tvDataSource.Nodes)
+                               Return NodePaths(frm.tvDataSource.Nodes)
                            End Function
             ' the chart's account types (QuickBooks names) fall in the mapper's categories
             Assert.Equal({"5000 - Materials"}, filterBy("Cost of Goods Sold"))
@@ -913,7 +860,7 @@ Public Class CytezaMapperTests
             ' only the licensed company's model is there, so it opens without a choice
             frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
             Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
-            Assert.Contains("Income/Revenue/4010 - Online Sales", nodePaths(frm.tvMapping.Nodes))
+            Assert.Contains("Income/Revenue/4010 - Online Sales", NodePaths(frm.tvMapping.Nodes))
             Assert.False(frm.DeleteReportingModelToolStripMenuItem.Available)
             Assert.Empty(oWatcher.Seen)
             frm.Close()
@@ -927,8 +874,7 @@ Public Class CytezaMapperTests
         File.WriteAllText(Path.Combine(strDir, "Broken.rdef"), "<_x002E_vdb4 xmlns=""VistaDB""><CYTEZAModelData><ModelName>Broken</ModelName>")
         Using oWatcher As New DialogWatcher
             Dim frm As frmCYTEZA = openMapper(oSession)
-            frm.cboRollupDef.SelectedValue = "Broken.rdef"
-            CallMethod(frm, "cboRollupDef_SelectionChangeCommitted", frm.cboRollupDef, EventArgs.Empty)
+            pickModel(frm, "Broken.rdef")
             Assert.Equal("Sorry we had an issue loading the xml file to local tables", frm.Statusbar.Text)
             Assert.True(oWatcher.SawText("Unable to load data into CYTEZAModelData table"))
             Assert.True(frm.cboRollupDef.Visible)

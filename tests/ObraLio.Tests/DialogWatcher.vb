@@ -12,6 +12,7 @@ Public Class DialogWatcher
     Public ReadOnly Answers As New Dictionary(Of String, String)
     ''' <summary>Form type name → what to do with it; True when the handler closed it itself.</summary>
     Public ReadOnly Handlers As New Dictionary(Of String, Func(Of Form, Boolean))
+    Private ReadOnly mFailures As New List(Of Exception)
     Private WithEvents mTimer As New Timer With {.Interval = 150}
 
     Public Sub New()
@@ -21,6 +22,44 @@ Public Class DialogWatcher
     Public Function SawText(ByVal strText As String) As Boolean
         Return Seen.Any(Function(s) s.Contains(strText))
     End Function
+
+    ''' <summary>
+    ''' Works each dialog of type T (or of the form type name given) once from the dialog's own
+    ''' message loop, so the dialogs it opens in turn are answered too, then closes it; one that
+    ''' cannot be closed is noted in Seen and hidden. A failed check fails the test at Dispose.
+    ''' </summary>
+    Public Sub InDialog(Of T As Form)(ByVal oWork As Action(Of T), Optional ByVal strForm As String = Nothing)
+        Dim oDone As New HashSet(Of Form)
+        Handlers(If(strForm, GetType(T).Name)) = Function(f)
+                                                     If oDone.Add(f) Then f.BeginInvoke(New MethodInvoker(
+                                                         Sub()
+                                                             Try
+                                                                 oWork(CType(f, T))
+                                                             Catch ex As Exception
+                                                                 mFailures.Add(ex)
+                                                             End Try
+                                                             If f.Visible Then f.Close()
+                                                             If f.Visible Then Seen.Add(f.GetType.Name & " could not be closed") : f.Hide()
+                                                         End Sub))
+                                                     Return True
+                                                 End Function
+    End Sub
+
+    ''' <summary>Answers the file dialog by typing the path into its file name box and pressing Open.</summary>
+    Public Sub PickFile(ByVal strPath As String)
+        InDialog(Of Form)(Sub(f)
+                              allControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
+                              allControls(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                          End Sub, "DialogForm")
+    End Sub
+
+    ''' <summary>Answers an input box with the text given and OK.</summary>
+    Public Sub InputText(ByVal strText As String)
+        InDialog(Of Form)(Sub(f)
+                              allControls(f).OfType(Of TextBox).First.Text = strText
+                              allControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                          End Sub, "Form")
+    End Sub
 
     Private Sub mTimer_Tick(sender As Object, e As EventArgs) Handles mTimer.Tick
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -64,5 +103,6 @@ Public Class DialogWatcher
     Public Sub Dispose() Implements IDisposable.Dispose
         mTimer.Stop()
         mTimer.Dispose()
+        If mFailures.Count > 0 Then Throw New AggregateException(mFailures)
     End Sub
 End Class

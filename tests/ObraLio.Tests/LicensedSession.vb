@@ -28,8 +28,7 @@ Public Class LicensedSession
         modSQLFunctions.License = License
         Run(LicenseDsn, "Insert into tblCustomers (Customerid, CompanyName, PartnerID, AssignedByPartnerID, Consultantid, CustomerSince, BetaOnly) values (@id, 'Test Customer', @partner, @assigned, 0, GETDATE(), 0)",
             New SqlParameter("@id", CustomerId), New SqlParameter("@partner", If(bIsPartner, CObj(PartnerId), DBNull.Value)), New SqlParameter("@assigned", PartnerId))
-        Run(LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, 'Computer', 'test-machine', 'C', @id, GETDATE(), @partner, 0)",
-            New SqlParameter("@guid", License.MachineGUID), New SqlParameter("@id", CustomerId), New SqlParameter("@partner", PartnerId))
+        AddLicence(License.MachineGUID, "Computer", "test-machine", "C")
         Run(LicenseDsn, "Insert into tblPartnerPCdata (PartnerId, NametoShow, logoimagename, GLXFormHeader, GLXFormLabel, glxdatabase, glxPushahabyDefault, cytezaRepositorydsn, cytezaAutoLoadModel, " &
             "ahashowmnuNewModel, ahashowmnuDefineNewSource, ahashowmnuManagehierarchy, ahashowmnuOpenFromFile, errRepositorydsn, MinAppVersion, SummaryLevel, ahaonly, glxRDFmodeltoLoadwithQBCOA) " &
             "values (@partner, 'Test Partner', '', 'GLX Header', 'GLX Label', 'GLXDB', 1, 'CYTDB', 0, 1, 1, 1, 1, 'ERRDB', '', 'Detail', @only, 'CYTEZARollupDef')",
@@ -42,6 +41,13 @@ Public Class LicensedSession
                 New SqlParameter("@oem", strServer(1)), New SqlParameter("@pword", oSecurity.EncryptData("tester")), New SqlParameter("@partner", PartnerId))
         Next
         PartnerSettings = New PartnerSettings(LicenseDsn, PartnerId)
+    End Sub
+
+    ''' <summary>A licence of the customer, given by the partner, for a module on a computer or company file.</summary>
+    Public Sub AddLicence(ByVal strGuid As String, ByVal strModule As String, ByVal strName As String, ByVal strType As String)
+        Run(LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, @module, @name, @type, @id, GETDATE(), @partner, 0)",
+            New SqlParameter("@guid", strGuid), New SqlParameter("@module", strModule), New SqlParameter("@name", strName), New SqlParameter("@type", strType),
+            New SqlParameter("@id", CustomerId), New SqlParameter("@partner", PartnerId))
     End Sub
 
     Public Shared Sub Run(ByVal strDsn As String, ByVal strSql As String, ParamArray oParams As SqlParameter())
@@ -58,15 +64,24 @@ Public Class LicensedSession
         Return getDatabaseRecordsSQL(strDsn, strSql)
     End Function
 
-    ''' <summary>The main window as a licensed start leaves it (not shown: its Load runs the real start-up).</summary>
-    Public Function NewMainWindow() As MyMainForm
-        Dim oMain As New MyMainForm
+    ''' <summary>
+    ''' The main window as a licensed start leaves it, customer and partner read from the licence
+    ''' (not shown: its Load runs the real start-up); the default instance is the one the
+    ''' program's forms reach as MyMainForm.
+    ''' </summary>
+    Public Function NewMainWindow(Optional ByVal bDefaultInstance As Boolean = False) As MyMainForm
+        Dim oMain As MyMainForm = If(bDefaultInstance, DefaultMainWindow(), New MyMainForm)
         oMain.License = License
         oMain.lPartnerSettings = PartnerSettings
-        oMain.iCustId = CustomerId
-        oMain.iPartnerId = PartnerId
+        oMain.iCustId = License.GetCustomerId()
+        oMain.iPartnerId = License.getPartnerId(License.MachineGUID)
         SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(PartnerSettings, "default"))
         SetField(oMain, "frmisInitized", True)
         Return oMain
+    End Function
+
+    Public Shared Function DefaultMainWindow() As MyMainForm
+        Dim oForms As Object = GetType(MyMainForm).Assembly.GetType("ObraLio.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Return CType(oForms.GetType.GetProperty("MyMainForm").GetValue(oForms), MyMainForm)
     End Function
 End Class

@@ -19,13 +19,7 @@ Public Class MainWindowTests
     ''' licensed to the customer, a Sage one licensed to another customer of the partner.
     ''' </summary>
     Private Shared Function licensedWindow(ByVal oSession As LicensedSession) As MyMainForm
-        Dim oMain As MyMainForm = defaultMainWindow()
-        oMain.License = oSession.License
-        oMain.lPartnerSettings = oSession.PartnerSettings
-        oMain.iCustId = LicensedSession.CustomerId
-        oMain.iPartnerId = LicensedSession.PartnerId
-        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-        SetField(oMain, "frmisInitized", True)
+        Dim oMain As MyMainForm = oSession.NewMainWindow(bDefaultInstance:=True)
         CallMethod(oMain, "buildGuidTypes")
         LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomers (Customerid, CompanyName, AssignedByPartnerID, Consultantid) values (2, 'Other Customer', 5, 0)")
         For Each strCompany As String() In {New String() {GuidDesktop, "Desk Co", "F", "2", "1"}, New String() {GuidOnline, "Online Co", "Q", "15", "1"},
@@ -41,17 +35,6 @@ Public Class MainWindowTests
         Return oMain
     End Function
 
-    Private Shared Function defaultMainWindow() As MyMainForm
-        Dim oForms As Object = GetType(MyMainForm).Assembly.GetType("ObraLio.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Return CType(oForms.GetType.GetProperty("MyMainForm").GetValue(oForms), MyMainForm)
-    End Function
-
-    ''' <summary>The licence server setting pointed at the test's licence database for one test; Nothing puts the shipped one back.</summary>
-    Private Shared Sub useLicenceServer(ByVal strDsn As String)
-        Dim oSettings As Global.ObraLio.My.MySettings = Global.ObraLio.My.MySettings.Default
-        oSettings("LicenseServerdsn") = If(strDsn, CStr(oSettings.Properties("LicenseServerdsn").DefaultValue))
-    End Sub
-
     ''' <summary>
     ''' The program's log moved to a new temp folder by the start-up's own WriteableDirectory, under
     ''' the program's name (the test host's otherwise); put back in the user's folder after.
@@ -65,7 +48,7 @@ Public Class MainWindowTests
         Public Sub New()
             Dim strDir As String = NewTempDir()
             mWriter.BaseFileName = "ObraLio"
-            Assert.Equal("ok", defaultMainWindow().WriteableDirectory(strDir))
+            Assert.Equal("ok", LicensedSession.DefaultMainWindow().WriteableDirectory(strDir))
             FileName = Path.Combine(strDir, "ObraLio.log")
         End Sub
 
@@ -81,10 +64,6 @@ Public Class MainWindowTests
 
     Private Shared Function gridRows(ByVal oGrid As DataGridView) As IEnumerable(Of DataGridViewRow)
         Return oGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow)
-    End Function
-
-    Private Shared Function gridColumn(ByVal oGrid As DataGridView, ByVal strColumn As String) As String
-        Return String.Join(",", gridRows(oGrid).Select(Function(r) CStr(r.Cells(strColumn).Value)))
     End Function
 
     Private Shared Sub selectCompany(ByVal oMain As MyMainForm, ByVal strGuid As String)
@@ -134,9 +113,9 @@ Public Class MainWindowTests
                                 Assert.Equal(strCompanies, companies(oMain))
                                 Assert.Equal(strUnmapped, oMain.lblUnmappedCount.Text)
                                 CallMethod(oMain, "mappingstats_Enter", oMain, EventArgs.Empty)
-                                Assert.Equal(strCounted, gridColumn(oMain.dgUnmapped, "companyname"))
+                                Assert.Equal(strCounted, GridColumn(oMain.dgUnmapped, "companyname"))
                                 CallMethod(oMain, "TabLicenses_Enter", oMain, EventArgs.Empty)
-                                Assert.Equal(strLicences, String.Join(",", gridColumn(oMain.dgLicenses, "QBCompanyName_machinename").Split(","c).OrderBy(Function(s) s, StringComparer.Ordinal)))
+                                Assert.Equal(strLicences, String.Join(",", GridColumn(oMain.dgLicenses, "QBCompanyName_machinename").Split(","c).OrderBy(Function(s) s, StringComparer.Ordinal)))
                             End Sub
             ' customer: its own licences
             checkRole("Desk Co,Online Co,Upload Co", "1", "Desk Co", "Desk Co,Online Co,Upload Co,test-machine")
@@ -180,14 +159,14 @@ Public Class MainWindowTests
             CallMethod(oMain, "updateCompanyList", LicensedSession.CustomerId, "A")
             selectCompany(oMain, GuidDesktop)
             CallMethod(oMain, "QBdata_Enter", oMain.TabQBdata, EventArgs.Empty)
-            Assert.Equal("2,1", gridColumn(oMain.dgQBdata, "TMONTH"))
-            Assert.Equal("2024,2024", gridColumn(oMain.dgQBdata, "TYEAR"))
-            Assert.Equal("1,2", gridColumn(oMain.dgQBdata, "transactionsloaded"))
+            Assert.Equal("2,1", GridColumn(oMain.dgQBdata, "TMONTH"))
+            Assert.Equal("2024,2024", GridColumn(oMain.dgQBdata, "TYEAR"))
+            Assert.Equal("1,2", GridColumn(oMain.dgQBdata, "transactionsloaded"))
             Assert.Equal(150.5D, CDec(oMain.dgQBdata.Rows(1).Cells("CheckSum").Value))
             ' Get Latest for a company with nothing loaded
             selectCompany(oMain, GuidOnline)
             CallMethod(oMain, "btnGetQBData_Click", oMain.btnGetQBData, EventArgs.Empty)
-            Assert.Equal("", gridColumn(oMain.dgQBdata, "TMONTH"))
+            Assert.Equal("", GridColumn(oMain.dgQBdata, "TMONTH"))
             Assert.Equal("No data has yet to be loaded for this company", oMain.statusbar.Text)
             Assert.Empty(oWatcher.Seen)
         End Using
@@ -299,47 +278,31 @@ Public Class MainWindowTests
             LicensedSession.Run(oSession.ErrDsn, "Insert into tblErrors (MachineGuid, ErrorLogdate, ErrorMsg, Product) values ('m', @date, 'e', @product)",
                                 New SqlParameter("@date", dtReviewed.AddHours(CInt(oError(0)))), New SqlParameter("@product", oError(1)))
         Next
-        useLicenceServer(oSession.LicenseDsn)
+        UseLicenceServer(oSession.LicenseDsn)
         ' Mono saves user settings left at their default as empty: an earlier save may have cleared it
         Global.ObraLio.My.MySettings.Default.DevMachine = "PROD"
-        Try
-            Using oLog As New TestLog, oMain As MyMainForm = defaultMainWindow(), oWatcher As New DialogWatcher
-                UpdateSysParms("MACHINE", "TempDirectory", Path.GetDirectoryName(oLog.FileName), "")
-                Dim hWindow As IntPtr = oMain.Handle
-                CallMethod(oMain, "frmMain_Load", oMain, EventArgs.Empty)
-                Assert.Equal("2", oMain.lblNotifications.Text)
-                Assert.Empty(oWatcher.Seen)
-            End Using
-        Finally
-            useLicenceServer(Nothing)
-        End Try
+        Using oLog As New TestLog, oMain As MyMainForm = LicensedSession.DefaultMainWindow(), oWatcher As New DialogWatcher
+            UpdateSysParms("MACHINE", "TempDirectory", Path.GetDirectoryName(oLog.FileName), "")
+            Dim hWindow As IntPtr = oMain.Handle
+            CallMethod(oMain, "frmMain_Load", oMain, EventArgs.Empty)
+            Assert.Equal("2", oMain.lblNotifications.Text)
+            Assert.Empty(oWatcher.Seen)
+        End Using
     End Sub
 
-    ''' <summary>
-    ''' Fills the activation form and clicks Activate once the watcher's tick is over (a dialog
-    ''' opened inside the tick would not be met), then lets the watcher close what stays open.
-    ''' </summary>
-    Private Shared Function activateWith(ByVal strCode As String) As Func(Of Form, Boolean)
-        Dim iStep As Integer = 0
-        Return Function(f)
-                   If iStep = 0 Then
-                       iStep = 1
-                       Dim oActivation As frmActivation = CType(f, frmActivation)
-                       oActivation.txtActivationCode.Text = strCode
-                       f.BeginInvoke(Sub()
-                                         oActivation.BtnActivate.PerformClick()
-                                         iStep = 2
-                                     End Sub)
-                   End If
-                   Return iStep < 2
-               End Function
-    End Function
+    ''' <summary>Types the code into the activation form and clicks Activate.</summary>
+    Private Shared Sub activateWith(ByVal oWatcher As DialogWatcher, ByVal strCode As String)
+        oWatcher.InDialog(Of frmActivation)(Sub(f)
+                                                f.txtActivationCode.Text = strCode
+                                                f.BtnActivate.PerformClick()
+                                            End Sub)
+    End Sub
 
     <Fact>
     Public Sub NewActivationEndsInItsOwnMessageWhenTheLicenceServerRefuses()
         Dim oSession As New LicensedSession()
         Using oMain As MyMainForm = licensedWindow(oSession), oWatcher As New DialogWatcher
-            oWatcher.Handlers("frmActivation") = activateWith(Guid.NewGuid.ToString)
+            activateWith(oWatcher, Guid.NewGuid.ToString)
             CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
             Dim strHelp As String = oWatcher.Seen.Single(Function(s) Not s.StartsWith("frmActivation"))
             Assert.StartsWith("frmHelp", strHelp)
@@ -353,22 +316,18 @@ Public Class MainWindowTests
         Dim oSession As New LicensedSession()
         Dim strCode As String = Guid.NewGuid.ToString.ToUpper
         LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values (@code, 5, 'C', 'C')", New SqlParameter("@code", strCode))
-        useLicenceServer(oSession.LicenseDsn)
-        Try
-            Using oMain As MyMainForm = licensedWindow(oSession), oWatcher As New DialogWatcher
-                oWatcher.Handlers("frmActivation") = activateWith(strCode)
-                CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
-                Dim drCode As DataRow = LicensedSession.Query(oSession.LicenseDsn, "Select CustomerID, LicenseGuid, ActivationDate from tblPartnerLicenses").Rows(0)
-                Assert.Equal({"1", oSession.License.MachineGUID}, {drCode("CustomerID").ToString, drCode("LicenseGuid").ToString})
-                Assert.False(IsDBNull(drCode("ActivationDate")))
-                Assert.Equal(1, LicensedSession.Query(oSession.LicenseDsn, "Select * from tblCustomerLicenses where ModuleID = 'C' and Customerid = 1 and LicenseGuid = '" & oSession.License.MachineGUID & "'").Rows.Count)
-                ' the main window goes on to refresh its company list
-                Assert.Equal("Desk Co,Online Co,Upload Co", companies(oMain))
-                Assert.Equal(1, oWatcher.Seen.Count)
-            End Using
-        Finally
-            useLicenceServer(Nothing)
-        End Try
+        UseLicenceServer(oSession.LicenseDsn)
+        Using oMain As MyMainForm = licensedWindow(oSession), oWatcher As New DialogWatcher
+            activateWith(oWatcher, strCode)
+            CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
+            Dim drCode As DataRow = LicensedSession.Query(oSession.LicenseDsn, "Select CustomerID, LicenseGuid, ActivationDate from tblPartnerLicenses").Rows(0)
+            Assert.Equal({"1", oSession.License.MachineGUID}, {drCode("CustomerID").ToString, drCode("LicenseGuid").ToString})
+            Assert.False(IsDBNull(drCode("ActivationDate")))
+            Assert.Equal(1, LicensedSession.Query(oSession.LicenseDsn, "Select * from tblCustomerLicenses where ModuleID = 'C' and Customerid = 1 and LicenseGuid = '" & oSession.License.MachineGUID & "'").Rows.Count)
+            ' the main window goes on to refresh its company list
+            Assert.Equal("Desk Co,Online Co,Upload Co", companies(oMain))
+            Assert.Equal(1, oWatcher.Seen.Count)
+        End Using
     End Sub
 
     <Fact>

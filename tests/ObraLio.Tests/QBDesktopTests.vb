@@ -66,15 +66,13 @@ Public Class QBDesktopTests
         Inherits LicensedSession
         Implements IDisposable
         Private ReadOnly mOldDataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
-        Private ReadOnly mOldLicenseServer As String = Global.ObraLio.My.MySettings.Default.LicenseServerdsn
 
         Public Sub New(Optional ByVal bCytezaOnly As Boolean = False)
             MyBase.New(bCytezaOnly:=bCytezaOnly)
-            Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = LicenseDsn
+            UseLicenceServer(LicenseDsn)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            Global.ObraLio.My.MySettings.Default.Item("LicenseServerdsn") = mOldLicenseServer
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", mOldDataHome)
         End Sub
     End Class
@@ -91,9 +89,7 @@ Public Class QBDesktopTests
     Public Sub UpdateAccountingInformationSendsTheDesktopCompanyToGlx()
         Using oSession As New DesktopSession()
             LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Modelfilter, StandardRollup1, Active) values ('CYTEZARollupDef', 1, '100', 'Cash', 'Balance Sheet', 'Assets', 1)")
-            Dim oMain As New MyMainForm With {.License = oSession.License, .lPartnerSettings = oSession.PartnerSettings, .iCustId = LicensedSession.CustomerId, .iPartnerId = LicensedSession.PartnerId}
-            SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-            SetField(oMain, "frmisInitized", True)
+            Dim oMain As MyMainForm = oSession.NewMainWindow()
             ' the sample from its first to its last transaction; the second company for part of two months
             For Each oRun In {New With {.File = Companies(0), .From = #9/1/2026#, .To = #12/31/2026#}, New With {.File = Companies(1), .From = #11/5/2026#, .To = #12/10/2026#}}
                 Dim strGuid As String = Guid.NewGuid.ToString
@@ -101,7 +97,7 @@ Public Class QBDesktopTests
                     Dim strName As String = oCompany.Xml.Root.Element("CompanyRet").Element("CompanyName").Value
                     Dim strChecking As String = oCompany.Xml.Root.Element("AccountRet").Element("ListID").Value
                     ' what activating the file and registering it with the repository leave
-                    LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, '2', @name, 'F', 1, GETDATE(), 5, 0)", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
+                    oSession.AddLicence(strGuid, "2", strName, "F")
                     LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
                     For Each strDsn As String In {oSession.CytezaDsn, oSession.GlxDsn}
                         LicensedSession.Run(strDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('CYTEZARollupDef', 1, 'COA^COA', @guid, '100', @row)", New SqlParameter("@guid", strGuid), New SqlParameter("@row", strChecking))
@@ -111,19 +107,12 @@ Public Class QBDesktopTests
                     Dim strStatus As String = ""
                     Using oWatcher As New DialogWatcher
                         oWatcher.Answers("Ok to Push Data?") = "Yes"
-                        oWatcher.Handlers("frmPeerComparison") = Function(f)
-                                                                     If strStatus <> "" Then Return True
-                                                                     strStatus = "started"
-                                                                     Dim oForm As frmPeerComparison = CType(f, frmPeerComparison)
-                                                                     oForm.BeginInvoke(Sub()
-                                                                                           oForm.dtfrom.Value = oRun.From
-                                                                                           oForm.dtto.Value = oRun.To
-                                                                                           oForm.btnPushtoDestination.PerformClick()
-                                                                                           strStatus = oForm.statusbar.Text
-                                                                                           oForm.Close()
-                                                                                       End Sub)
-                                                                     Return True
-                                                                 End Function
+                        oWatcher.InDialog(Of frmPeerComparison)(Sub(f)
+                                                                    f.dtfrom.Value = oRun.From
+                                                                    f.dtto.Value = oRun.To
+                                                                    f.btnPushtoDestination.PerformClick()
+                                                                    strStatus = f.statusbar.Text
+                                                                End Sub)
                         CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
                         Assert.Equal("The Data Successfully updated", strStatus)
                         Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))
@@ -183,12 +172,7 @@ Public Class QBDesktopTests
         Using oSession As New DesktopSession(bCytezaOnly:=True)
             For Each strFile As String In Companies
                 Using oCompany As New OpenCompany(strFile), oWatcher As New DialogWatcher
-                    Dim bStarted As Boolean = False
-                    oWatcher.Handlers("FrmCYTEZAImport") = Function(f)
-                                                               If Not bStarted Then f.BeginInvoke(Sub() DirectCast(f, FrmCYTEZAImport).BtnImport.PerformClick())
-                                                               bStarted = True
-                                                               Return True
-                                                           End Function
+                    oWatcher.InDialog(Of FrmCYTEZAImport)(Sub(f) f.BtnImport.PerformClick())
                     ' as the mapper opens it for "From local QuickBooks file"
                     Dim frm As New FrmCYTEZAImport(oSession.PartnerSettings)
                     frm.rbQBooks.Checked = True

@@ -32,35 +32,12 @@ Public Class QBOnlineTests
 
     ''' <summary>Answers the sign-in window: Connect signs in to the company file, else Cancel.</summary>
     Private Sub answerSignIn(ByVal oWatcher As DialogWatcher, ByVal bConnect As Boolean)
-        oWatcher.Handlers("AuthFormChrome") = Function(f)
-                                                  If bConnect Then CType(f, AuthFormChrome).btnConnect.PerformClick() Else CType(f, AuthFormChrome).btnCancel.PerformClick()
-                                                  Return True
-                                              End Function
-    End Sub
-
-    ''' <summary>
-    ''' Clicks a button of a dialog once, from the dialog's own message loop (so the watcher can answer
-    ''' the dialogs it opens), then closes it; one that cannot be closed is noted in Seen and hidden.
-    ''' </summary>
-    Private Sub clickOnce(ByVal oWatcher As DialogWatcher, ByVal strForm As String, ByVal fnButton As Func(Of Form, Button))
-        Dim bClicked As Boolean = False
-        oWatcher.Handlers(strForm) = Function(f)
-                                         If Not bClicked Then
-                                             bClicked = True
-                                             f.BeginInvoke(Sub()
-                                                               fnButton(f).PerformClick()
-                                                               If f.Visible Then f.Close()
-                                                               If f.Visible Then oWatcher.Seen.Add(strForm & " could not be closed") : f.Hide()
-                                                           End Sub)
-                                         End If
-                                         Return True
-                                     End Function
+        oWatcher.InDialog(Of AuthFormChrome)(Sub(f) If bConnect Then f.btnConnect.PerformClick() Else f.btnCancel.PerformClick())
     End Sub
 
     ''' <summary>The company as the main window lists it: licensed to the customer, in the CYTEZA repository.</summary>
     Private Sub addOnlineCompany(ByVal oSession As LicensedSession, ByVal strRealm As String, ByVal strName As String)
-        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblCustomerLicenses (LicenseGuid, ModuleID, QBCompanyName_machinename, GUIDType, Customerid, DateCreated, PartnerId, isBeingTransferred) values (@guid, '15', @name, 'Q', 1, GETDATE(), 5, 0)",
-            New SqlParameter("@guid", strRealm), New SqlParameter("@name", strName))
+        oSession.AddLicence(strRealm, "15", strName, "Q")
         LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'Q')", New SqlParameter("@guid", strRealm), New SqlParameter("@name", strName))
     End Sub
 
@@ -70,11 +47,11 @@ Public Class QBOnlineTests
         oMain.updateCompanyList(LicensedSession.CustomerId, "Q")
         Using oWatcher As New DialogWatcher
             answerSignIn(oWatcher, True)
-            clickOnce(oWatcher, "frmQBOSync", Function(f)
-                                                  CType(f, frmQBOSync).dtfrom.Value = New Date(2026, 11, 1)
-                                                  CType(f, frmQBOSync).dtto.Value = New Date(2026, 11, 30)
-                                                  Return CType(f, frmQBOSync).cmdUpload
-                                              End Function)
+            oWatcher.InDialog(Of frmQBOSync)(Sub(f)
+                                                 f.dtfrom.Value = New Date(2026, 11, 1)
+                                                 f.dtto.Value = New Date(2026, 11, 30)
+                                                 f.cmdUpload.PerformClick()
+                                             End Sub)
             CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
             Return oWatcher
         End Using
@@ -90,22 +67,17 @@ Public Class QBOnlineTests
         LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values ('6F9619FF-8B86-D011-B42D-00C04FC964FF', 5, '15', 'Q')")
         Dim oMain As MyMainForm = oSession.NewMainWindow()
         ' the activation form makes its own licence manager from the licence server setting
-        Dim oSettings As Global.ObraLio.My.MySettings = Global.ObraLio.My.MySettings.Default
-        oSettings("LicenseServerdsn") = oSession.LicenseDsn
-        Try
-            Using oWatcher As New DialogWatcher
-                answerSignIn(oWatcher, True)
-                clickOnce(oWatcher, "frmQBOActivate", Function(f) CType(f, frmQBOActivate).cmdConnect_to_QBO)
-                clickOnce(oWatcher, "frmActivation", Function(f)
-                                                         CType(f, frmActivation).txtActivationCode.Text = "6F9619FF-8B86-D011-B42D-00C04FC964FF"
-                                                         Return CType(f, frmActivation).BtnActivate
-                                                     End Function)
-                CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
-                Assert.False(oWatcher.SawText("ErrorMessage") OrElse oWatcher.SawText("could not be closed"), String.Join(vbLf, oWatcher.Seen))
-            End Using
-        Finally
-            oSettings("LicenseServerdsn") = CStr(oSettings.Properties("LicenseServerdsn").DefaultValue)
-        End Try
+        UseLicenceServer(oSession.LicenseDsn)
+        Using oWatcher As New DialogWatcher
+            answerSignIn(oWatcher, True)
+            oWatcher.InDialog(Of frmQBOActivate)(Sub(f) f.cmdConnect_to_QBO.PerformClick())
+            oWatcher.InDialog(Of frmActivation)(Sub(f)
+                                                    f.txtActivationCode.Text = "6F9619FF-8B86-D011-B42D-00C04FC964FF"
+                                                    f.BtnActivate.PerformClick()
+                                                End Sub)
+            CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
+            Assert.False(oWatcher.SawText("ErrorMessage") OrElse oWatcher.SawText("could not be closed"), String.Join(vbLf, oWatcher.Seen))
+        End Using
         ' the company read from the sign-in's company file, with its preferences, on GLX
         Dim dtCompany As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select * from company")
         Assert.Equal(1, dtCompany.Rows.Count)
@@ -164,7 +136,7 @@ Public Class QBOnlineTests
         oActivation.txtActivationCode.Text = "6F9619FF-8B86-D011-B42D-00C04FC964FF"
         Using oWatcher As New DialogWatcher
             answerSignIn(oWatcher, False)
-            clickOnce(oWatcher, "frmQBOActivate", Function(f) CType(f, frmQBOActivate).cmdConnect_to_QBO)
+            oWatcher.InDialog(Of frmQBOActivate)(Sub(f) f.cmdConnect_to_QBO.PerformClick())
             Dim oArgs As Object() = {"1", "", "", "", "", "", "", 0, ""}
             Assert.Equal("Fail", CallMethod(oActivation, "ValidateActivationCode", oArgs))
             Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))

@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 ''' <summary>
 ''' The mapper's QQube sources on the ODBC stand-in (stubs/Odbc, DSN QQubeFinancials found through
 ''' ODBCINI): the accounts of a QQube company and the QQube company list in the source tree.
@@ -16,32 +14,16 @@ Public Class QQubeTests
         Dim oResult As New List(Of String)
         RunWithLargeStack(Sub()
                               Using oWatcher As New DialogWatcher
-                                  oWatcher.Handlers("frmCYTEZAGuidSelect") = Function(f)
-                                                                                 Dim oGrid As DataGridView = CType(f, frmCYTEZAGuidSelect).dgGuid
-                                                                                 oGrid.CurrentCell = oGrid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("companyName").Value) = strCompany).Cells("companyName")
-                                                                                 CType(f, frmCYTEZAGuidSelect).btnSelect.PerformClick()
-                                                                                 Return True
-                                                                             End Function
-                                  Dim frm As New frmCYTEZA(Nothing, True, "licensed", "", "PROD", LicensedSession.PartnerId, oSession.GlxDsn, oSession.CytezaDsn)
-                                  frm.Show()
-                                  frm.cboSource.SelectedItem = strSource
-                                  CallMethod(frm, "cboSource_SelectionChangeCommitted", frm.cboSource, EventArgs.Empty)
-                                  oResult.AddRange(nodeTexts(frm.tvDataSource.Nodes))
+                                  CytezaMapperTests.pickCompany(oWatcher, strCompany)
+                                  Dim frm As frmCYTEZA = CytezaMapperTests.openMapper(oSession)
+                                  CytezaMapperTests.pickSource(frm, strSource)
+                                  oResult.AddRange(NodePaths(frm.tvDataSource.Nodes))
                                   oResult.Add("--")
                                   oResult.AddRange(oWatcher.Seen.Where(Function(s) Not s.StartsWith("frmCYTEZAGuidSelect")))
                                   frm.Dispose()
                               End Using
                           End Sub)
         Return oResult
-    End Function
-
-    Private Shared Function nodeTexts(ByVal oNodes As TreeNodeCollection) As List(Of String)
-        Dim oList As New List(Of String)
-        For Each oNode As TreeNode In oNodes
-            oList.Add(oNode.Text)
-            oList.AddRange(nodeTexts(oNode.Nodes).Select(Function(s) oNode.Text & "/" & s))
-        Next
-        Return oList
     End Function
 
     Private Shared Function localAccounts() As DataTable
@@ -69,27 +51,17 @@ Public Class QQubeTests
         Assert.Equal({"QQUBE|1|Juniper Creek Landscaping|TOH", "QQUBE|2|Harbor Point Bakery|TOH"}, dtSource.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
     End Sub
 
-    ''' <summary>Runs a statement on the QQube database through the program's DSN.</summary>
-    Private Shared Sub runQQube(ByVal strSql As String)
-        Using oConn As New OdbcConnection("DSN=QQubeFinancials")
-            oConn.Open()
-            Using oCmd As New OdbcCommand(strSql, oConn)
-                oCmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     <Fact>
     Public Sub OlderQQubeIsReadThroughItsOwnAccountIds()
         ' an older QQube names the account ids LinkForAccountID / LinkForParentAccountID
-        runQQube("Alter table qqubeuser.vl_account add if not exists linkforaccountid integer, add if not exists linkforparentaccountid integer")
+        RunOdbc("DSN=QQubeFinancials", "Alter table qqubeuser.vl_account add if not exists linkforaccountid integer, add if not exists linkforparentaccountid integer")
         Try
-            runQQube("Update qqubeuser.vl_account set linkforaccountid = linktoaccountid + 5000, linkforparentaccountid = linktoparentaccountid + 5000")
+            RunOdbc("DSN=QQubeFinancials", "Update qqubeuser.vl_account set linkforaccountid = linktoaccountid + 5000, linkforparentaccountid = linktoparentaccountid + 5000")
             Assert.Equal({"Operating Account", "Flour and Supplies", "Owner Equity", "Bakery Sales", "Ingredients", "Utilities", "--"}, pickSource("QQube Accounts", "Harbor Point Bakery"))
             Assert.Equal({"5201", "5202", "5203", "5204", "5205", "5206"}, localAccounts.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("AccountListId"))))
             Assert.Equal("QQUBECOA_OLD", getDatabaseRecords("Select SQLSourceName from CYTEZADataSource", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows(0)(0))
         Finally
-            runQQube("Alter table qqubeuser.vl_account drop if exists linkforaccountid, drop if exists linkforparentaccountid")
+            RunOdbc("DSN=QQubeFinancials", "Alter table qqubeuser.vl_account drop if exists linkforaccountid, drop if exists linkforparentaccountid")
         End Try
     End Sub
 End Class

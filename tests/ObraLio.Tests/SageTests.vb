@@ -1,4 +1,3 @@
-Imports System.Data.Odbc
 Imports System.Data.SqlClient
 
 ''' <summary>
@@ -11,49 +10,41 @@ Public Class SageTests
     Private Const SageConn As String = "DSN=Sage50;UID=sage;PWD=sage50;"
 
     ''' <summary>Fills the Sage login as a user would and presses Login.</summary>
-    Private Shared Function login(ByVal strUser As String, ByVal strPassword As String) As Func(Of Form, Boolean)
-        Return Function(f)
-                   Dim oLogin As frmSageLogin = CType(f, frmSageLogin)
-                   oLogin.txtUser.Text = strUser
-                   oLogin.txtPassword.Text = strPassword
-                   oLogin.btnLogin.PerformClick()
-                   If oLogin.Visible Then oLogin.Close()
-                   Return True
-               End Function
+    Private Shared Sub login(ByVal oWatcher As DialogWatcher, ByVal strPassword As String)
+        oWatcher.InDialog(Of frmSageLogin)(Sub(f)
+                                               f.txtUser.Text = "sage"
+                                               f.txtPassword.Text = strPassword
+                                               f.btnLogin.PerformClick()
+                                           End Sub)
+    End Sub
+
+    ''' <summary>A partner's session with the Sage company in its CYTEZA repository, the licence server setting pointed at it.</summary>
+    Private Shared Function sageSession() As LicensedSession
+        Dim oSession As New LicensedSession(bIsPartner:=True)
+        UseLicenceServer(oSession.LicenseDsn)
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
+                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        Return oSession
     End Function
 
-    ''' <summary>The main window behind the licence check, as a licensed start leaves it.</summary>
-    Private Shared Function mainWindow(ByVal oSession As LicensedSession) As MyMainForm
-        Global.ObraLio.My.MySettings.Default("LicenseServerdsn") = oSession.LicenseDsn
-        Dim oMain As New MyMainForm
-        oMain.License = oSession.License
-        oMain.lPartnerSettings = oSession.PartnerSettings
-        oMain.iCustId = LicensedSession.CustomerId
-        oMain.iPartnerId = LicensedSession.PartnerId
-        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-        SetField(oMain, "frmisInitized", True)
+    ''' <summary>The main window listing the session's Sage companies.</summary>
+    Private Shared Function sageWindow(ByVal oSession As LicensedSession) As MyMainForm
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
+        oMain.updateCompanyList(LicensedSession.CustomerId, "P")
         Return oMain
     End Function
 
     ''' <summary>Runs Update Accounting Information for the selected Sage company over the dates given.</summary>
     Private Shared Function runUpdate(ByVal oMain As MyMainForm, ByVal datFrom As Date, ByVal datTo As Date, ByVal strPassword As String) As List(Of String)
         Dim oStatus As New List(Of String)
-        Dim bStarted As Boolean = False
         Using oWatcher As New DialogWatcher
-            If strPassword IsNot Nothing Then oWatcher.Handlers("frmSageLogin") = login("sage", strPassword)
-            oWatcher.Handlers("frmSage50Upload") = Function(f)
-                                                        If bStarted Then Return True
-                                                        bStarted = True
-                                                        Dim oUpload As frmSage50Upload = CType(f, frmSage50Upload)
-                                                        oUpload.dtpFrom.Value = datFrom
-                                                        oUpload.dtpTo.Value = datTo
-                                                        oUpload.BeginInvoke(Sub()
-                                                                                oUpload.btnGetData.PerformClick()
-                                                                                oStatus.Add(oUpload.statusbar.Text)
-                                                                                oUpload.Close()
-                                                                            End Sub)
-                                                        Return True
-                                                    End Function
+            If strPassword IsNot Nothing Then login(oWatcher, strPassword)
+            oWatcher.InDialog(Of frmSage50Upload)(Sub(f)
+                                                      f.dtpFrom.Value = datFrom
+                                                      f.dtpTo.Value = datTo
+                                                      f.btnGetData.PerformClick()
+                                                      oStatus.Add(f.statusbar.Text)
+                                                  End Sub)
             CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
             oStatus.AddRange(oWatcher.Seen)
         End Using
@@ -62,20 +53,14 @@ Public Class SageTests
 
     <Fact>
     Public Sub UpdateAccountingInformationPullsTheSageCompanyIntoTheLocalDatabaseAndGlx()
-        Dim oSession As New LicensedSession(bIsPartner:=True)
-        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
-                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        Dim oSession As LicensedSession = sageSession()
         ' the partner's default reporting model, given to a company the first time it is pulled
         For Each strRow As String In {"0|Unmapped|", "1000|Cash|Balance Sheet", "4000|Revenue|Income Statement", "6000|Operating Expenses|Income Statement"}
             LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Modelfilter, StandardRollup1, Active) values ('CYTEZARollupDef', 1, @pk, @name, @filter, @name, 1)",
                                 New SqlParameter("@pk", strRow.Split("|"c)(0)), New SqlParameter("@name", strRow.Split("|"c)(1)), New SqlParameter("@filter", strRow.Split("|"c)(2)))
         Next
         Dim oSeen As List(Of String) = Nothing
-        RunWithLargeStack(Sub()
-                              Dim oMain As MyMainForm = mainWindow(oSession)
-                              oMain.updateCompanyList(LicensedSession.CustomerId, "P")
-                              oSeen = runUpdate(oMain, #10/1/2026#, #12/31/2026#, "sage50")
-                          End Sub)
+        RunWithLargeStack(Sub() oSeen = runUpdate(sageWindow(oSession), #10/1/2026#, #12/31/2026#, "sage50"))
         Assert.True(oSeen(0) = "The Data Successfully updated", String.Join(vbLf, oSeen))
 
         ' the chart, typed through SAGEAccountTypes, with the balance over all periods
@@ -111,7 +96,7 @@ Public Class SageTests
                               oActivation = New frmActivation(oSession.PartnerSettings) With {.License = oSession.License, .Customerid = CStr(LicensedSession.CustomerId)}
                               oActivation.txtActivationCode.Text = "2f9619ff-8b86-d011-b42d-00c04fc964aa"
                               Using oWatcher As New DialogWatcher
-                                  oWatcher.Handlers("frmSageLogin") = login("sage", "sage50")
+                                  login(oWatcher, "sage50")
                                   CallMethod(oActivation, "BtnActivate_Click", oActivation.BtnActivate, EventArgs.Empty)
                               End Using
                           End Sub)
@@ -147,36 +132,17 @@ Public Class SageTests
             oLogin.Dispose()
         Next
     End Sub
-    ''' <summary>Runs a statement on the Sage 50 company database, values passed as ODBC parameters.</summary>
-    Private Shared Sub runSage(ByVal strSql As String, ParamArray oValues As Object())
-        Using oConn As New OdbcConnection(SageConn)
-            oConn.Open()
-            Using oCmd As New OdbcCommand(strSql, oConn)
-                For Each oValue As Object In oValues
-                    oCmd.Parameters.AddWithValue("?", oValue)
-                Next
-                oCmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     <Fact>
     Public Sub SagePullTakesTheRangeMonthByMonthAndKeepsTheRowsAsWritten()
-        Dim oSession As New LicensedSession(bIsPartner:=True)
-        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
-                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        Dim oSession As LicensedSession = sageSession()
         ' a company already mapped: no default model is given
         LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, Sourcepk, Standardpk, RowPk) values ('Own', 1, @guid, '0', '2')", New SqlParameter("@guid", SageGuid))
-        runSage("Insert into chartaccount values (21, '99000', 'Suspense-O''Brien', 99, 0)")
+        RunOdbc(SageConn, "Insert into chartaccount values (21, '99000', 'Suspense-O''Brien', 99, 0)")
         Try
-            runSage("Insert into jrnlrow values (21, ?, 1, ?, 9001, 75.25, 1), (2, ?, 1, ?, 9001, -75.25, 1), (21, ?, 0, 'After the range', 9002, 10, 1), (2, ?, 0, 'After the range', 9002, -10, 1)",
+            RunOdbc(SageConn, "Insert into jrnlrow values (21, ?, 1, ?, 9001, 75.25, 1), (2, ?, 1, ?, 9001, -75.25, 1), (21, ?, 0, 'After the range', 9002, 10, 1), (2, ?, 0, 'After the range', 9002, -10, 1)",
                     #11/16/2026#, "Refund to O'Brien", #11/16/2026#, "Refund to O'Brien", #12/11/2026#, #12/11/2026#)
             Dim oSeen As List(Of String) = Nothing
-            RunWithLargeStack(Sub()
-                                  Dim oMain As MyMainForm = mainWindow(oSession)
-                                  oMain.updateCompanyList(LicensedSession.CustomerId, "P")
-                                  oSeen = runUpdate(oMain, #11/15/2026#, #12/10/2026#, "sage50")
-                              End Sub)
+            RunWithLargeStack(Sub() oSeen = runUpdate(sageWindow(oSession), #11/15/2026#, #12/10/2026#, "sage50"))
             Assert.True(oSeen(0) = "The Data Successfully updated", String.Join(vbLf, oSeen))
             Dim dtSuspense As DataTable = getDatabaseRecords("Select AccountName, AccountType, Balance from tblAccounts where AccountNumber = '99000'", Global.ObraLio.My.MySettings.Default.dsTmpFile)
             Assert.Equal("Suspense-O'Brien", dtSuspense.Rows(0)("AccountName"))
@@ -190,19 +156,16 @@ Public Class SageTests
             Assert.Equal(75.25D, CDec(dtGl.Select("Memo = 'Refund to O''Brien' and Accountpk = '21'")(0)("Amount")))
             Assert.Equal(0D, dtGl.Rows.Cast(Of DataRow).Sum(Function(r) CDec(r("Amount"))))
         Finally
-            runSage("Delete from jrnlrow where postorder > 9000")
-            runSage("Delete from chartaccount where glacntnumber = 21")
+            RunOdbc(SageConn, "Delete from jrnlrow where postorder > 9000")
+            RunOdbc(SageConn, "Delete from chartaccount where glacntnumber = 21")
         End Try
     End Sub
     <Fact>
     Public Sub SageUpdateStopsBeforePullingWhenTheDatesOrTheLoginAreRefused()
-        Dim oSession As New LicensedSession(bIsPartner:=True)
-        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'P')",
-                            New SqlParameter("@guid", SageGuid), New SqlParameter("@name", SageName))
+        Dim oSession As LicensedSession = sageSession()
         Dim oReversed As List(Of String) = Nothing, oCancelled As List(Of String) = Nothing
         RunWithLargeStack(Sub()
-                              Dim oMain As MyMainForm = mainWindow(oSession)
-                              oMain.updateCompanyList(LicensedSession.CustomerId, "P")
+                              Dim oMain As MyMainForm = sageWindow(oSession)
                               oReversed = runUpdate(oMain, #12/31/2026#, #10/1/2026#, "sage50")
                               oCancelled = runUpdate(oMain, #10/1/2026#, #12/31/2026#, Nothing)
                           End Sub)

@@ -60,9 +60,10 @@ Public Module TestEnvironment
 
     ''' <summary>
     ''' Points the program at fresh PC.dat / pctmpData.dat files in a new folder and builds them with
-    ''' the program's own start-up routines.
+    ''' the program's own start-up routines; the licence server setting is the shipped one again.
     ''' </summary>
     Public Sub UseNewLocalDatabases()
+        UseLicenceServer()
         GlobalVars.strRoamPath = Path.Combine(NewTempDir(), "DesktopToolkit")
         Directory.CreateDirectory(GlobalVars.strRoamPath)
         Global.ObraLio.My.MySettings.Default.dsInformationWarehouse = "Data Source=" & GlobalVars.strRoamPath & "\" & Global.ObraLio.My.MySettings.Default.ArchiveDBName
@@ -73,6 +74,44 @@ Public Module TestEnvironment
         ServicePacks.CheckForVersionUpdates()
         CreateTempDataBase("default")
     End Sub
+
+    ''' <summary>
+    ''' Points the licence server setting (which forms read to make their own LicenseManagement) at a
+    ''' test's licence database, as on a licensed machine; without one, back at the shipped value,
+    ''' where nothing listens. Every test starts from the shipped value (UseNewLocalDatabases).
+    ''' </summary>
+    Public Sub UseLicenceServer(Optional ByVal strDsn As String = Nothing)
+        Dim oSettings As Global.ObraLio.My.MySettings = Global.ObraLio.My.MySettings.Default
+        oSettings("LicenseServerdsn") = If(strDsn, CStr(oSettings.Properties("LicenseServerdsn").DefaultValue))
+    End Sub
+
+    ''' <summary>Runs a statement on an ODBC data source of the stand-in, values passed as ODBC parameters.</summary>
+    Public Sub RunOdbc(ByVal strConnection As String, ByVal strSql As String, ParamArray oValues As Object())
+        Using oConn As New Data.Odbc.OdbcConnection(strConnection)
+            oConn.Open()
+            Using oCmd As New Data.Odbc.OdbcCommand(strSql, oConn)
+                For Each oValue As Object In oValues
+                    oCmd.Parameters.AddWithValue("?", oValue)
+                Next
+                oCmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Every node of a tree as its path, e.g. "Income/Revenue/4000 - Sales".</summary>
+    Public Function NodePaths(ByVal oNodes As TreeNodeCollection) As List(Of String)
+        Dim oList As New List(Of String)
+        For Each oNode As TreeNode In oNodes
+            oList.Add(oNode.Text)
+            oList.AddRange(NodePaths(oNode.Nodes).Select(Function(s) oNode.Text & "/" & s))
+        Next
+        Return oList
+    End Function
+
+    ''' <summary>A grid column's values, row by row, comma-separated (the new-row placeholder left out).</summary>
+    Public Function GridColumn(ByVal oGrid As DataGridView, ByVal strColumn As String) As String
+        Return String.Join(",", oGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(strColumn).Value)))
+    End Function
 
     ''' <summary>
     ''' Runs a form's own handler or method (private ones too), as the control it is wired to would.

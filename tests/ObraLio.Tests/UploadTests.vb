@@ -47,48 +47,28 @@ Public Class UploadTests
         Dim strGl As String = writeCsv(Environment.NewLine, GlHeader, "T1,100,Deposit,01/10/2024,R1,Ann,,,""Sale, cash"",1500.25,1", "T1,200,Deposit,01/10/2024,R1,Ann,,,""Sale, cash"",-1500.25,1",
                                        "T2,100,Deposit,01/31/2024,R2,Bob,,,x,10,2", "T2,200,Deposit,01/31/2024,R2,Bob,,,x,-10,2")
 
-        Dim oMain As New MyMainForm
-        oMain.License = oSession.License : oMain.lPartnerSettings = oSession.PartnerSettings
-        oMain.iCustId = LicensedSession.CustomerId : oMain.iPartnerId = LicensedSession.PartnerId
-        SetField(oMain, "CYTEZAMgmt", New CYTEZAManagement(oSession.PartnerSettings, "default"))
-        SetField(oMain, "frmisInitized", True)
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
         oMain.updateCompanyList(LicensedSession.CustomerId, "U")
-        Dim strStatus As New List(Of String), strFile As String = strCoa, oError As Exception = Nothing
+        Dim strStatus As New List(Of String)
         Using oWatcher As New DialogWatcher
             ' the user browses, validates and saves the chart, then the ledger for January, and closes
-            oWatcher.Handlers("frmElveNixUpload") = Function(f)
-                                                        If f.Tag IsNot Nothing Then Return True
-                                                        f.Tag = "started"
-                                                        f.BeginInvoke(New MethodInvoker(
-                                                            Sub()
-                                                                Try
-                                                                    For Each strNext As String In {strCoa, strGl}
-                                                                        strFile = strNext
-                                                                        If strNext = strGl Then
-                                                                            GetField(f, "_cboFileType").SelectedIndex = 1
-                                                                            GetField(f, "_dtpFrom").Value = #1/1/2024#
-                                                                            GetField(f, "_dtpTo").Value = #1/31/2024#
-                                                                        End If
-                                                                        CallMethod(f, "Button1_Click", Nothing, EventArgs.Empty)
-                                                                        CallMethod(f, "ImportCSV", Nothing, EventArgs.Empty)
-                                                                        strStatus.Add(GetField(f, "_statusbar").Text)
-                                                                        CallMethod(f, "btnSave_Click", Nothing, EventArgs.Empty)
-                                                                        strStatus.Add(GetField(f, "_statusbar").Text)
-                                                                    Next
-                                                                Catch ex As Exception
-                                                                    oError = ex
-                                                                End Try
-                                                                f.Close()
-                                                            End Sub))
-                                                        Return True
-                                                    End Function
-            oWatcher.Handlers("DialogForm") = Function(f)
-                                                  DialogWatcher.allControls(f).OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox)).Last.Text = strFile
-                                                  DialogWatcher.allControls(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                                  Return True
-                                              End Function
+            oWatcher.InDialog(Of frmElveNixUpload)(
+                Sub(f)
+                    For Each strNext As String In {strCoa, strGl}
+                        oWatcher.PickFile(strNext)
+                        If strNext = strGl Then
+                            GetField(f, "_cboFileType").SelectedIndex = 1
+                            GetField(f, "_dtpFrom").Value = #1/1/2024#
+                            GetField(f, "_dtpTo").Value = #1/31/2024#
+                        End If
+                        CallMethod(f, "Button1_Click", Nothing, EventArgs.Empty)
+                        CallMethod(f, "ImportCSV", Nothing, EventArgs.Empty)
+                        strStatus.Add(GetField(f, "_statusbar").Text)
+                        CallMethod(f, "btnSave_Click", Nothing, EventArgs.Empty)
+                        strStatus.Add(GetField(f, "_statusbar").Text)
+                    Next
+                End Sub)
             CallMethod(oMain, "Button1_Click_1", Nothing, EventArgs.Empty)
-            Assert.Null(oError)
             Assert.DoesNotContain(oWatcher.Seen, Function(s) s.StartsWith("ErrorMessage"))
         End Using
         Assert.Equal({"Uploaded, 2 With no issues found.", "Data Saved To repository", "Uploaded, 4 With no issues found.", "Data Saved To repository"}, strStatus)
