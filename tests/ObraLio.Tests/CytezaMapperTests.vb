@@ -535,6 +535,38 @@ Public Class CytezaMapperTests
         Return frm
     End Function
 
+    ''' <summary>
+    ''' A CYTEZA-only partner picks a DSN of this machine (listed from the ODBC registry key) in
+    ''' Manage Cyteza Source, sees the accounts its SQL returns and saves the definition to a file.
+    ''' </summary>
+    <Fact>
+    Public Sub CytezaOnlySourceIsDefinedOnAMachineDsnAndShowsItsAccounts()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDsn As String = "", strAccounts As String = "", oStatus As New List(Of String)
+        Using oWatcher As New DialogWatcher
+            oWatcher.InDialog(Of FrmCYTEZASource)(
+                Sub(frmSource)
+                    strDsn = frmSource.cbODBCName.Items.Cast(Of String).Single(Function(s) s.ToUpper = "QQUBEFINANCIALS")
+                    frmSource.cbODBCName.SelectedItem = strDsn
+                    frmSource.txtSQLSourceName.Text = "Bakery"
+                    frmSource.txtSourceSql.Text = QQubeAccountsSql & " where a.LinkToCompanyID = 2 order by a.LinkToAccountID"
+                    frmSource.txtSourcePkSql.Text = "select c.LinkToCompanyID as SourcePk, c.CompanyName, '' as PCCustomerid from QQubeUser.vd_Company c"
+                    For Each oButton As Button In {frmSource.btnGetFieldName, frmSource.btnVerifyPkSql, frmSource.btnSave}
+                        oButton.PerformClick()
+                        oStatus.Add(frmSource.Statusbar.Text)
+                        If oButton Is frmSource.btnGetFieldName Then strAccounts = GridColumn(frmSource.dgSampleData, "Description")
+                    Next
+                End Sub)
+            CallMethod(oSession.NewMainWindow(), "ManageCytezaSourceToolStripMenuItem1_Click", Nothing, EventArgs.Empty)
+            Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))
+        End Using
+        Assert.Equal("Operating Account,Flour and Supplies,Owner Equity,Bakery Sales,Ingredients,Utilities", strAccounts)
+        Assert.Equal({"Showing Sample Data...", "SQL Statement for PK Validated", "Data Source Saved"}, oStatus)
+        Dim ns As XNamespace = "VistaDB"
+        Dim xSource As XElement = XDocument.Load(Path.Combine(GetSysParm("CYTEZA File-Directory", "MACHINE"), "Bakery.SRC")).Root.Element(ns + "CYTEZADataSource")
+        Assert.Equal({"Bakery", strDsn, "UserDefined"}, {"SQLSourceName", "DSNName", "SourceType"}.Select(Function(c) xSource.Element(ns + c).Value))
+    End Sub
+
     <Fact>
     Public Sub CytezaOnlyMappingOfASourceFileIsSavedToFileWithItsCsvAndReopened()
         Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
