@@ -140,7 +140,6 @@ Friend Class TdsSession
     Private Shared Sub WriteError(ByVal w As TdsWriter, ByVal bRpc As Boolean, ByVal ex As Exception, ByVal strWhat As String)
         Dim iNumber As Integer = 50000
         If TypeOf ex Is SqlEngineException Then iNumber = DirectCast(ex, SqlEngineException).Number
-        If TypeOf ex Is TdsErrorException Then iNumber = DirectCast(ex, TdsErrorException).Number
         Console.Error.WriteLine("SQL Server stand-in: error " & iNumber & ": " & ex.Message & " in: " & Left(strWhat, 300))
         w.ErrorToken(iNumber, 16, ex.Message)
         w.Done(If(bRpc, &HFE, &HFD), 2, 0, 0)
@@ -172,7 +171,7 @@ Friend Class TdsSession
     ''' (no rows), and one row per column with its collation name in the fourth column.</summary>
     Private Function BulkCopyMetadata(ByVal strTable As String) As List(Of SqlStatementResult)
         Dim lstCols As List(Of SqlResultColumn) = mDb.TableColumns(strTable)
-        If lstCols Is Nothing OrElse lstCols.Count = 0 Then Throw New TdsErrorException(208, "Invalid object name '" & strTable & "'.")
+        If lstCols Is Nothing OrElse lstCols.Count = 0 Then Throw New SqlEngineException("Invalid object name '" & strTable & "'.", 208)
         Dim oTranCount As New SqlStatementResult With {.RecordsAffected = -1,
             .Columns = New List(Of SqlResultColumn) From {New SqlResultColumn With {.Name = "", .SqlType = "int"}},
             .Rows = New List(Of Object()) From {New Object() {If(mbInTran, 1, 0)}}}
@@ -221,7 +220,7 @@ Friend Class TdsSession
         If strProc = "sp_executesql" Then
             Execute(w, True, Function() mDb.ExecuteBatch(CStr(lstValues(0)), dicParams), CStr(lstValues(0)))
         ElseIf strProc.StartsWith("procedure id ") Then
-            WriteError(w, True, New TdsErrorException(2812, "Could not find stored procedure '" & strProc & "'."), strProc)
+            WriteError(w, True, New SqlEngineException("Could not find stored procedure '" & strProc & "'.", 2812), strProc)
         Else
             Execute(w, True, Function() mDb.ExecuteProcedure(strProc, dicParams), strProc)
         End If
@@ -244,7 +243,7 @@ Friend Class TdsSession
                     mlTranId = Interlocked.Increment(slLastTranId)
                     w.EnvChange(8, New Byte() {8}.Concat(BitConverter.GetBytes(mlTranId)).ToArray(), New Byte() {0})
                 Case 7, 8   ' TM_COMMIT_XACT, TM_ROLLBACK_XACT
-                    If Not mbInTran Then Throw New TdsErrorException(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.")
+                    If Not mbInTran Then Throw New SqlEngineException("The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.", 3902)
                     EndTransaction(iRequest = 7)
                     w.EnvChange(If(iRequest = 7, 9, 10), New Byte() {0}, New Byte() {8}.Concat(BitConverter.GetBytes(mlTranId)).ToArray())
             End Select
@@ -267,7 +266,7 @@ Friend Class TdsSession
     Private Sub BulkLoad(ByVal bData As Byte(), ByVal w As TdsWriter)
         Execute(w, False, Function()
                               Dim r As New TdsReader(bData, 0)
-                              If r.U8() <> &H81 Then Throw New TdsErrorException(4804, "Bulk load data has no column metadata.")
+                              If r.U8() <> &H81 Then Throw New SqlEngineException("Bulk load data has no column metadata.", 4804)
                               Dim lstTypes As New List(Of TdsType)
                               Dim lstNames As New List(Of String)
                               Dim iCols As Integer = r.U16()

@@ -2,16 +2,6 @@
 ' TdsWriter builds the server's tokens and encodes result sets by SqlResultColumn.SqlType;
 ' TdsReader decodes the type info and values of RPC parameters and bulk-load rows.
 
-''' <summary>An error to be sent to the client with its SQL Server number.</summary>
-Friend Class TdsErrorException
-    Inherits Exception
-    Public ReadOnly Number As Integer
-    Public Sub New(ByVal iNumber As Integer, ByVal strMessage As String)
-        MyBase.New(strMessage)
-        Number = iNumber
-    End Sub
-End Class
-
 Friend Class TdsWriter
 
     ' LCID 0x0409, flags 0xD0 (ignore case, accents, width, kana), sort id 0x34 = SQL_Latin1_General_CP1_CI_AS
@@ -330,7 +320,7 @@ Friend Class TdsReader
             Case &H29, &H2A, &H2B : t.Scale = U8()                        ' TIMEN DATETIME2N DATETIMEOFFSETN
             Case &HE7, &HEF, &HA7, &HAF : t.MaxLen = U16() : Take(5)      ' NVARCHAR NCHAR BIGVARCHAR BIGCHAR + collation
             Case &HA5, &HAD : t.MaxLen = U16()                            ' BIGVARBIN BIGBINARY
-            Case Else : Throw New TdsErrorException(50000, "The SQL Server stand-in does not take TDS type 0x" & Hex(t.Id) & ".")
+            Case Else : Throw New SqlEngineException("The SQL Server stand-in does not take TDS type 0x" & Hex(t.Id) & ".", 50000)
         End Select
         Return t
     End Function

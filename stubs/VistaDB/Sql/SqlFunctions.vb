@@ -13,14 +13,17 @@ Namespace VistaDB.Sql
                 If mRegistered Then Return
                 For Each t As Type In {GetType(VdbTextCollation), GetType(FnGetDate), GetType(FnNewId), GetType(FnIsNumeric), GetType(FnLen),
                                        GetType(FnPlus), GetType(FnConvert), GetType(FnTryConvert), GetType(FnDateAdd),
-                                       GetType(FnNorm), GetType(FnNeedsNorm), GetType(FnSum)}
+                                       GetType(FnNorm), GetType(FnNeedsNorm), GetType(FnSum), GetType(FnYear), GetType(FnMonth)}
                     SqliteFunction.RegisterFunction(t)
                 Next
-                SqliteFunction.RegisterFunction(GetType(FnYear))
-                SqliteFunction.RegisterFunction(GetType(FnMonth))
                 mRegistered = True
             End SyncLock
         End Sub
+
+        ''' <summary>CONVERT / TRY_CONVERT of (type, value [, style]).</summary>
+        Friend Function ConvertArgs(ByVal args() As Object, ByVal bTry As Boolean) As Object
+            Return SqlValue.ConvertTo(args(1), SqlTypeInfo.Parse(CStr(args(0))), If(args.Length > 2 AndAlso Not SqlValue.IsNull(args(2)), CInt(args(2)), -1), bTry)
+        End Function
     End Module
 
     ''' <summary>Case- and trailing-blank-insensitive text compare (SQL Server and VistaDB default), date-aware.</summary>
@@ -120,7 +123,7 @@ Namespace VistaDB.Sql
     Public NotInheritable Class FnConvert
         Inherits VdbScalar
         Protected Overrides Function Calc(ByVal args() As Object) As Object
-            Return SqlValue.ConvertTo(args(1), SqlTypeInfo.Parse(CStr(args(0))), If(args.Length > 2 AndAlso Not SqlValue.IsNull(args(2)), CInt(args(2)), -1), False)
+            Return ConvertArgs(args, False)
         End Function
     End Class
 
@@ -128,7 +131,7 @@ Namespace VistaDB.Sql
     Public NotInheritable Class FnTryConvert
         Inherits VdbScalar
         Protected Overrides Function Calc(ByVal args() As Object) As Object
-            Return SqlValue.ConvertTo(args(1), SqlTypeInfo.Parse(CStr(args(0))), If(args.Length > 2 AndAlso Not SqlValue.IsNull(args(2)), CInt(args(2)), -1), True)
+            Return ConvertArgs(args, True)
         End Function
     End Class
 

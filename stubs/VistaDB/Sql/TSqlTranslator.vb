@@ -113,26 +113,10 @@ Namespace VistaDB.Sql
                 ElseIf c = "/"c AndAlso c2 = "*"c Then
                     j = sql.IndexOf("*/", i + 2)
                     i = If(j < 0, n, j + 2)
-                ElseIf c = "'"c OrElse ((c = "N"c OrElse c = "n"c) AndAlso c2 = "'"c) Then
-                    If c <> "'"c Then i += 1
-                    Dim sb As New StringBuilder
-                    i += 1
-                    While i < n
-                        If sql(i) = "'"c Then
-                            If i + 1 < n AndAlso sql(i + 1) = "'"c Then
-                                sb.Append("'"c)
-                                i += 2
-                                Continue While
-                            End If
-                            Exit While
-                        End If
-                        sb.Append(sql(i))
-                        i += 1
-                    End While
-                    i += 1
-                    l.Add(New Tok(TokKind.Str, sb.ToString()))
-                ElseIf c = "["c OrElse c = """"c Then
-                    Dim q As Char = If(c = "["c, "]"c, """"c)
+                ElseIf c = "'"c OrElse ((c = "N"c OrElse c = "n"c) AndAlso c2 = "'"c) OrElse c = "["c OrElse c = """"c Then
+                    ' a string literal ('…', N'…') or a quoted identifier ([…], "…"); a doubled closing quote stands for itself
+                    If c = "N"c OrElse c = "n"c Then i += 1 : c = "'"c
+                    Dim q As Char = If(c = "["c, "]"c, c)
                     Dim sb As New StringBuilder
                     i += 1
                     While i < n
@@ -148,7 +132,7 @@ Namespace VistaDB.Sql
                         i += 1
                     End While
                     i += 1
-                    l.Add(New Tok(TokKind.Ident, sb.ToString()))
+                    l.Add(New Tok(If(c = "'"c, TokKind.Str, TokKind.Ident), sb.ToString()))
                 ElseIf c = "@"c Then
                     j = i + 1
                     If j < n AndAlso sql(j) = "@"c Then j += 1
@@ -207,28 +191,24 @@ Namespace VistaDB.Sql
 
         ''' <summary>Index of the ")" that closes the "(" at i.</summary>
         Public Shared Function FindClose(ByVal l As List(Of Tok), ByVal i As Integer) As Integer
-            Dim d As Integer = 0
-            For j As Integer = i To l.Count - 1
-                If l(j).IsSym("(") Then d += 1
-                If l(j).IsSym(")") Then
-                    d -= 1
-                    If d = 0 Then Return j
-                End If
-            Next
-            Throw New SqlEngineException("Incorrect syntax: missing ')'.", 102)
+            Return FindMatch(l, i, Function(t) t.IsSym("("), Function(t) t.IsSym(")"), "Incorrect syntax: missing ')'.")
         End Function
 
         ''' <summary>Index of the END that closes the CASE at i.</summary>
         Private Shared Function FindCaseEnd(ByVal l As List(Of Tok), ByVal i As Integer) As Integer
+            Return FindMatch(l, i, Function(t) t.IsWord("CASE"), Function(t) t.IsWord("END"), "Incorrect syntax: CASE without END.")
+        End Function
+
+        Private Shared Function FindMatch(ByVal l As List(Of Tok), ByVal i As Integer, ByVal fnOpens As Func(Of Tok, Boolean), ByVal fnCloses As Func(Of Tok, Boolean), ByVal strMissing As String) As Integer
             Dim d As Integer = 0
             For j As Integer = i To l.Count - 1
-                If l(j).IsWord("CASE") Then d += 1
-                If l(j).IsWord("END") Then
+                If fnOpens(l(j)) Then d += 1
+                If fnCloses(l(j)) Then
                     d -= 1
                     If d = 0 Then Return j
                 End If
             Next
-            Throw New SqlEngineException("Incorrect syntax: CASE without END.", 102)
+            Throw New SqlEngineException(strMissing, 102)
         End Function
 
         ''' <summary>Splits on commas outside parentheses.</summary>
