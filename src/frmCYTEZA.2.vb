@@ -54,6 +54,8 @@ Partial Public Class frmCYTEZA
         iPartnerId = strPartnerId
         lPartnerSettings = New PartnerSettings(modSQLFunctions.License.strLicenseServerdsn.ToString, iPartnerId)
         strCYTEZARepositorydsn = lPartnerSettings.cytezaRepositoryConnectionString
+        ' Open Mapper may open the cloud model before the form is shown (and loaded)
+        CYTEZAMgmt = New CYTEZAManagement(lPartnerSettings, "default")
         Me.Text = lPartnerSettings.cytezaFormHeader
 
         iConsultantid = MyMainForm.iConsultantId   'This is the typical form

@@ -47,9 +47,11 @@ Password=qqube
 CommLog=0
 INI
 # Windows keeps machine DSNs under HKLM\Software\ODBC\ODBC.INI, where Manage Cyteza Source lists
-# them; Mono keeps that key as (lower-case) folders under /etc/mono/registry
+# them; Mono keeps that key as folders under /etc/mono/registry (the folders of keys it opens by
+# name in lower case, the DSNs as they are named, since the program only lists them)
 reg=/etc/mono/registry/LocalMachine/software/odbc/odbc.ini
-for dsn in sage50 qqubefinancials; do
+rm -rf "$reg/sage50" "$reg/qqubefinancials"
+for dsn in Sage50 QQubeFinancials; do
     mkdir -p "$reg/$dsn" 2>/dev/null && echo "<values/>" > "$reg/$dsn/values.xml" || true
 done
 echo "export ODBCINI=$dir/odbc.ini"

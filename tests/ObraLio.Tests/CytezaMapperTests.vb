@@ -546,7 +546,7 @@ Public Class CytezaMapperTests
         Using oWatcher As New DialogWatcher
             oWatcher.InDialog(Of FrmCYTEZASource)(
                 Sub(frmSource)
-                    strDsn = frmSource.cbODBCName.Items.Cast(Of String).Single(Function(s) s.ToUpper = "QQUBEFINANCIALS")
+                    strDsn = frmSource.cbODBCName.Items.Cast(Of String).Single(Function(s) s = "QQubeFinancials")
                     frmSource.cbODBCName.SelectedItem = strDsn
                     frmSource.txtSQLSourceName.Text = "Bakery"
                     frmSource.txtSourceSql.Text = QQubeAccountsSql & " where a.LinkToCompanyID = 2 order by a.LinkToAccountID"
@@ -887,15 +887,24 @@ Public Class CytezaMapperTests
         Dim oSession As LicensedSession = newSession(bIsPartner:=False)
         seedSavedMapping(oSession)
         LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('TestModel', 1, 'Standard', 'Beta Ltd', 'COA', 'COA', 'GUID-BETA')")
+        ' the partner has the customer's mapper open its cloud model at once
+        LicensedSession.Run(oSession.LicenseDsn, "Update tblPartnerPCdata set cytezaAutoLoadModel = 1")
+        oSession.PartnerSettings.RefreshPartnerproperties(LicensedSession.PartnerId, False)
+        Dim strSource As String = "", oModel As New List(Of String), bCanDelete As Boolean = True
         Using oWatcher As New DialogWatcher
-            Dim frm As frmCYTEZA = openMapper(oSession)
+            oWatcher.Handlers("frmCYTEZA") = Function(f)
+                                                 Dim frm As frmCYTEZA = DirectCast(f, frmCYTEZA)
+                                                 strSource = frm.lblMappingSourceName.Text
+                                                 oModel.AddRange(NodePaths(frm.tvMapping.Nodes))
+                                                 bCanDelete = frm.DeleteReportingModelToolStripMenuItem.Available
+                                                 Return False
+                                             End Function
+            CallMethod(oSession.NewMainWindow(), "OpenCyteza", True)
             ' only the licensed company's model is there, so it opens without a choice
-            frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
-            Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
-            Assert.Contains("Income/Revenue/4010 - Online Sales", NodePaths(frm.tvMapping.Nodes))
-            Assert.False(frm.DeleteReportingModelToolStripMenuItem.Available)
-            Assert.Empty(oWatcher.Seen)
-            frm.Close()
+            Assert.Equal("Acme Co", strSource)
+            Assert.Contains("Income/Revenue/4010 - Online Sales", oModel)
+            Assert.False(bCanDelete)
+            Assert.DoesNotContain(oWatcher.Seen, Function(strSeen) strSeen.StartsWith("ErrorMessage"))
         End Using
     End Sub
 

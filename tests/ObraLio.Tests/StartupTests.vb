@@ -52,4 +52,23 @@ Public Class StartupTests
             End Using
         Next
     End Sub
+
+    <Fact>
+    Public Sub StartWithTheLicenceServerRefusingShowsItsMessageAndGoesNoFurther()
+        UseNewLocalDatabases()
+        Dim oMain As MyMainForm = LicensedSession.DefaultMainWindow()
+        Using oWatcher As New DialogWatcher
+            Dim hWindow As IntPtr = oMain.Handle
+            CallMethod(oMain, "frmMain_Load", oMain, EventArgs.Empty)
+            Assert.True(oWatcher.SawText("License Server Issue"))
+            ' Load ends at the message: no customer and no partner settings are looked up
+            Assert.Null(oMain.lPartnerSettings)
+            Assert.Equal(0, oMain.iCustId)
+            ' the Application.Exit it calls ends the next modal loop: let that be this one
+            Using oDrain As New Form
+                oDrain.ShowDialog()
+            End Using
+        End Using
+    End Sub
 End Class
+
