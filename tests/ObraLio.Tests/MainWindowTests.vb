@@ -454,15 +454,18 @@ Public Class MainWindowTests
     <Fact>
     Public Sub OptionsTransfersThisMachinesLicence()
         Dim oSession As New LicensedSession()
-        Using oWatcher As New DialogWatcher, oTransfer As New frmLicenseTransfer
+        Using oWatcher As New DialogWatcher, oOptions As New FrmOptions(oSession.PartnerSettings)
             oWatcher.Handlers("frmLicenseTransfer") = Function(f)
                                                           CType(f, frmLicenseTransfer).btnTransfer.PerformClick()
                                                           Return True
                                                       End Function
-            oTransfer.ShowDialog()
-            Assert.True(oTransfer.btransferred)
+            CallMethod(oOptions, "btnTransfer_Click", oOptions.btnTransfer, EventArgs.Empty)
             Dim dtLicences As DataTable = LicensedSession.Query(oSession.LicenseDsn, "Select LicenseGuid from tblCustomerLicenses where isBeingTransferred = 1")
             Assert.Equal(oSession.License.MachineGUID, dtLicences.Rows.Cast(Of DataRow).Single()(0))
+            ' the program then exits: the Application.Exit it calls ends the next modal loop, let that be this one
+            Using oDrain As New Form
+                oDrain.ShowDialog()
+            End Using
         End Using
     End Sub
 

@@ -42,9 +42,10 @@ Public Class QBOnlineTests
     End Sub
 
     ''' <summary>Update Accounting Information for the selected company, the dates set in frmQBOSync, Send information pressed.</summary>
-    Private Function updateAccountingInformation(ByVal oSession As LicensedSession) As DialogWatcher
+    Private Function updateAccountingInformation(ByVal oSession As LicensedSession, Optional ByVal strRealm As String = BakeryRealm) As DialogWatcher
         Dim oMain As MyMainForm = oSession.NewMainWindow()
         oMain.updateCompanyList(LicensedSession.CustomerId, "Q")
+        oMain.cboCompanies.SelectedValue = strRealm
         Using oWatcher As New DialogWatcher
             answerSignIn(oWatcher, True)
             oWatcher.InDialog(Of frmQBOSync)(Sub(f)
@@ -61,10 +62,9 @@ Public Class QBOnlineTests
         Return LicensedSession.Query(strDsn, strSql).Rows(0)(0)
     End Function
 
-    <Fact>
-    Public Sub ActivatingQuickBooksOnlineSignsInAndSavesTheCompany()
-        Dim oSession As New LicensedSession()
-        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values ('6F9619FF-8B86-D011-B42D-00C04FC964FF', 5, '15', 'Q')")
+    ''' <summary>Help > New Activation with a module 15 code, signed in to the stand-in's company file.</summary>
+    Private Sub activate(ByVal oSession As LicensedSession, ByVal strCode As String)
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values (@code, 5, '15', 'Q')", New SqlParameter("@code", strCode))
         Dim oMain As MyMainForm = oSession.NewMainWindow()
         ' the activation form makes its own licence manager from the licence server setting
         UseLicenceServer(oSession.LicenseDsn)
@@ -72,12 +72,18 @@ Public Class QBOnlineTests
             answerSignIn(oWatcher, True)
             oWatcher.InDialog(Of frmQBOActivate)(Sub(f) f.cmdConnect_to_QBO.PerformClick())
             oWatcher.InDialog(Of frmActivation)(Sub(f)
-                                                    f.txtActivationCode.Text = "6F9619FF-8B86-D011-B42D-00C04FC964FF"
+                                                    f.txtActivationCode.Text = strCode
                                                     f.BtnActivate.PerformClick()
                                                 End Sub)
             CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
             Assert.False(oWatcher.SawText("ErrorMessage") OrElse oWatcher.SawText("could not be closed"), String.Join(vbLf, oWatcher.Seen))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ActivatingQuickBooksOnlineSignsInAndSavesTheCompany()
+        Dim oSession As New LicensedSession()
+        activate(oSession, "6F9619FF-8B86-D011-B42D-00C04FC964FF")
         ' the company read from the sign-in's company file, with its preferences, on GLX
         Dim dtCompany As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select * from company")
         Assert.Equal(1, dtCompany.Rows.Count)
@@ -91,6 +97,19 @@ Public Class QBOnlineTests
         ' the realm is licensed to the customer and listed as an Online company
         Assert.Equal(1, CInt(scalar(oSession.LicenseDsn, "Select count(*) from tblCustomerLicenses where LicenseGuid = '" & SampleRealm & "' and ModuleID = '15' and GUIDType = 'Q' and Customerid = 1")))
         Assert.Equal("Harbor Lane Landscaping LLC", scalar(oSession.CytezaDsn, "Select CompanyName from company where ActiveFileGUID = '" & SampleRealm & "'"))
+
+        ' a company made for the purpose: its own name and preferences
+        Environment.SetEnvironmentVariable("QBO_COMPANY_FILE", writeBakeryCompany())
+        Try
+            activate(oSession, "7A9619FF-8B86-D011-B42D-00C04FC964FF")
+        Finally
+            Environment.SetEnvironmentVariable("QBO_COMPANY_FILE", Nothing)
+        End Try
+        Dim drBakery As DataRow = LicensedSession.Query(oSession.GlxDsn, "Select * from company where ActiveFileGUID = '" & BakeryRealm & "'").Rows(0)
+        Assert.Equal("Cedar Point Bakery", drBakery("CompanyName"))
+        Assert.False(CBool(drBakery("IsUsingAccountNumbers")))
+        Assert.Equal("Cash", drBakery("ReportBasis"))
+        Assert.Equal("CAD", drBakery("QBCurrency"))
     End Sub
 
     <Fact>
@@ -125,6 +144,17 @@ Public Class QBOnlineTests
         Dim dtAccounts As DataTable = LicensedSession.Query(strGlx, "Select AccountListID, PostingType, [AccountGrouping-D] from Accounts order by AccountListID")
         Assert.Equal({"40001:DEBIT:Cash", "40006:CREDIT:Sales", "40007:DEBIT:Cost of sales"},
                      dtAccounts.Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray)).ToArray)
+
+        ' the sample company: every account, and a trial balance and November ledger that balance
+        addOnlineCompany(oSession, SampleRealm, "Harbor Lane Landscaping LLC")
+        ' not mapped yet: it gets the partner's default model, read with the licence server setting
+        UseLicenceServer(oSession.LicenseDsn)
+        Dim oSample As DialogWatcher = updateAccountingInformation(oSession, SampleRealm)
+        Assert.False(oSample.SawText("MessageBoxForm") OrElse oSample.SawText("ErrorMessage"), String.Join(vbLf, oSample.Seen))
+        Assert.Equal(27, CInt(scalar(strGlx, "Select count(*) from ChartOfAccounts where ActiveFileGUID = '" & SampleRealm & "'")))
+        Assert.Equal(0D, CDec(scalar(strGlx, "Select sum(Balance) from TrialBalance where ActiveFileGUID = '" & SampleRealm & "'")))
+        Assert.True(CInt(scalar(strGlx, "Select count(*) from GeneralLedger where ActiveFileGUID = '" & SampleRealm & "'")) > 0)
+        Assert.Equal(0D, CDec(scalar(strGlx, "Select sum(Amount) from GeneralLedger where ActiveFileGUID = '" & SampleRealm & "'")))
     End Sub
 
     <Fact>

@@ -49,6 +49,13 @@ Public Class QQubeTests
         Assert.Equal({"--", "Harbor Point Bakery", "Juniper Creek Landscaping"}, pickSource("QQube Companies", "").OrderBy(Function(s) s, StringComparer.Ordinal))
         Dim dtSource As DataTable = getDatabaseRecords("Select SourcePk, RowPk, Description, AccountType from CYTEZAMappingSource order by RowPk", Global.ObraLio.My.MySettings.Default.dsTmpFile)
         Assert.Equal({"QQUBE|1|Juniper Creek Landscaping|TOH", "QQUBE|2|Harbor Point Bakery|TOH"}, dtSource.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+        ' a company added for the purpose is listed too
+        RunOdbc("DSN=QQubeFinancials", "Insert into qqubeuser.vd_company values (3, 'Aspen Ridge Cabins')")
+        Try
+            Assert.Contains("Aspen Ridge Cabins", pickSource("QQube Companies", ""))
+        Finally
+            RunOdbc("DSN=QQubeFinancials", "Delete from qqubeuser.vd_company where linktocompanyid = 3")
+        End Try
     End Sub
 
     <Fact>

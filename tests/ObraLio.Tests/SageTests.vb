@@ -87,19 +87,25 @@ Public Class SageTests
         Assert.Equal(20, LicensedSession.Query(oSession.CytezaDsn, "Select * from MappingData where Sourcepk = '" & SageGuid & "' and ModelName = 'CYTEZARollupDef'").Rows.Count)
         Assert.Equal(20, LicensedSession.Query(oSession.GlxDsn, "Select * from Accounts where ActiveFileGUID = '" & SageGuid & "'").Rows.Count)
     End Sub
-    <Fact>
-    Public Sub ActivationOfModule22RegistersTheSageCompanyInGlx()
-        Dim oSession As New LicensedSession()
-        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values ('2F9619FF-8B86-D011-B42D-00C04FC964AA', 5, '22', 'P')")
+    ''' <summary>Help > New Activation with a module 22 code (as typed), logged in to the Sage company.</summary>
+    Private Function activate(ByVal oSession As LicensedSession, ByVal strCode As String, ByVal strTyped As String) As frmActivation
+        LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values (@code, 5, '22', 'P')", New SqlParameter("@code", strCode))
         Dim oActivation As frmActivation = Nothing
         RunWithLargeStack(Sub()
                               oActivation = New frmActivation(oSession.PartnerSettings) With {.License = oSession.License, .Customerid = CStr(LicensedSession.CustomerId)}
-                              oActivation.txtActivationCode.Text = "2f9619ff-8b86-d011-b42d-00c04fc964aa"
+                              oActivation.txtActivationCode.Text = strTyped
                               Using oWatcher As New DialogWatcher
                                   login(oWatcher, "sage50")
                                   CallMethod(oActivation, "BtnActivate_Click", oActivation.BtnActivate, EventArgs.Empty)
                               End Using
                           End Sub)
+        Return oActivation
+    End Function
+
+    <Fact>
+    Public Sub ActivationOfModule22RegistersTheSageCompanyInGlx()
+        Dim oSession As New LicensedSession()
+        Dim oActivation As frmActivation = activate(oSession, "2F9619FF-8B86-D011-B42D-00C04FC964AA", "2f9619ff-8b86-d011-b42d-00c04fc964aa")
         Assert.True(oActivation.ActivationOK)
         Assert.Equal(SageGuid, oActivation.ActlicGuid)
         Assert.Equal(SageName, oActivation.ActLicName)
@@ -107,6 +113,15 @@ Public Class SageTests
         Assert.Equal(SageName, dtCompany.Rows(0)("CompanyName"))
         Assert.Equal("P", dtCompany.Rows(0)("GUIDType"))
         Assert.Equal(1, LicensedSession.Query(oSession.LicenseDsn, "Select * from tblCustomerLicenses where LicenseGuid = '" & SageGuid & "' and ModuleID = '22' and GUIDType = 'P' and Customerid = 1").Rows.Count)
+
+        ' a company made for the purpose registers under its own GUID and name
+        RunOdbc(SageConn, "Update company set companyname = 'Otter Pond Nursery', companyguid = '0b6f7d1e-5a2c-4c3b-9e8d-7f6a5b4c3d21'")
+        Try
+            activate(oSession, "3F9619FF-8B86-D011-B42D-00C04FC964AA", "3F9619FF-8B86-D011-B42D-00C04FC964AA")
+        Finally
+            RunOdbc(SageConn, "Update company set companyname = ?, companyguid = ?", SageName, SageGuid)
+        End Try
+        Assert.Equal("Otter Pond Nursery", LicensedSession.Query(oSession.GlxDsn, "Select CompanyName from company where ActiveFileGUID = '0b6f7d1e-5a2c-4c3b-9e8d-7f6a5b4c3d21' and GUIDType = 'P'").Rows(0)(0))
     End Sub
 
     <Fact>

@@ -56,6 +56,8 @@ Public Class StartupTests
     <Fact>
     Public Sub StartWithTheLicenceServerRefusingShowsItsMessageAndGoesNoFurther()
         UseNewLocalDatabases()
+        ' a main window no other test has licensed
+        LicensedSession.DefaultMainWindow().Dispose()
         Dim oMain As MyMainForm = LicensedSession.DefaultMainWindow()
         Using oWatcher As New DialogWatcher
             Dim hWindow As IntPtr = oMain.Handle

@@ -64,6 +64,11 @@ Public Module TestEnvironment
     ''' </summary>
     Public Sub UseNewLocalDatabases()
         UseLicenceServer()
+        ' the program's log (and the partner logo kept beside it) in a folder of this test's own
+        With Global.ObraLio.My.MyProject.Application.Log.DefaultFileLogWriter
+            .Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
+            .CustomLocation = NewTempDir()
+        End With
         GlobalVars.strRoamPath = Path.Combine(NewTempDir(), "DesktopToolkit")
         Directory.CreateDirectory(GlobalVars.strRoamPath)
         Global.ObraLio.My.MySettings.Default.dsInformationWarehouse = "Data Source=" & GlobalVars.strRoamPath & "\" & Global.ObraLio.My.MySettings.Default.ArchiveDBName
