@@ -303,6 +303,7 @@ Partial Public Class MyMainForm
                     License.CaptureModuleAccess("16", cboCompanies.Text, lPartnerSettings.errRepositoryConnectionString)
                     Dim frmPCUpload As New frmElveNixUpload(cboCompanies.SelectedValue, cboCompanies.Text, lPartnerSettings)
                     frmPCUpload.ShowDialog()
+                    frmPCUpload.Dispose()
                 Case "Q"
                     License.CaptureModuleAccess("15", cboCompanies.Text, lPartnerSettings.errRepositoryConnectionString)
                     Dim frmQboSync = New frmQBOSync(cboCompanies.SelectedValue, lPartnerSettings)

@@ -218,7 +218,7 @@ Public Class frmActivation
             If Customerid = "0" Or Customerid = "" Then
                 Dim [friend] As New frmRegistration(strCustomerid, newstrPartnerid, License.MachineGUID, ic(new_strLicGuid), ic(new_strLicname), txtActivationCode.Text, False)
 
-                Me.Hide()
+                Me.Close()
                 [friend].ShowDialog()
 
                 If [friend].nextCustID = 0 Then 'reverse assigment of activation code

@@ -121,7 +121,7 @@ Partial Public Class frmCYTEZA
                 frm.ShowDialog()
                 frm.Dispose()
                 UpdateStatus("", "")
-                MyBase.Dispose()
+                Me.Close()
                 Exit Sub
             End If
             ' Partner 1 gets the file and repository menu entries. Any other partner sees the

@@ -495,7 +495,6 @@ Public Class frmElveNixUpload
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
-        ' Disposing the form also closes it.
-        MyBase.Dispose()
+        Me.Close()
     End Sub
 End Class

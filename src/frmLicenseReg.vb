@@ -70,7 +70,7 @@ Public Class frmLicenseReg
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub frmLicenseReg_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing

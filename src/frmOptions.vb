@@ -121,7 +121,9 @@ Public Class FrmOptions
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
-        ' The main form's indicator is visible and checked only while IsTesting is True.
+        ' Closing first lets FrmOptions_Closing record the DT box in IsTesting. The main form's
+        ' indicator is visible and checked only while IsTesting is True.
+        Me.Close()
         If (GlobalVars.IsTesting = True) Then
             MyMainForm.IsLogginOn.Visible = True
             MyMainForm.IsLogginOn.Checked = True
@@ -130,7 +132,6 @@ Public Class FrmOptions
             MyMainForm.IsLogginOn.Visible = False
 
         End If
-        Me.Dispose()
 
     End Sub
 
@@ -279,7 +280,8 @@ Public Class FrmOptions
         frmTransferLicense.ShowDialog()
         ' See if we chose to transfer the license (successfully) - if so we need to close everything
         If frmTransferLicense.btransferred = True Then
-            ' Just closes the application
+            ' Options closes first: Mono's Application.Exit cannot end a dialog that is still open
+            Me.Close()
             Application.Exit()
         End If
         frmTransferLicense.Dispose()

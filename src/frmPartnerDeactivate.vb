@@ -51,7 +51,7 @@ Public Class frmPartnerDeactivate
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
     Sub UpdateStatus(ByVal strNewStatus As String, Optional ByVal strcolor As String = "")
         If strcolor = "" Then

@@ -427,7 +427,7 @@ Public Class frmPartnerMaint
     End Sub
 
     Private Sub btnClose_Click_1(sender As Object, e As System.EventArgs) Handles btnClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

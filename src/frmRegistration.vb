@@ -115,8 +115,8 @@ Public Class frmRegistration
             nextCustID = result
             gRegOK = True
             ' Closing here hands control back to the caller, which reads gRegOK and nextCustID
-            ' from this object after the form is gone.
-            Dispose()
+            ' from this object before it disposes it.
+            Close()
 
         Catch ex As Exception
             writeOutToLog(ex, True, "Error in FrmRegistration: " & msg)
@@ -131,8 +131,9 @@ Public Class frmRegistration
         ' On success the caller learns of the new license through qLicOK, not gRegOK.
         If frm.LicenseOK Then
             qLicOK = True
-            Me.Dispose()
+            Me.Close()
         End If
+        frm.Dispose()
 
     End Sub
 End Class

@@ -64,7 +64,7 @@ Public Class frmSage50Upload
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Cursor = Cursors.Arrow
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub btnGetData_Click(sender As Object, e As EventArgs) Handles btnGetData.Click

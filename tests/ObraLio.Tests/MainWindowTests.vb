@@ -410,15 +410,19 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ''' <summary>Options opened from Help and ended by its own Close button gives the main window back.</summary>
     <Fact>
     Public Sub OptionsLoggingSwitchTurnsDetailedLoggingOn()
         Dim oSession As New LicensedSession()
-        Using oLog As New TestLog, oMain As MyMainForm = licensedWindow(oSession), oOptions As New FrmOptions(oSession.PartnerSettings)
+        Using oLog As New TestLog, oMain As MyMainForm = licensedWindow(oSession), oWatcher As New DialogWatcher
             Try
-                CallMethod(oOptions, "FrmOptions_Load", oOptions, EventArgs.Empty)
-                oOptions.ckDTLogging.Checked = True
-                CallMethod(oOptions, "FrmOptions_Closing", oOptions, New ComponentModel.CancelEventArgs)
-                CallMethod(oOptions, "btnClose_Click", oOptions.btnClose, EventArgs.Empty)
+                Dim hWindow As IntPtr = oMain.Handle
+                oWatcher.InDialog(Of FrmOptions)(Sub(f)
+                                                     f.ckDTLogging.Checked = True
+                                                     f.btnClose.PerformClick()
+                                                 End Sub)
+                oMain.OptionsToolStripMenuItem.PerformClick()
+                Assert.True(oMain.Enabled)
                 Assert.True(GlobalVars.IsTesting AndAlso GlobalVars.IsLogging)
                 Assert.True(oMain.IsLogginOn.Checked)
                 Assert.Contains("*** DT Robust Logging: On! ***", File.ReadAllText(oLog.FileName))
