@@ -367,7 +367,7 @@ Public Class frmActivation
                             strsql = "Insert into company([ActiveFileGUID],[CompanyName],[ReportBasis],[GUIDType]) values('" & strlicGuid & _
                                 "','" & ic(strLicName) & "','" & ic(strReportBasis) & "','U')"
 
-                            ExecuteNonQuerySql_inMSSQL(strsql, lpartnersettings.cytezaRepositoryConnectionString, True)
+                            ExecuteNonQuerySql_inMSSQL(strsql, lpartnersettings.glxRepositoryConnectionString, True)
 
                         Case Else
 

@@ -1111,18 +1111,21 @@ Public Class frmPeerComparison
 
 
             ' The join ignores sourcename, so a mapping under any source name counts as
-            ' present.
+            ' present. The chart of accounts is in GLX, the mapping in the CYTEZA repository:
+            ' accounts with rows there are skipped below.
             strsql = "Select md.modelname, coa.ActiveFileGUID, coa.accountlistid from ChartOfAccounts coa 
                         Left Join mappingdata md on (md.Sourcepk = coa.ActiveFileGUID) And md.rowpk =  coa.AccountListID
                         where coa.ActiveFileGUID = '" & lblQBGuid.Text & "' and md.modelname is null"
 
             Dim dtResults As DataTable = getDatabaseRecordsSQL(strDestinationConnectionString, strsql)
+            Dim lstMapped As List(Of String) = getParameterizedRecordsSQL(_strCYTEZARepositoryDsn, "select distinct rowpk from mappingdata where sourcepk = @SourcePk",
+                New List(Of SqlClient.SqlParameter) From {New SqlClient.SqlParameter("@SourcePk", lblQBGuid.Text)}).Rows.Cast(Of DataRow).Select(Function(r) r("rowpk").ToString).ToList
 
 
             If dtResults.Rows.Count > 0 Then
                 'we need to update the mapping data with this data.
                 strsql = "select distinct modelname, modelversion from mappingdata where sourcepk = '" & lblQBGuid.Text & "' and sourcename = '" & strsourcename & "'"
-                Dim dtModelresults As DataTable = getDatabaseRecordsSQL(strDestinationConnectionString, strsql)
+                Dim dtModelresults As DataTable = getDatabaseRecordsSQL(_strCYTEZARepositoryDsn, strsql)
                 Dim strmodelname, strmodelVersion As String
 
                 If dtModelresults.Rows.Count > 0 Then
@@ -1131,7 +1134,7 @@ Public Class frmPeerComparison
                         strmodelVersion = drModels("modelversion").ToString()
 
                         For Each drresults As DataRow In dtResults.Rows
-
+                            If lstMapped.Contains(drresults("accountlistid").ToString) Then Continue For
                             Dim pParms As List(Of SqlClient.SqlParameter) = New List(Of SqlClient.SqlParameter)
                             pParms.Add(New SqlClient.SqlParameter("@ModelName", strmodelname))
                             pParms.Add(New SqlClient.SqlParameter("@ModelVersion", strmodelVersion))
@@ -1139,7 +1142,7 @@ Public Class frmPeerComparison
                             pParms.Add(New SqlClient.SqlParameter("@SourcePk", lblQBGuid.Text))
                             pParms.Add(New SqlClient.SqlParameter("@RowPk", drresults("accountlistid").ToString))
 
-                            ExecuteNonQuery(strDestinationConnectionString, "insert into mappingdata(modelname, modelversion, sourcename, sourcepk,standardpk,rowpk) 
+                            ExecuteNonQuery(_strCYTEZARepositoryDsn, "insert into mappingdata(modelname, modelversion, sourcename, sourcepk,standardpk,rowpk) 
                                         values(@ModelName, @ModelVersion, @SourceName, @SourcePk, '0', @RowPk)", pParms)
                         Next
 

@@ -85,6 +85,23 @@ Public Class QBDesktopTests
         Return dt.Rows.Cast(Of DataRow).GroupBy(Function(r) r(strKey).ToString).ToDictionary(Function(g) g.Key, Function(g) g.Sum(Function(r) CDec(r(strAmount))))
     End Function
 
+    ''' <summary>Update Accounting Information for the selected company, for the dates given; the status the import ended with.</summary>
+    Private Shared Function update(ByVal oMain As MyMainForm, ByVal dtFrom As Date, ByVal dtTo As Date) As String
+        Dim strStatus As String = ""
+        Using oWatcher As New DialogWatcher
+            oWatcher.Answers("Ok to Push Data?") = "Yes"
+            oWatcher.InDialog(Of frmPeerComparison)(Sub(f)
+                                                        f.dtfrom.Value = dtFrom
+                                                        f.dtto.Value = dtTo
+                                                        f.btnPushtoDestination.PerformClick()
+                                                        strStatus = f.statusbar.Text
+                                                    End Sub)
+            CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
+            Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))
+        End Using
+        Return strStatus
+    End Function
+
     <Fact>
     Public Sub UpdateAccountingInformationSendsTheDesktopCompanyToGlx()
         Using oSession As New DesktopSession()
@@ -99,24 +116,10 @@ Public Class QBDesktopTests
                     ' what activating the file and registering it with the repository leave
                     oSession.AddLicence(strGuid, "2", strName, "F")
                     LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
-                    For Each strDsn As String In {oSession.CytezaDsn, oSession.GlxDsn}
-                        LicensedSession.Run(strDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('CYTEZARollupDef', 1, 'COA^COA', @guid, '100', @row)", New SqlParameter("@guid", strGuid), New SqlParameter("@row", strChecking))
-                    Next
+                    LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('CYTEZARollupDef', 1, 'COA^COA', @guid, '100', @row)", New SqlParameter("@guid", strGuid), New SqlParameter("@row", strChecking))
                     oMain.updateCompanyList(LicensedSession.CustomerId, "F")
                     oMain.cboCompanies.SelectedValue = strGuid
-                    Dim strStatus As String = ""
-                    Using oWatcher As New DialogWatcher
-                        oWatcher.Answers("Ok to Push Data?") = "Yes"
-                        oWatcher.InDialog(Of frmPeerComparison)(Sub(f)
-                                                                    f.dtfrom.Value = oRun.From
-                                                                    f.dtto.Value = oRun.To
-                                                                    f.btnPushtoDestination.PerformClick()
-                                                                    strStatus = f.statusbar.Text
-                                                                End Sub)
-                        CallMethod(oMain, "Button1_Click_1", oMain.btnUpdate, EventArgs.Empty)
-                        Assert.Equal("The Data Successfully updated", strStatus)
-                        Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))
-                    End Using
+                    Assert.Equal("The Data Successfully updated", update(oMain, oRun.From, oRun.To))
 
                     Dim iAccounts As Integer = oCompany.Xml.Root.Elements("AccountRet").Count
                     Dim strWhere As String = " where ActiveFileGUID = '" & strGuid & "'"
@@ -132,15 +135,53 @@ Public Class QBDesktopTests
                     Assert.Equal(nonZero(oCompany.Postings(oRun.From, oRun.To)), nonZero(oGL))
                     If oRun.File = Companies(0) Then Assert.Equal(nonZero(oTB), nonZero(oGL))
                     Assert.Equal(0, LicensedSession.Query(oSession.GlxDsn, "Select * from GeneralLedger_upload" & strWhere).Rows.Count)
-                    ' every new account got a mapping row, and the main window transformed the mapped one
-                    Assert.Equal(iAccounts, LicensedSession.Query(oSession.GlxDsn, "Select * from mappingdata where Sourcepk = '" & strGuid & "'").Rows.Count)
-                    Dim dtMapped As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select AccountListID from Accounts" & strWhere)
+                    ' every new account got a mapping row in the CYTEZA repository, and the main window transformed the mapped one
+                    Assert.Equal(iAccounts, LicensedSession.Query(oSession.CytezaDsn, "Select * from mappingdata where Sourcepk = '" & strGuid & "'").Rows.Count)
+                    Dim dtMapped As DataTable = LicensedSession.Query(oSession.GlxDsn, "Select AccountListID from Accounts" & strWhere & " and Standardpk = '100'")
                     Assert.Equal(strChecking, dtMapped.Rows.Cast(Of DataRow).Single()("AccountListID"))
                     ' the local databases hold the company's accounts under its GUID, none under the machine
                     Assert.Equal(iAccounts, getDatabaseRecords("Select * from tblAccounts" & strWhere, Global.ObraLio.My.MySettings.Default.dsInformationWarehouse).Rows.Count)
                     Assert.Equal(0, getDatabaseRecords("Select * from tblAccounts where ActiveFileGUID = 'MACHINE'", Global.ObraLio.My.MySettings.Default.dsInformationWarehouse).Rows.Count)
                 End Using
             Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The first update makes the company's mapping in the CYTEZA repository; an account added to
+    ''' the company file afterwards gets its row on the next update and is counted on Mapping Counts.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAccountAddedAfterTheFirstUpdateIsMappedOnTheNext()
+        Using oSession As New DesktopSession()
+            LicensedSession.Run(oSession.CytezaDsn, "Insert into RollupDef (ModelName, ModelVersion, Standardpk, StandardName, Modelfilter, StandardRollup1, Active) values ('CYTEZARollupDef', 1, '100', 'Cash', 'Balance Sheet', 'Assets', 1)")
+            Dim oMain As MyMainForm = oSession.NewMainWindow()
+            Dim strGuid As String = Guid.NewGuid.ToString
+            Using oCompany As New OpenCompany(Companies(0), strGuid)
+                Dim strName As String = oCompany.Xml.Root.Element("CompanyRet").Element("CompanyName").Value
+                oSession.AddLicence(strGuid, "2", strName, "F")
+                LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
+                oMain.updateCompanyList(LicensedSession.CustomerId, "F")
+                oMain.cboCompanies.SelectedValue = strGuid
+                Dim fnCounts As Func(Of String) = Function()
+                                                      CallMethod(oMain, "mappingstats_Enter", oMain.tabMappingstats, EventArgs.Empty)
+                                                      Return String.Join(",", oMain.dgUnmapped.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("companyName").Value & " " & r.Cells("Unnmapped_active_PL").Value))
+                                                  End Function
+                Dim strMapped As String = "Select RowPk from mappingdata where Standardpk = '0' and Sourcepk = '" & strGuid & "'"
+                Assert.Equal("The Data Successfully updated", update(oMain, #12/1/2026#, #12/31/2026#))
+                Dim iUnmapped As Integer = LicensedSession.Query(oSession.CytezaDsn, strMapped).Rows.Count
+                Dim iPL As Integer = CInt(fnCounts().Split(" "c).Last)
+                Dim xDoc As XDocument = XDocument.Load(oCompany.File)
+                Dim xAccount As New XElement(xDoc.Root.Elements("AccountRet").First(Function(a) a.Element("Name").Value = "Office Supplies"))
+                xAccount.Element("ListID").Value = "8000001C-1767001620" : xAccount.Element("Name").Value = "Client Travel" : xAccount.Element("AccountNumber").Value = "6500"
+                xDoc.Root.Elements("AccountRet").Last.AddAfterSelf(xAccount)
+                xDoc.Save(oCompany.File)
+                Assert.Equal("The Data Successfully updated", update(oMain, #12/1/2026#, #12/31/2026#))
+                Dim dtMapped As DataTable = LicensedSession.Query(oSession.CytezaDsn, strMapped)
+                Assert.Equal(iUnmapped + 1, dtMapped.Rows.Count)
+                Assert.Contains("8000001C-1767001620", dtMapped.Rows.Cast(Of DataRow).Select(Function(r) r("RowPk").ToString))
+                Assert.Equal(strName & " " & (iPL + 1), fnCounts())
+            End Using
         End Using
     End Sub
 

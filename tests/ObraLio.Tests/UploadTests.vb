@@ -125,38 +125,47 @@ Public Class UploadTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Help > New Activation of CSV codes, GLX and CYTEZA being separate databases: the new name is
+    ''' registered in both, a second company of that name is refused, and Data Uploaded names it.
+    ''' </summary>
     <Fact>
     Public Sub UploadRegistrationAddsANewNameAsUploadCompanyAndRefusesAKnownOne()
         Dim oSession As New LicensedSession()
-        LicensedSession.Run(oSession.GlxDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values ('qbo-1', 'Taken Co', 'Q')")
+        UseLicenceServer(oSession.LicenseDsn)
+        Dim oMain As MyMainForm = oSession.NewMainWindow()
+        CallMethod(oMain, "buildGuidTypes")
         Dim strResults As New List(Of String)
-        For Each strName As String In {"New Co", "Taken Co"}
+        For iTry As Integer = 1 To 2
             Dim strCode As String = Guid.NewGuid.ToString.ToUpper
             LicensedSession.Run(oSession.LicenseDsn, "Insert into tblPartnerLicenses (ActivationCode, PartnerId, ModuleId, GuidType) values (@c, 5, '16', 'U')", New SqlParameter("@c", strCode))
-            ' as the main window opens it: the licence and customer set, the code typed in
-            Dim oActivation As New frmActivation(oSession.PartnerSettings)
-            oActivation.License = oSession.License
-            oActivation.Customerid = oSession.License.GetCustomerId()
-            oActivation.txtActivationCode.Text = strCode
             Using oWatcher As New DialogWatcher
-                oWatcher.Handlers("frmUploadRegistration") = Function(f)
-                                                                 Dim oRegistration As frmUploadRegistration = f
-                                                                 oRegistration.txtCompanyName.Text = strName
-                                                                 oRegistration.cboRptBasis.SelectedItem = "Accrual"
-                                                                 oRegistration.btnSave.PerformClick()
-                                                                 If f.Visible Then strResults.Add(GetField(f, "_Statusbar").Text)
-                                                                 Return Not f.Visible
-                                                             End Function
-                CallMethod(oActivation, "BtnActivate_Click", Nothing, EventArgs.Empty)
-                Assert.True(oWatcher.SawText("frmUploadRegistration"))
+                oWatcher.InDialog(Of frmActivation)(Sub(f)
+                                                        f.txtActivationCode.Text = strCode
+                                                        f.BtnActivate.PerformClick()
+                                                        strResults.Add(f.ActivationOK & "|" & GetField(f, "_Statusbar").Text)
+                                                    End Sub)
+                oWatcher.InDialog(Of frmUploadRegistration)(Sub(f)
+                                                                f.txtCompanyName.Text = "New Co"
+                                                                f.cboRptBasis.SelectedItem = "Accrual"
+                                                                f.btnSave.PerformClick()
+                                                                If f.Visible Then strResults.Add(GetField(f, "_Statusbar").Text)
+                                                            End Sub)
+                CallMethod(oMain, "NewActivationToolStripMenuItem_Click", oMain.NewActivationToolStripMenuItem, EventArgs.Empty)
             End Using
-            strResults.Add(oActivation.ActivationOK & "|" & GetField(oActivation, "_Statusbar").Text)
         Next
         Assert.Equal({"True|Activation Successfull!", "Company Name already exists", "False|It seems we are unable to register this option at this time"}, strResults)
-        Dim dtCompany As DataTable = LicensedSession.Query(oSession.CytezaDsn, "Select ActiveFileGUID, CompanyName, ReportBasis, GUIDType from company")
-        Assert.Equal("New Co|Accrual|U", String.Join("|", dtCompany.Rows.Cast(Of DataRow).Select(Function(r) r("CompanyName") & "|" & r("ReportBasis") & "|" & r("GUIDType"))))
-        Dim strNewGuid As String = dtCompany.Rows(0)("ActiveFileGUID")
+        Dim strNewGuid As String = ""
+        For Each strDsn As String In {oSession.GlxDsn, oSession.CytezaDsn}
+            Dim dtCompany As DataTable = LicensedSession.Query(strDsn, "Select ActiveFileGUID, CompanyName, ReportBasis, GUIDType from company")
+            Assert.Equal("New Co|Accrual|U", String.Join("|", dtCompany.Rows.Cast(Of DataRow).Select(Function(r) r("CompanyName") & "|" & r("ReportBasis") & "|" & r("GUIDType"))))
+            strNewGuid = dtCompany.Rows(0)("ActiveFileGUID")
+        Next
         Assert.True(Guid.TryParse(strNewGuid, Nothing))
         Assert.Equal(1, LicensedSession.Query(oSession.LicenseDsn, "Select * from tblCustomerLicenses where LicenseGuid = '" & strNewGuid & "' and ModuleID = '16' and GUIDType = 'U' and QBCompanyName_machinename = 'New Co'").Rows.Count)
+        LicensedSession.Run(oSession.GlxDsn, "Insert into GeneralLedger (ActiveFileGUID, TransactionID, TransactionDate, Amount) values (@guid, 't', '2024-01-10', 100)", New SqlParameter("@guid", strNewGuid))
+        oMain.cboCompanies.SelectedValue = strNewGuid
+        CallMethod(oMain, "QBdata_Enter", oMain.TabQBdata, EventArgs.Empty)
+        Assert.Equal("New Co", oMain.dgQBdata.Rows(0).Cells("qbdataCompanyName").Value)
     End Sub
 End Class
