@@ -29,11 +29,11 @@ Partial Public Class MyMainForm
         End Try
 
         Try
-            If File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\pcDesktop") = False Then
+            If File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "pcDesktop")) = False Then
                 ' CreateDirectory does nothing to a folder that already exists.
-                Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\pcDesktop")
+                Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "pcDesktop"))
             End If
-            sBigLogLocation = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\pcDesktop"
+            sBigLogLocation = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "pcDesktop")
             If WriteableDirectory(sBigLogLocation) = "ok" Then
                 setDefaultLogLocation = "ok"
                 Exit Function

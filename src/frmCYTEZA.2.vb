@@ -95,7 +95,7 @@ Partial Public Class frmCYTEZA
             lblMode.Visible = True
             lblMode.Text = "Mode:" + UCase(strresultServerType)
 
-            strCYTEZAPath = GetSysParm("CYTEZA File-Directory", "MACHINE", "C:\CYTEZA", False)
+            strCYTEZAPath = GetSysParm("CYTEZA File-Directory", "MACHINE", IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CYTEZA"), False)
             txtReadModelsFrom.Text = strCYTEZAPath
             Dim strSamplePath As String = strCYTEZAPath + "\Samples"
             If lPartnerSettings.CYTEZAOnly Then

@@ -34,7 +34,7 @@ Public Class frmCYTEZAModel
         CenterToScreen()
         BackColor = Color.White
 
-        strCYTEZADir = GetSysParm("CYTEZA File-Directory", "MACHINE", "c:\CYTEZA", True)
+        strCYTEZADir = GetSysParm("CYTEZA File-Directory", "MACHINE", IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CYTEZA"), True)
 
         If CreateDirectoryIfNotExists(strCYTEZADir, True) <> 0 Then
             writeOutToLog("Unable to create directory: " & strCYTEZADir)

@@ -39,9 +39,9 @@ Public Class FrmCYTEZASource
         ' The temp database is created before CYTEZAManagement is given the same dbToUse.
         CreateTempDataBase(dbToUse)
         CYTEZAMgmt = New CYTEZAManagement(lpartnerSettings, dbToUse)
-        ' The field strCYTEZADir falls back to "c:\CYTEZA" and is the start folder for the open dialog.
+        ' The field strCYTEZADir falls back to CYTEZA in the Documents folder and is the start folder for the open dialog.
         ' The local declared further down shadows it.
-        strCYTEZADir = GetSysParm("CYTEZA File-Directory", "MACHINE", "c:\CYTEZA", False)
+        strCYTEZADir = GetSysParm("CYTEZA File-Directory", "MACHINE", IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CYTEZA"), False)
         If CreateDirectoryIfNotExists(strCYTEZADir, True) <> 0 Then
             writeOutToLog("Unable to create directory: " & strCYTEZADir)
             Return

@@ -73,12 +73,12 @@ Public Class frmSelectValue
                 Next
                 Me.dgGuid.Columns("companyName").Visible = False
                 Me.dgGuid.Columns("GUIDType").Visible = False
-                ' Column and cell lookups by name ignore case, so "modelversion" finds
-                ' ModelVersion.
-                Me.dgGuid.Columns("modelversion").Visible = False
-                Me.dgGuid.Columns("sourcepk").Visible = False
+                ' Columns are looked up by the designer's names: Mono's column lookup is
+                ' case-sensitive.
+                Me.dgGuid.Columns("ModelVersion").Visible = False
+                Me.dgGuid.Columns("sourcePk").Visible = False
                 Me.dgGuid.Columns("sourcetype").Visible = False
-                Me.dgGuid.Columns("modelsourcetype").Visible = False
+                Me.dgGuid.Columns("ModelSourceType").Visible = False
 
             ElseIf strType = "MODEL" Then
                 ' Columns 0 to 6 are, in designer order, LicenseGuid, companyName, GUIDType,
@@ -111,8 +111,8 @@ Public Class frmSelectValue
                 Next
                 ' sourcetype and modelsourcetype stay hidden but are still read on Select.
                 Me.dgGuid.Columns("GUIDType").Visible = True
-                Me.dgGuid.Columns("modelversion").Visible = True
-                Me.dgGuid.Columns("sourcepk").Visible = True
+                Me.dgGuid.Columns("ModelVersion").Visible = True
+                Me.dgGuid.Columns("sourcePk").Visible = True
 
             End If
 

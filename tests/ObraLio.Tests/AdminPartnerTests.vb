@@ -472,6 +472,10 @@ Public Class AdminPartnerTests
         lic(oSession, "Insert into tblProductVersions (product, pcversion, databaseversion) values ('ElveNix', '1.0', '1')")
         lic(oSession, "Update tblPartnerPCdata set MinAppVersion = '1.0', logoimagename = 'logo.png', imageBlobFile = @logo", New SqlParameter("@logo", logo(Color.Red)))
         Dim oMain As MyMainForm = mainForm(oSession)
+        ' the log folder, where logos are kept, as the start-up builds it when none is saved yet
+        UpdateSysParms(getActiveGuid(), "TempDirectory", "", "")
+        Assert.Equal("ok", oMain.setDefaultLogLocation())
+        File.Delete(Path.Combine(Global.ObraLio.My.MyProject.Application.Log.DefaultFileLogWriter.CustomLocation, "newlogo.png"))
         Dim strNewLogo As String = Path.Combine(NewTempDir(), "newlogo.png")
         File.WriteAllBytes(strNewLogo, logo(Color.Blue))
         Dim strStatus As String = "", strShownLogo As String = ""
@@ -498,10 +502,10 @@ Public Class AdminPartnerTests
         Using oStream As New MemoryStream(CType(oRow("imageBlobFile"), Byte())), oSaved As New Bitmap(oStream)
             Assert.Equal("0,0,1", colourOf(oSaved))
         End Using
-        ' the main window shows the new name and logo, and the partner's settings find the logo file
+        ' the main window shows the new name and logo, and after a restart the partner's settings find the logo file
         Assert.Equal("Partner Five Reports", oMain.lPartnerSettings.NametoShow)
         Assert.Equal("0,0,1", colourOf(oMain.PictureBox1.Image))
-        Using oLogo As Image = Image.FromFile(oMain.lPartnerSettings.LogoFilename)
+        Using oLogo As Image = Image.FromFile(New PartnerSettings(oSession.LicenseDsn, LicensedSession.PartnerId).LogoFilename)
             Assert.Equal("0,0,1", colourOf(oLogo))
         End Using
     End Sub

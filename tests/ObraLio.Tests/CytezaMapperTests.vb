@@ -168,7 +168,13 @@ Public Class CytezaMapperTests
         seedSavedMapping(oSession)
         ' version 2 of the model replaces the expense line 6000 by 6100
         addModelVersion(oSession, 2, "6100", "Occupancy")
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into ahapointers (ModelName, ModelVersion, ModelSourceType, SourceName, SourceType, SQLSourceName, Sourcepk) values ('TestModel', 1, 'Standard', 'Beta Ltd', 'COA', 'COA', 'GUID-BETA')")
         Using oWatcher As New DialogWatcher
+            ' two models in the repository: the user picks Acme Co's
+            oWatcher.InDialog(Of frmSelectValue)(Sub(f)
+                                                     f.dgGuid.CurrentCell = f.dgGuid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("sourcePk").Value) = CompanyGuid).Cells("LicenseGuid")
+                                                     f.btnSelect.PerformClick()
+                                                 End Sub)
             Dim frm As frmCYTEZA = openMapper(oSession)
             frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
             Assert.True(oWatcher.SawText("A Model Change has been detected"))
@@ -178,13 +184,13 @@ Public Class CytezaMapperTests
             Assert.Equal({"Income", "Income/Revenue", "Income/Revenue/4000 - Sales", "Income/Revenue/4010 - Online Sales", "Expenses", "Expenses/Occupancy"}, NodePaths(frm.tvMapping.Nodes))
             Assert.Equal({"6000 - Rent"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Equal("0", localMappings()("A4"))
-            Assert.Equal(1, oWatcher.Seen.Count)
+            Assert.Equal(1, oWatcher.Seen.Where(Function(s) Not s.StartsWith("frmSelectValue")).Count)
             ' saving stores the mapping under the new version
             CallMethod(frm, "btnSaveMappingFile_Click", frm.btnSaveMappingFile, EventArgs.Empty)
             frm.Close()
         End Using
         Assert.Equal({"A1|0", "A2|4000", "A3|4000", "A4|0"}, rows(oSession.CytezaDsn, "Select RowPk, Standardpk from MappingData where ModelVersion = 2 order by RowPk"))
-        Assert.Equal({"TestModel|1", "TestModel|2"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion from ahapointers order by ModelVersion"))
+        Assert.Equal({"TestModel|1", "TestModel|2"}, rows(oSession.CytezaDsn, "Select ModelName, ModelVersion from ahapointers where Sourcepk = 'GUID-ACME' order by ModelVersion"))
     End Sub
 
     ''' <summary>Runs an Edit menu item of the mapper, confirming its question.</summary>
@@ -362,6 +368,7 @@ Public Class CytezaMapperTests
                     frmSelect.btnSelect.PerformClick()
                 End Sub)
             CallMethod(frm, "LoadFileToolStripMenuItem_Click", frm, EventArgs.Empty)
+            Assert.DoesNotContain(oWatcher.Seen, Function(s) s.StartsWith("ErrorMessage"))
             Assert.Equal("Retail", frm.txtModelName.Text)
             Assert.Equal("1", frm.lblModelVersion.Text)
             Assert.Contains("Assets/Current Assets/Cash", NodePaths(frm.tvMapping.Nodes))
