@@ -388,6 +388,7 @@ Partial Public Class MyMainForm
 
             Else
                 cboCompanies.Items.Clear()
+                lblLicense.Text = ""
                 UpdateStatus("No Authorized Companies Found", "Red")
             End If
             ShowUnmappedCount()
@@ -471,6 +472,8 @@ Partial Public Class MyMainForm
                     End If
 
                     lblUnmappedCount.Text = strCount
+                    lblUnmappedCount.Visible = True
+                    lblUnmappedCount.BackColor = Color.Red
                 End If
 
             Else

@@ -376,6 +376,7 @@ Public Class FrmCYTEZASource
 
                 End If
                 UpdateStatus("Data Source Saved")
+                isSaved = True
 
             Catch ex As Exception
                 Me.Cursor = Cursors.Arrow

@@ -563,9 +563,12 @@ Public Class CytezaMapperTests
                         oStatus.Add(frmSource.Statusbar.Text)
                         If oButton Is frmSource.btnGetFieldName Then strAccounts = GridColumn(frmSource.dgSampleData, "Description")
                     Next
+                    frmSource.CloseToolStripMenuItem.PerformClick()
                 End Sub)
             CallMethod(oSession.NewMainWindow(), "ManageCytezaSourceToolStripMenuItem1_Click", Nothing, EventArgs.Empty)
             Assert.False(oWatcher.SawText("ErrorMessage"), String.Join(vbLf, oWatcher.Seen))
+            ' saved: File > Close does not ask
+            Assert.False(oWatcher.SawText("has not been saved"))
         End Using
         Assert.Equal("Operating Account,Flour and Supplies,Owner Equity,Bakery Sales,Ingredients,Utilities", strAccounts)
         Assert.Equal({"Showing Sample Data...", "SQL Statement for PK Validated", "Data Source Saved"}, oStatus)

@@ -90,10 +90,17 @@ Public Class MainWindowTests
             CallMethod(oMain, "cboGuidType_SelectionChangeCommitted", oMain.cboGuidType, EventArgs.Empty)
             Assert.Equal("Online Co", companies(oMain))
             Assert.Equal(GuidOnline, oMain.lblLicense.Text)
+            ' no Sage company of the customer's: the empty list leaves no company to delete
+            oMain.cboGuidType.SelectedValue = "P"
+            CallMethod(oMain, "cboGuidType_SelectionChangeCommitted", oMain.cboGuidType, EventArgs.Empty)
+            Assert.Equal("", companies(oMain))
+            oWatcher.Answers("Okay to proceed") = "Yes"
+            CallMethod(oMain, "Button1_Click", oMain.btnDeleteCompany, EventArgs.Empty)
+            Assert.Equal("Unable to locate Company Guid Id", oMain.statusbar.Text)
             oMain.cboGuidType.SelectedValue = "A"
             CallMethod(oMain, "cboGuidType_SelectionChangeCommitted", oMain.cboGuidType, EventArgs.Empty)
             Assert.Equal("Desk Co,Online Co,Upload Co", companies(oMain))
-            Assert.Empty(oWatcher.Seen)
+            Assert.Equal(1, oWatcher.Seen.Count)
         End Using
     End Sub
 
