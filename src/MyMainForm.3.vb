@@ -473,7 +473,6 @@ Partial Public Class MyMainForm
 
                     lblUnmappedCount.Text = strCount
                     lblUnmappedCount.Visible = True
-                    lblUnmappedCount.BackColor = Color.Red
                 End If
 
             Else

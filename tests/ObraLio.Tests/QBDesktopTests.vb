@@ -102,6 +102,16 @@ Public Class QBDesktopTests
         Return strStatus
     End Function
 
+    ''' <summary>What activating the open file and registering it with the repository leave, the file selected on the main window; its company name.</summary>
+    Private Shared Function registerCompany(ByVal oSession As DesktopSession, ByVal oMain As MyMainForm, ByVal oCompany As OpenCompany, ByVal strGuid As String) As String
+        Dim strName As String = oCompany.Xml.Root.Element("CompanyRet").Element("CompanyName").Value
+        oSession.AddLicence(strGuid, "2", strName, "F")
+        LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
+        oMain.updateCompanyList(LicensedSession.CustomerId, "F")
+        oMain.cboCompanies.SelectedValue = strGuid
+        Return strName
+    End Function
+
     <Fact>
     Public Sub UpdateAccountingInformationSendsTheDesktopCompanyToGlx()
         Using oSession As New DesktopSession()
@@ -111,14 +121,9 @@ Public Class QBDesktopTests
             For Each oRun In {New With {.File = Companies(0), .From = #9/1/2026#, .To = #12/31/2026#}, New With {.File = Companies(1), .From = #11/5/2026#, .To = #12/10/2026#}}
                 Dim strGuid As String = Guid.NewGuid.ToString
                 Using oCompany As New OpenCompany(oRun.File, strGuid)
-                    Dim strName As String = oCompany.Xml.Root.Element("CompanyRet").Element("CompanyName").Value
+                    Dim strName As String = registerCompany(oSession, oMain, oCompany, strGuid)
                     Dim strChecking As String = oCompany.Xml.Root.Element("AccountRet").Element("ListID").Value
-                    ' what activating the file and registering it with the repository leave
-                    oSession.AddLicence(strGuid, "2", strName, "F")
-                    LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
                     LicensedSession.Run(oSession.CytezaDsn, "Insert into MappingData (ModelName, ModelVersion, SourceName, Sourcepk, Standardpk, RowPk) values ('CYTEZARollupDef', 1, 'COA^COA', @guid, '100', @row)", New SqlParameter("@guid", strGuid), New SqlParameter("@row", strChecking))
-                    oMain.updateCompanyList(LicensedSession.CustomerId, "F")
-                    oMain.cboCompanies.SelectedValue = strGuid
                     Assert.Equal("The Data Successfully updated", update(oMain, oRun.From, oRun.To))
 
                     Dim iAccounts As Integer = oCompany.Xml.Root.Elements("AccountRet").Count
@@ -158,11 +163,7 @@ Public Class QBDesktopTests
             Dim oMain As MyMainForm = oSession.NewMainWindow()
             Dim strGuid As String = Guid.NewGuid.ToString
             Using oCompany As New OpenCompany(Companies(0), strGuid)
-                Dim strName As String = oCompany.Xml.Root.Element("CompanyRet").Element("CompanyName").Value
-                oSession.AddLicence(strGuid, "2", strName, "F")
-                LicensedSession.Run(oSession.CytezaDsn, "Insert into company (ActiveFileGUID, CompanyName, GUIDType) values (@guid, @name, 'F')", New SqlParameter("@guid", strGuid), New SqlParameter("@name", strName))
-                oMain.updateCompanyList(LicensedSession.CustomerId, "F")
-                oMain.cboCompanies.SelectedValue = strGuid
+                Dim strName As String = registerCompany(oSession, oMain, oCompany, strGuid)
                 Dim fnCounts As Func(Of String) = Function()
                                                       CallMethod(oMain, "mappingstats_Enter", oMain.tabMappingstats, EventArgs.Empty)
                                                       Return String.Join(",", oMain.dgUnmapped.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("companyName").Value & " " & r.Cells("Unnmapped_active_PL").Value))
