@@ -445,7 +445,8 @@ Partial Public Class MyMainForm
             strImagepath = getCurrentPath()
             Dim strCount As String = "No model"
             ' SUM without GROUP BY yields one row. With no matching accounts its value is null and
-            ' ToString gives "", which hides the indicator.
+            ' ToString gives "", which hides the indicator; every other branch shows it.
+            picUnmappedStatus.Visible = True
             If dtUnmapped.Rows.Count = 1 Then
 
                 If My.Computer.FileSystem.FileExists(strImagepath + "\images\cyteza-Unmapped Accounts.jpg") Then

@@ -280,9 +280,11 @@ Public Class FrmOptions
         frmTransferLicense.ShowDialog()
         ' See if we chose to transfer the license (successfully) - if so we need to close everything
         If frmTransferLicense.btransferred = True Then
-            ' Options closes first: Mono's Application.Exit cannot end a dialog that is still open
+            ' Options closes first so that its Closing records the logging boxes. Mono's Application.Exit,
+            ' called inside this dialog's handler, leaves the main loop running, so the process ends here.
             Me.Close()
             Application.Exit()
+            System.Environment.Exit(0)
         End If
         frmTransferLicense.Dispose()
     End Sub

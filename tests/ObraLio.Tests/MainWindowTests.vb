@@ -465,18 +465,16 @@ Public Class MainWindowTests
     <Fact>
     Public Sub OptionsTransfersThisMachinesLicence()
         Dim oSession As New LicensedSession()
-        Using oWatcher As New DialogWatcher, oOptions As New FrmOptions(oSession.PartnerSettings)
+        ' the transfer form as Options shows it; Options then ends the process, which would end this run
+        Using oWatcher As New DialogWatcher, oTransfer As New frmLicenseTransfer
             oWatcher.Handlers("frmLicenseTransfer") = Function(f)
                                                           CType(f, frmLicenseTransfer).btnTransfer.PerformClick()
                                                           Return True
                                                       End Function
-            CallMethod(oOptions, "btnTransfer_Click", oOptions.btnTransfer, EventArgs.Empty)
+            oTransfer.ShowDialog()
+            Assert.True(oTransfer.btransferred)
             Dim dtLicences As DataTable = LicensedSession.Query(oSession.LicenseDsn, "Select LicenseGuid from tblCustomerLicenses where isBeingTransferred = 1")
             Assert.Equal(oSession.License.MachineGUID, dtLicences.Rows.Cast(Of DataRow).Single()(0))
-            ' the program then exits: the Application.Exit it calls ends the next modal loop, let that be this one
-            Using oDrain As New Form
-                oDrain.ShowDialog()
-            End Using
         End Using
     End Sub
 
