@@ -155,10 +155,13 @@ Public Class FrmCYTEZAImport
                 mymultistepstatus.Show()
                 ' The Finally block also restores the arrow cursor if LoadahaMappingSource throws.
                 Me.Cursor = Cursors.WaitCursor
-                strResults = CYTEZAMgmt.LoadahaMappingSource(CStr(cboPartnerDatabase.SelectedValue), cboPartnerDatabase.Text, sSourceInfo, mymultistepstatus, _
-                                                 mStrCYTEZARepositoryDsn, mStrGLXRepositoryDsn, My.Settings.DevMachine, "Yes", myLicActivate)
-                Me.Cursor = Cursors.Arrow
-                mymultistepstatus.Dispose()
+                Try
+                    strResults = CYTEZAMgmt.LoadahaMappingSource(CStr(cboPartnerDatabase.SelectedValue), cboPartnerDatabase.Text, sSourceInfo, mymultistepstatus, _
+                                                     mStrCYTEZARepositoryDsn, mStrGLXRepositoryDsn, My.Settings.DevMachine, "Yes", myLicActivate)
+                    Me.Cursor = Cursors.Arrow
+                Finally
+                    mymultistepstatus.Dispose()
+                End Try
 
                 ' Cancellation is checked before the result text, so a cancelled run also sets
                 ' isCanceled, not just an error status.
@@ -179,6 +182,7 @@ Public Class FrmCYTEZAImport
 
         Catch ex As Exception
             writeOutToLog(ex, True, "Error Loading: CYTEZADataSource " & strCommand)
+            mMultistepStatus.Dispose()
         Finally
             Me.Cursor = Cursors.Arrow
             If okToExit Then
