@@ -342,7 +342,7 @@ Partial Public Class MyMainForm
                         frmReleaseNote.Dispose()
                         ' Both outcomes end the application after the help form closes. This
                         ' comparison only chooses which message and log line is shown.
-                        If CDbl(mm) > CDbl(lPartnerSettings.MinAppVersion) Then
+                        If New Version(mm) > New Version(If(lPartnerSettings.MinAppVersion.Contains("."), lPartnerSettings.MinAppVersion, lPartnerSettings.MinAppVersion & ".0")) Then
                             writeOutToLog("The version you have installed is higher than the partner supports. You must downgrade to continue")
                             Dim mhelp As New frmHelp
                             mhelp.lblFieldName.Text = "Your Partner does not support this version. Install Version: " & lPartnerSettings.MinAppVersion
