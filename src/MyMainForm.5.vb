@@ -60,6 +60,7 @@ Partial Public Class MyMainForm
                         sBigLogLocation = frm.SelectedFolder
                         If WriteableDirectory(sBigLogLocation) = "ok" Then
                             setDefaultLogLocation = "ok"
+                            frm.Dispose()
                             Exit Function
                         End If
                     Catch ex As Exception
