@@ -193,6 +193,7 @@ Public Class PartnerSettings
             frmHelp.lblFieldName.Text = "Unable to initilize all partner values"
             frmHelp.pclogo.Visible = True
             frmHelp.ShowDialog()
+            frmHelp.Dispose()
             lIsSuccessFulSetup = False
             ' End stops the process at once, without the normal form shutdown. Callers that
             ' must keep running pass bEndApplication = False through RefreshPartnerproperties.
@@ -243,7 +244,7 @@ Public Class PartnerSettings
                 If Not IsDBNull(dtPartnerdata.Rows(0).Item("imageBlobFile")) Then
                     Dim img = CType(dtPartnerdata.Rows(0).Item("imageBlobFile"), Byte())
                     Dim ms As New MemoryStream(img)
-                    Dim bm As New Bitmap(ms)
+                    Using bm As New Bitmap(ms)
                     Dim Filename As String = lLogofilename
                     ' The format comes from a substring anywhere in the path, tested in this
                     ' order. For example, "C:\logs\a.png.bak" is saved as PNG, and a name
@@ -263,7 +264,7 @@ Public Class PartnerSettings
                     Else
                         writeOutToLog("Unable to determine Image Type to save to Disk")
                     End If
-                    bm.Dispose()
+                    End Using
                 End If
             End If
         Catch ex As Exception
