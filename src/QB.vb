@@ -111,6 +111,7 @@ Public Class QBCustomFields
             Try
                 For i = 0 To DataExtDefRetlist.Count - 1
                     DataExtDefRet = DataExtDefRetlist.GetAt(i)
+                    OwnerID = ""
                     If Not IsNothing(DataExtDefRet.OwnerID) Then
                         OwnerID = DataExtDefRet.OwnerID.GetValue() ' owner id comes up empty when we are dealing with a company level custom field
                     End If
@@ -580,11 +581,12 @@ Public Class QBEmployeeManagement : Implements IDisposable
         Dim lvLastName As String = ""
         If Not objEmpRet.ListID Is Nothing Then
 
+            Try
             mDBConn.Open()
             mDBCmd.Connection = mDBConn
             ActiveFileGuid = getActiveGuid()
             ' The employee's row for this file is deleted before the insert, so a repeated import
-            ' replaces it. The delete runs outside the Try below, so if the insert then fails the
+            ' replaces it. The delete runs before the insert, so if the insert then fails the
             ' old row is already gone. Its two parameters stay on the command and are reused by
             ' the insert.
             mDBCmd.CommandText = "Delete from tblEmployees where [EmployeeListId] = @EmployeeListId and ActiveFileGUID = @ActiveFileGUID"
@@ -602,7 +604,6 @@ Public Class QBEmployeeManagement : Implements IDisposable
             strFullSql = "Insert into tblEmployees ([EmployeeListID],[ActiveFileGUID]"
             strSql = ") values (@EmployeeListId,@ActiveFileGUID"
 
-            Try
 
                 If Not objEmpRet.TimeCreated Is Nothing Then
                     strFullSql &= ",[TimeCreated]"
