@@ -96,7 +96,7 @@ Public Class QBAccountFormat
                         mMultistepStatus.MyProgressBar.Value = 0
                         mMultistepStatus.MyProgressBar.Step = 1
                         mMultistepStatus.lblDataType.Text = "Extracting Trial Balance"
-                        mMultistepStatus.lblDataType.Visible = False
+                        mMultistepStatus.lblDataType.Visible = True
                         For j As Long = 0 To rRet.ReportData.ORReportDataList.Count - 1
 
                             mMultistepStatus.MyProgressBar.Maximum = rRet.ReportData.ORReportDataList.Count - 1
@@ -112,7 +112,6 @@ Public Class QBAccountFormat
                             sql = "Insert into tblTrialBalance ("
                             values = ") values ("
                             gCmd.Parameters.Clear()
-                            sParentAccountName = ""
                             If Not rData.TextRow Is Nothing Then
                                 sParentAccountName = rData.TextRow.value.GetValue.ToString
                             End If
@@ -190,6 +189,10 @@ Public Class QBAccountFormat
             ' Only the message text goes into the new exception, not the original exception
             ' object.
             Throw New ApplicationException("Failure in Export. Exact message is" & vbCrLf & ex.Message)
+        Finally
+            gCmd.Dispose()
+            cnPCData.Close()
+            cnPCData.Dispose()
         End Try
 
     End Sub

@@ -147,6 +147,8 @@ Public Class QBDesktopTests
                     ' the local databases hold the company's accounts under its GUID, none under the machine
                     Assert.Equal(iAccounts, getDatabaseRecords("Select * from tblAccounts" & strWhere, Global.ObraLio.My.MySettings.Default.dsInformationWarehouse).Rows.Count)
                     Assert.Equal(0, getDatabaseRecords("Select * from tblAccounts where ActiveFileGUID = 'MACHINE'", Global.ObraLio.My.MySettings.Default.dsInformationWarehouse).Rows.Count)
+                    ' a subaccount's trial balance row keeps the parent named by the report's header row
+                    If oRun.File = Companies(1) Then Assert.Equal("Supplies", getDatabaseRecords("Select ParentName from tblTrialBalance where AccountName = 'Kitchen Supplies'", Global.ObraLio.My.MySettings.Default.dsTmpFile).Rows(0)(0).ToString)
                 End Using
             Next
         End Using
