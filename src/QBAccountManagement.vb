@@ -486,13 +486,14 @@ Public Class QBAccountManagement
             myCmd.Connection = cn
             myCmd.CommandText = "select * from tblaccounts where Accountlistid = @Accountlistid"
             myCmd.Parameters.AddWithValue("@Accountlistid", strAccountListid)
-            Dim dr = myCmd.ExecuteReader
+            Using dr = myCmd.ExecuteReader
 
-            If dr.HasRows Then
-                Return True
-            Else
-                Return False
-            End If
+                If dr.HasRows Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
 
         Catch dbex As VistaDB.Diagnostic.VistaDBException
             modStandardFunctions.writeOutToLog(dbex, False, "select * from tblaccounts where Accountlistid = '" & strAccountListid & "'")
@@ -529,7 +530,7 @@ Public Class QBAccountManagement
                 If dr.HasRows Then
                     Dim instance As Short = 0
                     Do While dr.Read
-                        If instance > 1 Then
+                        If instance > 0 Then
                             Throw New ApplicationException("Err in AccountStandardAccountid: Configuration error: the account " & objParentRef.ListID.GetValue.ToString & " returned duplicate values while looking for the standard account id.")
 
                         End If
