@@ -73,7 +73,7 @@ Public Class QBCreditMemoManagement
         myMsgSet = mQBFunctions.SetRequestObject(True, 13, 0)
         myCmQuery = myMsgSet.AppendCreditMemoQueryRq()
 
-        myCmQuery.IncludeLineItems.SetValue(False)
+        myCmQuery.IncludeLineItems.SetValue(True)
 
 
         ' An empty string means no date filter, so all credit memos are requested. A value
@@ -212,7 +212,7 @@ Public Class QBCreditMemoManagement
             ' Every row from this class gets the fixed 'C' in InvCM. txnID is always written, so a
             ' missing TxnID fails here rather than being skipped.
             strSQLcol &= ") values (" & AddParameter(cmd, objCMRet.TxnID.GetValue.ToString) & ",'C'"
-            Dim RefNumber As String = objCMRet.RefNumber.GetValue.ToString
+            Dim RefNumber As String = If(objCMRet.RefNumber Is Nothing, "", objCMRet.RefNumber.GetValue.ToString)
             If Not (objCMRet.RefNumber Is Nothing) Then
                 strSQL &= ",[RefNumber]"
                 strSQLcol &= "," & AddParameter(cmd, objCMRet.RefNumber.GetValue.ToString)
@@ -250,13 +250,6 @@ Public Class QBCreditMemoManagement
                     strSQLcol &= "," & AddParameter(cmd, objCMRet.ClassRef.FullName.GetValue.ToString)
                 End If
             End If
-            If Not (objCMRet.SalesRepRef Is Nothing) Then
-                strSQL &= ",[SalesRepRefID]"
-                strSQLcol &= "," & AddParameter(cmd, objCMRet.SalesRepRef.ListID.GetValue.ToString)
-                strSQL &= ",[SalesRepName]"
-                strSQLcol &= "," & AddParameter(cmd, objCMRet.SalesRepRef.FullName.GetValue.ToString)
-            End If
-
             If Not (objCMRet.ShipDate Is Nothing) Then
                 strSQL &= ",[ShipDate]"
                 strSQLcol &= "," & AddParameter(cmd, objCMRet.ShipDate.GetValue.ToString)
@@ -368,21 +361,6 @@ Public Class QBCreditMemoManagement
                 If Not (objCMRet.ShipMethodRef.FullName Is Nothing) Then
                     strSQL &= ",[ShipMethodRefName]"
                     strSQLcol &= "," & AddParameter(cmd, objCMRet.ShipMethodRef.FullName.GetValue.ToString)
-                End If
-            End If
-
-            If Not (objCMRet.ShipDate Is Nothing) Then
-                strSQL &= ",[ShipDate]"
-                strSQLcol &= "," & AddParameter(cmd, objCMRet.ShipDate.GetValue.ToString)
-            End If
-            If Not (objCMRet.SalesRepRef Is Nothing) Then
-                If Not (objCMRet.SalesRepRef.ListID Is Nothing) Then
-                    strSQL &= ",[SalesRepRefId]"
-                    strSQLcol &= "," & AddParameter(cmd, objCMRet.SalesRepRef.ListID.GetValue.ToString)
-                End If
-                If Not (objCMRet.SalesRepRef.FullName Is Nothing) Then
-                    strSQL &= ",[SalesRepRefName]"
-                    strSQLcol &= "," & AddParameter(cmd, objCMRet.SalesRepRef.FullName.GetValue.ToString)
                 End If
             End If
 
@@ -578,7 +556,7 @@ Public Class QBCreditMemoManagement
                     strSQL &= strSQLCol & ")"
                     If strSQL <> "" Then
                         Try
-                            objConnection.Open()
+                            If objConnection.State <> System.Data.ConnectionState.Open Then objConnection.Open()
                             objCommand.Connection = objConnection
 
                             objCommand.CommandText = strSQL
@@ -598,6 +576,8 @@ Public Class QBCreditMemoManagement
             ' far.
             writeOutToLog(ex, False, strSQL & strSQLCol)
             Throw
+        Finally
+            objConnection.Close()
         End Try
     End Sub
 
