@@ -120,6 +120,9 @@ Public Class QBCustomers
                             End If
                             ParseChartOfCustomersQueryRq(icl, iteratorCnt, maxCnt, True)
                             iteratorCnt += icl.Count
+                            If getIsCanceled() Then
+                                Exit Sub
+                            End If
                         Else
                             ' no data found
                         End If
@@ -899,13 +902,20 @@ Public Class QBCustomers
                         ' customer does not exist
                         Throw New System.ApplicationException("Customer does not exist")
                     Else
-                        If lCustRetList.Count = 1 Then
-                            Return lCustRetList.GetAt(0).ListID.GetValue
-                        Else
-                            'throw an error
-                            Return "duplicate"
-
+                        Dim matchId As String = Nothing
+                        For i As Integer = 0 To lCustRetList.Count - 1
+                            If lCustRetList.GetAt(i).FullName IsNot Nothing AndAlso String.Equals(lCustRetList.GetAt(i).FullName.GetValue, CStr(strCustomernametofetch), StringComparison.OrdinalIgnoreCase) Then
+                                If matchId IsNot Nothing Then
+                                    'throw an error
+                                    Return "duplicate"
+                                End If
+                                matchId = lCustRetList.GetAt(i).ListID.GetValue
+                            End If
+                        Next
+                        If matchId IsNot Nothing Then
+                            Return matchId
                         End If
+                        Return "error"
                     End If
                 End If
 
@@ -981,7 +991,7 @@ Public Class QBCustomers
                 Dim StatusSeverity As String = resp.StatusSeverity
 
                 If code = 500 Or code = 1 Then
-                    Return False
+                    Return "error"
                 Else
                     If code = 0 Then
                     Else
@@ -997,13 +1007,7 @@ Public Class QBCustomers
                     If lcustret Is Nothing Then
                         Return "error"
                     Else
-                        If lcustret.Count = 1 Then
-                            Return lcustret.GetAt(0).ListID.GetValue
-                        Else
-                            'throw an error
-                            Return "error"
-
-                        End If
+                        Return lcustret.ListID.GetValue
                     End If
                 End If
             End If
@@ -1011,7 +1015,7 @@ Public Class QBCustomers
             writeOutToLog(ex)
             Return "error"
         End Try
-        Return oreturn
+        Return "error"
     End Function
 
 #End Region
