@@ -120,6 +120,7 @@ Public Class QBFileManagement
                 ' the user confirms in the dialog.
                 gd = CheckforDups()
                 If DataExtensionDefinitionExists() Then
+                    If gd = "" Then gd = System.Guid.NewGuid.ToString
                     mCompanyFileGUID = gd
                     UpdateGuidInQuickBooksFile(mCompanyFileGUID)
                 Else
@@ -207,11 +208,12 @@ Public Class QBFileManagement
             End If
 
             ' The ID is kept only when DoRequests returned without a thrown status error; a
-            ' failure is logged below and not rethrown, so mCompanyFileGUID keeps its earlier
-            ' value and the caller carries on.
+            ' failure is logged below and rethrown, so mCompanyFileGUID keeps its earlier
+            ' value and the caller does not carry on.
             mCompanyFileGUID = gd
         Catch ex As Exception
             Call writeOutToLog(ex, False, "Unable to create Data extention definition in BuildDataExtDefAddRq")
+            Throw
         End Try
 
         If IsTesting = True Then

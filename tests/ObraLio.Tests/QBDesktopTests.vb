@@ -281,6 +281,13 @@ Public Class QBDesktopTests
             Assert.Equal(strGuid, oCopy.GuidForCompanyFile)
             Assert.Equal(strGuid, oCompany.FileId)
         End Using
+        ' a file whose fileID holds the blank zero-filled value, its name unknown here: it gets a new ID
+        Using oCompany As New OpenCompany(Companies(0), "00000000000000000000000000000")
+            Dim oBlank As New QBFileManagement
+            Assert.True(oBlank.isQuickBooksSessionRunning())
+            Assert.True(Guid.TryParse(oBlank.GuidForCompanyFile, Nothing))
+            Assert.Equal(oBlank.GuidForCompanyFile, oCompany.FileId)
+        End Using
     End Sub
 
     <Fact>
