@@ -39,7 +39,7 @@ Public Class QBFunctions
                     QBConnection.EndSession()
                 End If
                 If mQuickBooksConnectionOpen Then
-                    QBConnection.CloseConnection()
+                    mQBConnection.CloseConnection()
                 End If
             End If
 
@@ -152,6 +152,10 @@ Public Class QBFunctions
             ' Both flags are reset before the new manager is made, so after a failure they show
             ' only the steps that completed.
             mQuickBooksSessionBegun = False
+            If mQuickBooksConnectionOpen AndAlso mQBConnection IsNot Nothing Then
+                mQuickBooksConnectionOpen = False
+                mQBConnection.CloseConnection()
+            End If
             mQuickBooksConnectionOpen = False
             'Create the session manager object
             mQBConnection = New QBSessionManager
@@ -181,7 +185,7 @@ Public Class QBFunctions
         mQuickBooksConnectionOpen = False
         'Create the session manager object
         mQBConnection = New QBSessionManager
-        QBConnection.OpenConnection(strApplicationID, strApplicationName)
+        mQBConnection.OpenConnection(strApplicationID, strApplicationName)
         mQuickBooksConnectionOpen = True
     End Sub
     '$$ <summary>
@@ -191,13 +195,13 @@ Public Class QBFunctions
 
 
         Try
-            If QBConnection IsNot Nothing Then
+            If mQBConnection IsNot Nothing Then
 
                 'End the QuickBooks session
-                QBConnection.EndSession()
+                If mQuickBooksSessionBegun Then mQBConnection.EndSession()
                 mQuickBooksSessionBegun = False
                 IsQuickBooksSessionBegun = False
-                QBConnection.CloseConnection()
+                If mQuickBooksConnectionOpen Then mQBConnection.CloseConnection()
                 mQuickBooksConnectionOpen = False
 
             End If
@@ -423,7 +427,7 @@ Public Class QBFunctions
 
                     If Not Response.Detail Is Nothing Then
 
-                        If Response.Type IsNot ExpectedResponse Then
+                        If Response.Type.GetValue() <> ExpectedResponse.GetValue() Then
                             Throw New ApplicationException("Err in CheckQBResponseForErrors: QuickBooks returned a response of " & Response.Type.GetAsString() & " but the application was expecting " & ExpectedResponse.GetAsString())
                         Else
                             ' this result is only populated when a query could not find a match or returned zero results. Use of result set will be application dependent and most useful when response could not found the data. User can use the unprocessed transaction caused by a mismatch to create Job set costs, Purchase Orders, or adjust to current conditions.	
