@@ -77,13 +77,16 @@ Public Class QBGeneralLedger
 
         Try
             cnExportDB = New VistaDBConnection(My.Settings.dsTmpFile)
+            Try
             cnExportDB.Open()
             ' The table is emptied before the request, so an error, no data, a cancel or a parse
             ' failure leaves it empty or partly filled.
             cmd = New VistaDBCommand("delete from tblCurrentGLData", cnExportDB)
             cmd.ExecuteNonQuery()
             cmd.Dispose()
+            Finally
             cnExportDB.Close()
+            End Try
             'Create the message set request object to hold our request
             rptRequest = mQBFunctions.SetRequestObject(True, 13, 0)
 
@@ -196,11 +199,11 @@ Public Class QBGeneralLedger
             Exit Sub
         End If
 
+        Dim cnExportDB As New VistaDBConnection(My.Settings.dsTmpFile)
         Try
             Dim strSQl As String = ""
             Dim strSQlValues As String = ""
 
-            Dim cnExportDB As New VistaDBConnection(My.Settings.dsTmpFile)
 
             strSQl = "Insert into tblCurrentGLData("
             strSQlValues = ") values ("
@@ -347,7 +350,11 @@ Public Class QBGeneralLedger
                             strSQl = strSQl & strSQlValues
                             cmd.Connection = cnExportDB
                             cmd.CommandText = strSQl
-                            cmd.ExecuteNonQuery()
+                            Try
+                                cmd.ExecuteNonQuery()
+                            Finally
+                                cmd.Dispose()
+                            End Try
                         End If
                     End If
 
@@ -367,6 +374,8 @@ Public Class QBGeneralLedger
         Catch ex As Exception
             writeOutToLog(ex)
             Throw New ApplicationException("Err in ParseReportRet: " & vbCrLf & ex.ToString)
+        Finally
+            cnExportDB.Close()
         End Try
 
     End Sub
@@ -376,7 +385,7 @@ Public Class QBGeneralLedger
 
         strSQl = "Insert into tblCurrentGLData(ModifiedTime,NameAccountNumber,LastModifiedBy, "
         strSQl &= "txndate,Account,Memo,TxnNumber,Name,Class,ClearedStatus,SplitAccount,"
-        strSQl &= "Amount,Txntype,Item) values (@NameAccountNumber,@LastModifiedBy,@Date,"
+        strSQl &= "Amount,Txntype,Item) values (@ModifiedTime,@NameAccountNumber,@LastModifiedBy,@txnDate,"
         strSQl &= "@Account,@Memo,@TxnNumber,@Name,@Class,@ClearedStatus,@SplitAccount,@Amount,"
         strSQl &= "@TxnType,@Item)"
 
@@ -397,7 +406,39 @@ Public Class QBGeneralLedger
         command.Parameters.Add("@Item", VistaDBType.Char)
 
         cnExportDB.Open()
-        command.Parameters("@Present").Value = True
+        For iColData As Integer = 0 To objdatarow.ColDataList.Count - 1
+            Dim objData As IColData = objdatarow.ColDataList.GetAt(iColData)
+            Select Case objData.colID.GetValue
+                Case 2
+                    command.Parameters("@ModifiedTime").Value = CDate(fnReturnColumnData(objData))
+                Case 3
+                    command.Parameters("@NameAccountNumber").Value = ic(Mid(fnReturnColumnData(objData), 1, 50))
+                Case 4
+                    command.Parameters("@LastModifiedBy").Value = fnReturnColumnData(objData)
+                Case 5
+                    command.Parameters("@txnDate").Value = CDate(fnReturnColumnData(objData))
+                Case 6
+                    command.Parameters("@Account").Value = fnReturnColumnData(objData, True)
+                Case 7
+                    command.Parameters("@Memo").Value = ic(Mid(fnReturnColumnData(objData), 1, 4000))
+                Case 8
+                    command.Parameters("@TxnNumber").Value = ic(fnReturnColumnData(objData))
+                Case 9
+                    command.Parameters("@Name").Value = ic(fnReturnColumnData(objData))
+                Case 10
+                    command.Parameters("@Class").Value = ic(fnReturnColumnData(objData))
+                Case 11
+                    command.Parameters("@ClearedStatus").Value = ic(fnReturnColumnData(objData))
+                Case 12
+                    command.Parameters("@SplitAccount").Value = ic(fnReturnColumnData(objData))
+                Case 15
+                    command.Parameters("@Amount").Value = Convert.ToDecimal(fnReturnColumnData(objData))
+                Case 16
+                    command.Parameters("@TxnType").Value = ic(fnReturnColumnData(objData))
+                Case 17
+                    command.Parameters("@Item").Value = ic(fnReturnColumnData(objData))
+            End Select
+        Next
 
         command.ExecuteNonQuery()
 
@@ -524,6 +565,9 @@ Public Class QBGeneralLedger
                         If Not accountRet.DataRow Is Nothing Then
                             Dim objRowData As Object = accountRet.DataRow.RowData
                             strWhere = ""
+                            strSQL = "update tblAccounts set Balance = @Balance"
+                            decNewBalance = 0
+                            lngNewBalance = 0
                             If Not accountRet.DataRow.ColDataList Is Nothing Then
                                 For iColData As Integer = 0 To accountRet.DataRow.ColDataList.Count - 1
                                     Dim objData As IColData
@@ -559,7 +603,7 @@ Public Class QBGeneralLedger
                                     cmd.Parameters.Add("@Fullname", VistaDBType.Char)
                                     cmd.Parameters("@Fullname").Value = strAccountName
                                 Else
-                                    cmd = New VistaDBCommand(strSQL, cnExportDB)
+                                    Continue For
                                 End If
                                 cmd.Parameters.Add("@Balance", VistaDBType.Decimal)
                                 cmd.Parameters("@Balance").Value = decNewBalance
@@ -634,7 +678,7 @@ Public Class QBGeneralLedger
                         If OB > 0 Then
                             BuildCreditJournalline(objJournalEntryAddRq, roundingGlRef, strEventNo & "was out of balance", OB)
                         Else
-                            BuildDebitJournalLine(objJournalEntryAddRq, roundingGlRef, strEventNo & "was out of balance", OB)
+                            BuildDebitJournalLine(objJournalEntryAddRq, roundingGlRef, strEventNo & "was out of balance", -OB)
 
                         End If
                     End If
@@ -702,7 +746,7 @@ Public Class QBGeneralLedger
                     BuildCreditJournalline(objJournalEntryAddRq, roundingGlRef, strEventNo, OB)
                     OB = OB - OB
                 Else
-                    BuildDebitJournalLine(objJournalEntryAddRq, roundingGlRef, strEventNo, OB)
+                    BuildDebitJournalLine(objJournalEntryAddRq, roundingGlRef, strEventNo, -OB)
                     OB = OB + OB
                 End If
             End If
@@ -1041,8 +1085,7 @@ Public Class QBGeneralLedger
                                 If strFullName = "" Then
                                     MsgBox("Account:" & strAccountNumber & " is a not found in QuickBooks chart of Accounts - fix the account and try again")
                                     ' This throw is caught by the Catch just below, which logs,
-                                    ' warns and leaves without sending the request; the caller is
-                                    ' not told.
+                                    ' warns and passes it on without sending the request.
                                     Throw New ApplicationException("Account:" & strAccountNumber & " is a not found in QuickBooks chart of Accounts - fix the account and try again")
                                 End If
 
@@ -1052,7 +1095,7 @@ Public Class QBGeneralLedger
                                 If strFullName = "" Then
                                     MsgBox("Account:" & strAccountNumber & " is a not found in QuickBooks chart of Accounts - fix the account and try again")
                                 End If
-                                Exit Sub
+                                Throw
                             End Try
                         Case "glinfo"
                             strMemo = valueNode.InnerXml.ToString
