@@ -21,8 +21,8 @@ Public Class QBInvoiceManagement
     ''' </summary>
     Private IsDataOK As Boolean = True
     ''' <summary>
-    ''' Read from settings when the object is created. It serves both as the page size and in the
-    ''' progress maximum, so any change must happen before GetListofOpenInvoices is called.
+    ''' Read from settings when the object is created. It serves as the page size, so any change
+    ''' must happen before GetListofOpenInvoices is called.
     ''' </summary>
     Public iterationNumber As Integer = My.Settings.IterationCount
     Public frmCommunicate As frmMultiStepStatus
@@ -140,12 +140,12 @@ Public Class QBInvoiceManagement
                             'InitializeStatus of formcommunication
                             frmCommunicate.MyProgressBar.Minimum = 0
                             frmCommunicate.CurrentRecordNumber.Text = 0
-                            ' The first page has already returned up to iterationNumber records,
-                            ' and iteratorRemainingCount counts what is still queued, so the total
-                            ' is their sum. With iterationNumber 100 and 250 remaining, the bar
+                            ' The first page has already returned Iresult records, and
+                            ' iteratorRemainingCount counts what is still queued, so the total
+                            ' is their sum. With 100 returned and 250 remaining, the bar
                             ' runs to 350.
-                            frmCommunicate.MyProgressBar.Maximum = tmpResponse.iteratorRemainingCount + iterationNumber
-                            frmCommunicate.lblMaximumRecord.Text = tmpResponse.iteratorRemainingCount + iterationNumber
+                            frmCommunicate.MyProgressBar.Maximum = tmpResponse.iteratorRemainingCount + Iresult
+                            frmCommunicate.lblMaximumRecord.Text = tmpResponse.iteratorRemainingCount + Iresult
                             frmCommunicate.MyProgressBar.Value = 0
                             frmCommunicate.MyProgressBar.Step = 0
                             frmCommunicate.lblDataType.Visible = True
@@ -233,7 +233,7 @@ Public Class QBInvoiceManagement
         Catch ex As Exception
             setIsDataOK(False)
             writeOutToLog(ex)
-            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, MsgBoxStyle.Exclamation)
+            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, System.Diagnostics.TraceEventType.Warning)
             Throw
         Finally
             ' The status form is closed and disposed even when a record throws.
@@ -263,7 +263,7 @@ Public Class QBInvoiceManagement
             ' step and order, or the insert fails. Every row starts with txnID and InvCM 'I'.
             strSQL = "Insert into tblInvoices ([txnID],[InvCM]"
             strSQLVALUES = ") values ('" & ic(objInvoiceRet.TxnID.GetValue.ToString) & "','I'"
-            Dim strNum = objInvoiceRet.RefNumber.GetValue.ToString
+            Dim strNum = If(objInvoiceRet.RefNumber Is Nothing, "", objInvoiceRet.RefNumber.GetValue.ToString)
 
             If objInvoiceRet.RefNumber IsNot Nothing Then
                 strSQL += ",[RefNumber]"
@@ -315,15 +315,6 @@ Public Class QBInvoiceManagement
                     strSQL += ",[ClassRefName]"
                     strSQLVALUES += ",'" & ic(objInvoiceRet.ClassRef.FullName.GetValue.ToString) & "'"
                 End If
-            End If
-
-            If objInvoiceRet.SalesRepRef IsNot Nothing Then
-                strSQL += ",[SalesRepRefID]"
-                strSQLVALUES += ",'" & ic(objInvoiceRet.SalesRepRef.ListID.GetValue.ToString) & "'"
-
-                strSQL += ",[SalesRepName]"
-                strSQLVALUES += ",'" & ic(objInvoiceRet.SalesRepRef.FullName.GetValue.ToString) & "'"
-
             End If
 
             If objInvoiceRet.ShipDate IsNot Nothing Then
@@ -450,22 +441,6 @@ Public Class QBInvoiceManagement
                 End If
             End If
 
-            If objInvoiceRet.ShipDate IsNot Nothing Then
-                strSQL += ",[ShipDate]"
-                strSQLVALUES += ",'" & ic(objInvoiceRet.ShipDate.GetValue.ToString) & "'"
-            End If
-
-            If objInvoiceRet.SalesRepRef IsNot Nothing Then
-                If objInvoiceRet.SalesRepRef.ListID IsNot Nothing Then
-                    strSQL += ",[SalesRepRefId]"
-                    strSQLVALUES += ",'" & ic(objInvoiceRet.SalesRepRef.ListID.GetValue.ToString) & "'"
-                End If
-
-                If objInvoiceRet.SalesRepRef.FullName IsNot Nothing Then
-                    strSQL += ",[SalesRepRefName]"
-                    strSQLVALUES += ",'" & ic(objInvoiceRet.SalesRepRef.FullName.GetValue.ToString) & "'"
-                End If
-            End If
             If objInvoiceRet.FOB IsNot Nothing Then
                 strSQL += ",[FOB]"
                 strSQLVALUES += ",'" & ic(objInvoiceRet.FOB.GetValue.ToString) & "'"
@@ -588,7 +563,7 @@ Public Class QBInvoiceManagement
                     ' entry is stored as 3. Entries without an InvoiceLineRet take a number too.
                     Dim lineNumber As String = X + 1
                     strSQL = "Insert into tblInvoiceDetails ([txnId],[RefNumber],[LineNbr]"
-                    strSQLVALUES = ") values (" & Q(objInvoiceRet.TxnID.GetValue.ToString) & "," & Q(objInvoiceRet.RefNumber.GetValue.ToString) & "," & lineNumber
+                    strSQLVALUES = ") values (" & Q(objInvoiceRet.TxnID.GetValue.ToString) & "," & If(objInvoiceRet.RefNumber Is Nothing, "NULL", Q(objInvoiceRet.RefNumber.GetValue.ToString)) & "," & lineNumber
                     ' An entry without an InvoiceLineRet, such as a group line, still produces a
                     ' row holding only txnId, RefNumber and LineNbr.
                     If objInvoiceLineRet.InvoiceLineRet IsNot Nothing Then
