@@ -137,7 +137,7 @@ Public Class QBItemGroups
 
 
                 'post some cleanup
-                If qbResponse.iteratorRemainingCount <= 0 Then
+                If qbResponse.iteratorRemainingCount <= 0 OrElse getIsCanceled() Then
                     Exit Do
                 Else
                     oItemGroupQueryRq.iteratorID.SetValue(qbResponse.iteratorID)
@@ -346,15 +346,15 @@ Public Class QBItemGroups
 
                     'Now work on the children of ItemGroupRet
                     '   ItemGroupLine*
-                    If Not (objItemGroupRecordRet.ItemGroupLineList Is Nothing) Then
-                        cmd.CommandText = "Delete from tblItemGroupLine where " & _
-                                          "[ItemGroupListId] = @ItemGroupListId and " & _
-                                          "ActiveFileGUID = @ActiveFileGUID"
-                        cmd.Parameters.AddWithValue("@ItemGroupListId", objItemGroupRecordRet.ListID.GetValue.ToString)
-                        cmd.Parameters.AddWithValue("@ActiveFileGUID", gActiveFileGuid)
-                        cmd.ExecuteNonQuery()
-                        cmd.Parameters.Clear()
+                    cmd.CommandText = "Delete from tblItemGroupLine where " & _
+                                      "[ItemGroupListId] = @ItemGroupListId and " & _
+                                      "ActiveFileGUID = @ActiveFileGUID"
+                    cmd.Parameters.AddWithValue("@ItemGroupListId", objItemGroupRecordRet.ListID.GetValue.ToString)
+                    cmd.Parameters.AddWithValue("@ActiveFileGUID", gActiveFileGuid)
+                    cmd.ExecuteNonQuery()
+                    cmd.Parameters.Clear()
 
+                    If Not (objItemGroupRecordRet.ItemGroupLineList Is Nothing) Then
                         For j As Integer = 0 To (objItemGroupRecordRet.ItemGroupLineList.Count - 1)
                             sSQL = "Insert into tblItemGroupLine " & _
                                               "([ItemGroupListId],[ActiveFileGUID]"
