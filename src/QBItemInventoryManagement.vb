@@ -149,6 +149,7 @@ Public Class QBItemInventoryManagement
         If objInventorySiteRet.ListID IsNot Nothing Then
 
             'DSO only need one open and close statement - at the process level.
+            Try
             ConnPC.Open()
             insCommand.Connection = ConnPC
             strGUID = getActiveGuid()
@@ -158,7 +159,6 @@ Public Class QBItemInventoryManagement
             insCommand.Parameters.AddWithValue("@ActiveFileGUID", strGUID)
             insCommand.ExecuteNonQuery()
             insCommand.Parameters.Clear()
-            Try
                 strStoredProcName = "Insert into tblInventorySite ([InventorySiteListId],[ActiveFileGUID],[EditSequence],[IsActive]"
                 strStoredProcValues = ") values ('" & ic(objInventorySiteRet.ListID.GetValue.ToString) & "','" & strGUID & "','" & ic(objInventorySiteRet.EditSequence.GetValue.ToString) & "'," & objInventorySiteRet.IsActive.GetValue & ""
 
@@ -294,6 +294,8 @@ Public Class QBItemInventoryManagement
                 Throw (New ApplicationException("Err in UpdateItemInventorySiteRecords: The update Inventory Site program failed so the InventorySite List may be out of sync!" & vbCrLf & ex.Message & vbCrLf & ex.StackTrace, ex))
             Finally
                 ConnPC.Close()
+                insCommand.Dispose()
+                ConnPC.Dispose()
             End Try
 
 
@@ -327,12 +329,11 @@ Public Class QBItemInventoryManagement
                         mMultistepStatus.UpdateStepstatus("NO DATA!", "Complete")
 
                         Return
-                    ElseIf (statusCode = 0) Then
-                        Continue While
+                    ElseIf (statusCode <> 0) Then
+                        Throw (New Exception("Err in updateListofItemInventoryAssemblies: QuickBooks has returned the following important error:" & vbCrLf & vbCrLf & "StatusCode: " & statusCode & vbCrLf & vbCrLf & _
+                                            "StatusMessage: " & statusMessage.Replace("""""", "<empty>") & vbCrLf & vbCrLf & _
+                                            "StatusSeverity: " & statusSeverity))
                     End If
-                    Throw (New Exception("Err in updateListofItemInventoryAssemblies: QuickBooks has returned the following important error:" & vbCrLf & vbCrLf & "StatusCode: " & statusCode & vbCrLf & vbCrLf & _
-                                        "StatusMessage: " & statusMessage.Replace("""""", "<empty>") & vbCrLf & vbCrLf & _
-                                        "StatusSeverity: " & statusSeverity))
                 Else
                     Try
                         If item.Type.GetValue() = QBFC13Lib.ENResponseType.rtItemInventoryAssemblyQueryRs Then
@@ -346,6 +347,9 @@ Public Class QBItemInventoryManagement
                             End If
                             ParseItemInventoryAssemblyQueryRq(objItemInventoryAssemblyList, itemcounter, returnedMaxCount)
                             itemcounter = itemcounter + objItemInventoryAssemblyList.Count
+                            If getIsCanceled() Then
+                                Return
+                            End If
                         End If
 
 
@@ -640,12 +644,12 @@ Public Class QBItemInventoryManagement
                     strStoredProcName = ""
                     strStoredProcName = ""
                     strStoredProcValues = ""
-                    If objItemInventoryAssemblyRet.ItemInventoryAssemblyLineList IsNot Nothing Then
                         insCommand.CommandText = "Delete from tblItemInventoryAssemblyLine where [ItemInventoryAssemblyListId] = @ListId and ActiveFileGUID = @ActiveFileGUID"
                         insCommand.Parameters.AddWithValue("@ListId", objItemInventoryAssemblyRet.ListID.GetValue.ToString)
                         insCommand.Parameters.AddWithValue("@ActiveFileGUID", strGUID)
                         insCommand.ExecuteNonQuery()
                         insCommand.Parameters.Clear()
+                    If objItemInventoryAssemblyRet.ItemInventoryAssemblyLineList IsNot Nothing Then
                         For i = 0 To objItemInventoryAssemblyRet.ItemInventoryAssemblyLineList.Count - 1
                             strStoredProcName = "Insert into tblItemInventoryAssemblyLine ([ItemInventoryAssemblyListId],[ActiveFileGUID],[LineNbr]"
                             strStoredProcValues = ") values ('" & ic(objItemInventoryAssemblyRet.ListID.GetValue.ToString) & "','" & strGUID & "'," & CStr(i) & ""
