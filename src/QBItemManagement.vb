@@ -70,6 +70,7 @@ Public Class QBItemManagement
             If File.Exists(strfilepath) Then
                 Dim myreader As StreamReader
                 myreader = New StreamReader(strfilepath)
+                Using myreader
                 Dim arr() As String
                 Dim row As DataRow
                 Do While myreader.Peek <> -1
@@ -84,6 +85,7 @@ Public Class QBItemManagement
                     row.Item("UOM") = arr(4).ToString
                     myComplete_PartCatalog.Rows.Add(row)
                 Loop
+                End Using
             Else
                 Throw New ApplicationException(strfilepath & " does not exist!")
             End If
@@ -192,7 +194,7 @@ Public Class QBItemManagement
             ' Subtracting from the string count converts it back to a number; for example, 10 rows
             ' give a maximum of 9. PerformStep does not go past the maximum, so the tenth step
             ' leaves the bar full.
-            mMultistepStatus.MyProgressBar.Maximum = dtCompletePartCatalog.Rows.Count.ToString - 1
+            mMultistepStatus.MyProgressBar.Maximum = Math.Max(0, dtCompletePartCatalog.Rows.Count.ToString - 1)
             mMultistepStatus.lblMaximumRecord.Text = dtCompletePartCatalog.Rows.Count.ToString - 1
             mMultistepStatus.MyProgressBar.Value = 0
             mMultistepStatus.MyProgressBar.Step = 1
@@ -394,7 +396,7 @@ goNextQBIterator:
                     ' iteratorRemainingCount and iteratorID. QBFC handles this and keeps on calling the 
                     ' QuickBooks until it gets all the items.
                     '----------------------   
-                    GoTo goNextQBIterator
+                    Exit Select
                 Case Else
                     Throw New Exception("Err in UpdateListofItems: QuickBooks has returned the following important error:" & vbNewLine _
 & vbNewLine & "StatusCode: " & responseType.StatusCode & vbNewLine _
@@ -430,7 +432,7 @@ goNextQBIterator:
 
         End If
 
-        If responseType.iteratorRemainingCount > 0 Then
+        If responseType.iteratorRemainingCount > 0 AndAlso Not mMultistepStatus.getIsCanceled Then
             'Send request again until iteratorRemainingCount = 0
             itemQueryRq.iteratorID.SetValue(responseType.iteratorID)
             itemQueryRq.iterator.SetValue(QBFC13Lib.ENiterator.itContinue)
@@ -1663,7 +1665,7 @@ goNextQBIterator:  ' With iterator support, if there are more result
             End If
 
 
-            If responseType.iteratorRemainingCount > 0 Then
+            If responseType.iteratorRemainingCount > 0 AndAlso Not mMultistepStatus.getIsCanceled Then
                 'Send request again until iteratorRemainingCount = 0
                 ItemSites_Rq.iteratorID.SetValue(responseType.iteratorID)
                 ItemSites_Rq.iterator.SetValue(QBFC13Lib.ENiterator.itContinue)
@@ -1831,7 +1833,7 @@ goNextQBIterator:  ' With iterator support, if there are more result
             End If
             If ItemSitesRet.InventorySiteLocationRef IsNot Nothing Then
                 If ItemSitesRet.InventorySiteLocationRef.ListID IsNot Nothing Then
-                    mSQLCommand = mSQLCommand & ",[InventorySiteLocationFullName]"
+                    mSQLCommand = mSQLCommand & ",[InventorySiteLocationsListId]"
                     mSQLValues = AppendParameter(CommandIW, mSQLValues, ItemSitesRet.InventorySiteLocationRef.ListID.GetValue)
                 End If
 
