@@ -153,7 +153,7 @@ Public Class QBListDeleted
             Throw
         Catch ex As Exception
             writeOutToLog(ex)
-            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, MsgBoxStyle.Exclamation)
+            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, System.Diagnostics.TraceEventType.Warning)
 
             Throw
         Finally
@@ -180,6 +180,7 @@ Public Class QBListDeleted
 
         ' Records without a ListID are skipped and nothing is written for them.
         If objListofDeletedRecordReturned.ListID IsNot Nothing Then 'Primary Key Exists
+            Try
             Connection.Open()
             Command.Connection = Connection
             GUID = getActiveGuid()
@@ -194,7 +195,6 @@ Public Class QBListDeleted
             ' @ActiveFileGUID would be added a second time.
             Command.Parameters.Clear()
 
-            Try
 
                 ' The column list and the values list are built in step, so each column name lines
                 ' up with its placeholder. Fields that are Nothing are left out of the insert
