@@ -19,6 +19,7 @@ Public Class QBOStarterClassHelper
         ''' Initialize New Settings by retrieving the XML Config file or generated defaults
         ''' </summary>
         Public Sub New(sharedFolder As String)
+            Me.New()
             ' Retrieves the Application Level Settings XML file
             Dim settings As New AppSettings
             ' Sets the module-wide settings path as a side effect. For example, sharedFolder
@@ -67,7 +68,7 @@ Public Class QBOStarterClassHelper
 
         Private Function Deserialize(Of T)(ByVal xml As String) As T
             Dim s As New Xml.Serialization.XmlSerializer(GetType(T))
-            Dim fs As New IO.FileStream(xml, IO.FileMode.Open)
+            Using fs As New IO.FileStream(xml, IO.FileMode.Open)
             Dim reader As New System.Xml.XmlTextReader(fs)
             ' With no resolver, external DTDs and entities in the file are not fetched.
             reader.XmlResolver = Nothing
@@ -81,6 +82,7 @@ Public Class QBOStarterClassHelper
                 reader.Close()
                 Return Nothing
             End If
+            End Using
         End Function
 
         ''' <summary>
@@ -182,7 +184,7 @@ Module QBOStarterMethodHelper
     ''' Compare all Public Properties of two classes and Return True if they are all equal
     ''' </summary>
     Public Function CompareObjects(source1 As Object, source2 As Object, Optional excludeList As List(Of String) = Nothing) As Boolean
-        ' If either argument is Nothing, the loop is skipped and the result stays True.
+        ' If both arguments are Nothing, the loop is skipped and the result stays True. If only one is, the result is False.
         Dim isMatch As Boolean = True
 
         Try
@@ -222,6 +224,8 @@ Module QBOStarterMethodHelper
                         End If
                     End If
                 Next
+            ElseIf source1 IsNot Nothing OrElse source2 IsNot Nothing Then
+                isMatch = False
             End If
         Catch ex As Exception
             isMatch = False
