@@ -251,7 +251,7 @@ Public Class QBOnlineHelper
                 End If
                 myPcCoInfo.IsUsingAccountNumbers = CBool(Prefs.AccountingInfoPrefs.UseAccountNumbers.ToString)
                 myPcCoInfo.IsRequiringAccounts = Prefs.AccountingInfoPrefs.RequiresAccounts
-                myPcCoInfo.IsUsingClassTracking = CBool(Prefs.AccountingInfoPrefs.ClassTrackingPerTxnSpecified.ToString)
+                myPcCoInfo.IsUsingClassTracking = Prefs.AccountingInfoPrefs.ClassTrackingPerTxnSpecified AndAlso Prefs.AccountingInfoPrefs.ClassTrackingPerTxn
                 myPcCoInfo.IsUsingAuditTrail = False
                 myPcCoInfo.ReportBasis = Prefs.ReportPrefs.ReportBasis.ToString
                 If Prefs.CurrencyPrefs.MultiCurrencyEnabled Then
@@ -335,7 +335,7 @@ Public Class QBOnlineHelper
         Dim options As List(Of OidcScopes) = New List(Of OidcScopes)
         options.Add(OidcScopes.Accounting)
         Dim authorizeUri As String = oauthClient.GetAuthorizationURL(options)
-        Dim form As New AuthFormChrome
+        Using form As New AuthFormChrome
         form.Initialize(authorizeUri, _redirectURL)
         ' The sign-in runs as a modal dialog, so this must be called on the UI thread. Execution
         ' resumes only after the dialog closes.
@@ -349,12 +349,16 @@ Public Class QBOnlineHelper
             _authTicketInfo.authTicket = tokenResp.AccessToken
             _authTicketInfo.refreshToken = tokenResp.RefreshToken
         End If
+        End Using
 
         Return _authTicketInfo
     End Function
     Public Async Function refreshToken(_authTicketInfo As AuthTicketInfo) As Threading.Tasks.Task(Of AuthTicketInfo)
         Dim oauthClient = New OAuth2Client(_clientId, _clientSecret, _redirectURL, _environment)
         Dim tokenResp = Await oauthClient.RefreshTokenAsync(_authTicketInfo.refreshToken)
+        If tokenResp.IsError Then
+            Throw New Exception("Unauthorized: " & tokenResp.Error)
+        End If
         _authTicketInfo.authTicket = tokenResp.AccessToken
         ' The service returns a new refresh token, and the caller must keep it in place of the old
         ' one.
@@ -391,7 +395,7 @@ Public Class QBOnlineHelper
             Catch ex As Exception
                 ' A refresh rejected as Unauthorized falls back to the interactive login, and any
                 ' other failure is rethrown.
-                If ex.Message.IndexOf("Unauthorized") > 0 Then
+                If ex.Message.IndexOf("Unauthorized") >= 0 Then
                     _needToAuth = True
                 Else
                     Throw ex

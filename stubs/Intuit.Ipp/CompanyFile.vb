@@ -75,6 +75,7 @@ Namespace Intuit.Ipp.Core
                 .RequiresAccounts = p.@RequiresAccounts = "true"
                 ' Specified means the preference is present in the company, whatever its value.
                 .ClassTrackingPerTxnSpecified = p.@ClassTrackingPerTxn IsNot Nothing
+                .ClassTrackingPerTxn = p.@ClassTrackingPerTxn = "true"
             End With
             Prefs.ReportPrefs.ReportBasis = [Enum].Parse(GetType(ReportBasisEnum), p.@ReportBasis)
             Prefs.CurrencyPrefs.MultiCurrencyEnabled = p.@MultiCurrencyEnabled = "true"

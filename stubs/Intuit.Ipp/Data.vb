@@ -70,6 +70,7 @@ Namespace Intuit.Ipp.Data
         Public Property BookCloseDateSpecified As Boolean
         Public Property UseAccountNumbers As Boolean
         Public Property RequiresAccounts As Boolean
+        Public Property ClassTrackingPerTxn As Boolean
         Public Property ClassTrackingPerTxnSpecified As Boolean
     End Class
 

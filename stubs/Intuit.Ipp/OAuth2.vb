@@ -1,7 +1,7 @@
 ' Stand-in for the QuickBooks Online SDK's OAuth 2 client and request validator (Intuit.Ipp.Security,
 ' Intuit.Ipp.OAuth2PlatformClient). Sign-in is a service that is not rebuilt: no network call is made,
 ' any authorization code is taken and answered with new tokens, and a refresh token is taken only if
-' this process issued it.
+' this process issued it; any other is answered with an error.
 Namespace Intuit.Ipp.Security
 
     Public Class OAuth2RequestValidator
@@ -23,6 +23,8 @@ Namespace Intuit.Ipp.OAuth2PlatformClient
     Public Class TokenResponse
         Public Property AccessToken As String
         Public Property RefreshToken As String
+        Public Property IsError As Boolean
+        Public Property [Error] As String
     End Class
 
     Public Class OAuth2Client
@@ -51,7 +53,7 @@ Namespace Intuit.Ipp.OAuth2PlatformClient
         Public Function RefreshTokenAsync(refreshToken As String) As Task(Of TokenResponse)
             SyncLock issuedRefreshTokens
                 If refreshToken Is Nothing OrElse Not issuedRefreshTokens.Remove(refreshToken) Then
-                    Throw New InvalidOperationException("The refresh token was refused: 401 Unauthorized")
+                    Return Task.FromResult(New TokenResponse With {.IsError = True, .Error = "invalid_grant"})
                 End If
             End SyncLock
             Return Task.FromResult(NewTokens())

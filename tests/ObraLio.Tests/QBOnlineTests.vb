@@ -14,7 +14,7 @@ Public Class QBOnlineTests
         Dim strFile As String = Path.Combine(NewTempDir(), "bakery.xml")
         File.WriteAllText(strFile,
             "<Company RealmId=""" & BakeryRealm & """><CompanyInfo CompanyName=""Cedar Point Bakery"" Country=""CA"" />" &
-            "<Preferences UseAccountNumbers=""false"" RequiresAccounts=""true"" ReportBasis=""Cash"" HomeCurrency=""CAD"" /><Accounts>" &
+            "<Preferences UseAccountNumbers=""false"" RequiresAccounts=""true"" ClassTrackingPerTxn=""false"" ReportBasis=""Cash"" HomeCurrency=""CAD"" /><Accounts>" &
             "<Account Id=""40001"" Name=""Checking"" AccountType=""Bank"" /><Account Id=""40002"" Name=""Receivables"" AccountType=""AccountsReceivable"" />" &
             "<Account Id=""40003"" Name=""Ovens"" AccountType=""FixedAsset"" /><Account Id=""40004"" Name=""Oven Loan"" AccountType=""LongTermLiability"" />" &
             "<Account Id=""40005"" Name=""Capital"" AccountType=""Equity"" /><Account Id=""40006"" Name=""Bread Sales"" AccountType=""Income"" />" &
@@ -93,6 +93,7 @@ Public Class QBOnlineTests
         Assert.True(CBool(dtCompany.Rows(0)("IsUsingAccountNumbers")))
         Assert.Equal("Accrual", dtCompany.Rows(0)("ReportBasis"))
         Assert.Equal("USD", dtCompany.Rows(0)("QBCurrency"))
+        Assert.True(CBool(dtCompany.Rows(0)("IsUsingClassTracking")))
         Assert.Equal("Q", dtCompany.Rows(0)("GUIDType"))
         ' the realm is licensed to the customer and listed as an Online company
         Assert.Equal(1, CInt(scalar(oSession.LicenseDsn, "Select count(*) from tblCustomerLicenses where LicenseGuid = '" & SampleRealm & "' and ModuleID = '15' and GUIDType = 'Q' and Customerid = 1")))
@@ -108,6 +109,7 @@ Public Class QBOnlineTests
         Dim drBakery As DataRow = LicensedSession.Query(oSession.GlxDsn, "Select * from company where ActiveFileGUID = '" & BakeryRealm & "'").Rows(0)
         Assert.Equal("Cedar Point Bakery", drBakery("CompanyName"))
         Assert.False(CBool(drBakery("IsUsingAccountNumbers")))
+        Assert.False(CBool(drBakery("IsUsingClassTracking")))
         Assert.Equal("Cash", drBakery("ReportBasis"))
         Assert.Equal("CAD", drBakery("QBCurrency"))
     End Sub
