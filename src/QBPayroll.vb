@@ -158,16 +158,19 @@ Public Class QBPayroll
         Try
             'Clean up the table first.
             Dim conn As New VistaDBConnection(My.Settings.dsTmpFile)
-            Dim comm As VistaDBCommand
+            Dim comm As VistaDBCommand = Nothing
 
-            'Clean up the table(s) first in case any partial runs occured previously.
-            conn.Open()
-            ' Cleared before the query runs, so any later failure, no-data result or permission
-            ' refusal leaves the table empty rather than holding rows from an earlier period.
-            comm = New VistaDBCommand("delete from tblCurrentPayrollData", conn)
-            comm.ExecuteNonQuery()
-            comm.Dispose()
-            conn.Close()
+            Try
+                'Clean up the table(s) first in case any partial runs occured previously.
+                conn.Open()
+                ' Cleared before the query runs, so any later failure, no-data result or permission
+                ' refusal leaves the table empty rather than holding rows from an earlier period.
+                comm = New VistaDBCommand("delete from tblCurrentPayrollData", conn)
+                comm.ExecuteNonQuery()
+            Finally
+                If comm IsNot Nothing Then comm.Dispose()
+                conn.Close()
+            End Try
 
             Dim mMsgRequest As IMsgSetRequest = mQBFunctions.SetRequestObject(True, 13, 0)
             Dim ioPayroll As IPayrollDetailReportQuery = mMsgRequest.AppendPayrollDetailReportQueryRq()
@@ -266,11 +269,12 @@ Public Class QBPayroll
             Exit Sub
         End If
 
+        Dim conn As VistaDB.Provider.VistaDBConnection = Nothing
         Try
             Dim SqlCommandInsert As String = ""
             Dim SqlCommandInsertValues As String = ""
 
-            Dim conn As New VistaDB.Provider.VistaDBConnection(My.Settings.dsTmpFile)
+            conn = New VistaDB.Provider.VistaDBConnection(My.Settings.dsTmpFile)
 
             'Open a connection to the database. 
             conn.Open()
@@ -279,7 +283,7 @@ Public Class QBPayroll
             ' The bar and label are zero-based. With 50 report rows the bar runs 0 to 49, the
             ' label reads 49, and the current-record label shows indexes 0 to 49. PerformStep does
             ' not go past Maximum.
-            mMultistepStatus.MyProgressBar.Maximum = reportRet.ReportData.ORReportDataList.Count - 1
+            mMultistepStatus.MyProgressBar.Maximum = Math.Max(0, reportRet.ReportData.ORReportDataList.Count - 1)
             mMultistepStatus.lblMaximumRecord.Text = reportRet.ReportData.ORReportDataList.Count - 1
             mMultistepStatus.MyProgressBar.Value = 0
             mMultistepStatus.MyProgressBar.Step = 1
@@ -386,6 +390,8 @@ Public Class QBPayroll
             ' Wrapped with the full ex.ToString so the log written by RefreshPayrollData keeps the
             ' inner stack trace.
             Throw New ApplicationException("Err in ParseReportRet: " & vbNewLine & ex.ToString)
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
 
     End Sub
