@@ -293,7 +293,7 @@ Public Class QBReceivePayment
                 dr.AcceptChanges()
             Catch ex As Exception
                 writeOutToLog(ex)
-
+                dr("ErrorMsg") = "Error reading the invoice from QuickBooks: " & ex.Message
             End Try
         End If
 
@@ -381,7 +381,7 @@ Public Class QBReceivePayment
         mydatatable.Columns.Add("ApplyAmount")
         Try
             If IO.File.Exists(strfilepath) Then
-                Dim objReader1 As New System.IO.StreamReader(strfilepath)
+                Using objReader1 As New System.IO.StreamReader(strfilepath)
                 Dim mystring As String = ""
                 Dim r As DataRow
                 Do While objReader1.Peek() <> -1
@@ -400,6 +400,7 @@ Public Class QBReceivePayment
                     r("ApplyAmount") = words(1).ToString
                     mydatatable.Rows.Add(r)
                 Loop
+                End Using
             Else
                 ' A missing file is thrown and then caught below, so the caller gets Nothing
                 ' rather than an exception.
@@ -494,7 +495,7 @@ Public Class QBReceivePayment
             End If
         Catch ex As ApplicationException
             Dim myError As New ErrorMessage
-            myError.txtErrorMessage.Text = ex.Message.ToString & vbCrLf & ex.InnerException.Message.ToString
+            myError.txtErrorMessage.Text = ex.Message.ToString & vbCrLf & If(ex.InnerException IsNot Nothing, ex.InnerException.Message, "")
             myError.ShowDialog()
             myError.Dispose()
             Return False
