@@ -287,8 +287,10 @@ Public Class QBSalesOrder
                                 'Value is acceptable
                                 SQLInsertPart &= ",[ShipState]"
                                 fAppendString(SQLValues, ShipStateLoopUp)
-                                SQLInsertPart &= ",[ShipPostalCode]"
-                                fAppendString(SQLValues, ic(objSalesOrderRet.ShipAddress.PostalCode.GetValue.ToString))
+                                If Not objSalesOrderRet.ShipAddress.PostalCode Is Nothing Then
+                                    SQLInsertPart &= ",[ShipPostalCode]"
+                                    fAppendString(SQLValues, ic(objSalesOrderRet.ShipAddress.PostalCode.GetValue.ToString))
+                                End If
                             Else
                                 ErrorDescriptors &= "~~~Sales Order Ship to State Code: " & ic(objSalesOrderRet.ShipAddress.State.GetValue.ToString) & " invalid"
                             End If
@@ -300,13 +302,15 @@ Public Class QBSalesOrder
                         fAppendString(SQLValues, "UNITED_STATES")
                     Case "CANADA"
                         If Not objSalesOrderRet.ShipAddress.State Is Nothing Then
-
+                            ShipStateLoopUp = validateQBData(ic(objSalesOrderRet.ShipAddress.State.GetValue.ToString), vProvidences)
                             If Not ShipStateLoopUp = "BAD" Then
                                 'Value is acceptable
                                 SQLInsertPart &= ",[ShipState]"
                                 fAppendString(SQLValues, ShipStateLoopUp)
-                                SQLInsertPart &= ",[ShipPostalCode]"
-                                fAppendString(SQLValues, ic(objSalesOrderRet.ShipAddress.PostalCode.GetValue.ToString))
+                                If Not objSalesOrderRet.ShipAddress.PostalCode Is Nothing Then
+                                    SQLInsertPart &= ",[ShipPostalCode]"
+                                    fAppendString(SQLValues, ic(objSalesOrderRet.ShipAddress.PostalCode.GetValue.ToString))
+                                End If
                             Else
                                 ErrorDescriptors &= "~~~Sales Order Ship To Providence: " & ic(objSalesOrderRet.ShipAddress.State.GetValue.ToString) & " invalid"
                             End If
@@ -414,8 +418,10 @@ Public Class QBSalesOrder
                                 'Value is acceptable
                                 SQLInsertPart &= ",[BillState]"
                                 fAppendString(SQLValues, ShipStateLoopUp)
-                                SQLInsertPart &= ",[BillPostalCode]"
-                                fAppendString(SQLValues, ic(objSalesOrderRet.BillAddress.PostalCode.GetValue.ToString))
+                                If Not objSalesOrderRet.BillAddress.PostalCode Is Nothing Then
+                                    SQLInsertPart &= ",[BillPostalCode]"
+                                    fAppendString(SQLValues, ic(objSalesOrderRet.BillAddress.PostalCode.GetValue.ToString))
+                                End If
                             Else
                                 ErrorDescriptors &= "~~~Sales Order Bill to State Code: " & ic(objSalesOrderRet.BillAddress.State.GetValue.ToString) & " invalid"
                             End If
@@ -427,13 +433,15 @@ Public Class QBSalesOrder
                         fAppendString(SQLValues, "UNITED_STATES")
                     Case "CANADA"
                         If Not objSalesOrderRet.BillAddress.State Is Nothing Then
-
+                            ShipStateLoopUp = validateQBData(ic(objSalesOrderRet.BillAddress.State.GetValue.ToString), vProvidences)
                             If Not ShipStateLoopUp = "BAD" Then
                                 'Value is acceptable
                                 SQLInsertPart &= ",[BillState]"
                                 fAppendString(SQLValues, ShipStateLoopUp)
-                                SQLInsertPart &= ",[BillPostalCode]"
-                                fAppendString(SQLValues, ic(objSalesOrderRet.BillAddress.PostalCode.GetValue.ToString))
+                                If Not objSalesOrderRet.BillAddress.PostalCode Is Nothing Then
+                                    SQLInsertPart &= ",[BillPostalCode]"
+                                    fAppendString(SQLValues, ic(objSalesOrderRet.BillAddress.PostalCode.GetValue.ToString))
+                                End If
                             Else
                                 ErrorDescriptors &= "~~~Sales OrderBill To Providence: " & ic(objSalesOrderRet.BillAddress.State.GetValue.ToString) & " invalid"
                             End If
@@ -718,7 +726,7 @@ Public Class QBSalesOrder
                     Dim objORSalesOrderLineRet As IORSalesOrderLineRet = objSalesOrderRet.ORSalesOrderLineRetList.GetAt(i)
 
                     SQLInsertPart = "Insert into tblSalesOrderDetails ([RefNumber],[LineNumber]"
-                    SQLValues = ") values (" & Q(ic(objSalesOrderRet.RefNumber.GetValue.ToString)) & "," & i + 1
+                    SQLValues = ") values (" & If(objSalesOrderRet.RefNumber Is Nothing, "NULL", Q(ic(objSalesOrderRet.RefNumber.GetValue.ToString))) & "," & i + 1
 
                     If Not objORSalesOrderLineRet.SalesOrderLineRet Is Nothing Then
 
@@ -835,7 +843,7 @@ Public Class QBSalesOrder
                     If Not SQLInsertPart = "" Then
 
                         Try
-                            vistaDBConnection.Open()
+                            If vistaDBConnection.State <> System.Data.ConnectionState.Open Then vistaDBConnection.Open()
                             vistaDBCommand.Connection = vistaDBConnection
 
                             With vistaDBCommand
@@ -853,8 +861,9 @@ Public Class QBSalesOrder
 
             End If
         Catch ex As ApplicationException
-            Throw New ApplicationException()
-
+            Throw
+        Finally
+            vistaDBConnection.Close()
         End Try
     End Sub
 
