@@ -254,6 +254,7 @@ Public Class QBSalesRepManagement
 
         ' A rep without a ListID is skipped silently and no connection is opened.
         If objSalesRepRet.ListID IsNot Nothing Then
+            Try
 
             objConnection.Open()
             objCmd.Connection = objConnection
@@ -271,7 +272,6 @@ Public Class QBSalesRepManagement
             SqlCommandInsert = "Insert into tblSalesReps ([SalesRepListID],[ActiveFileGUID]"
             SqlCommandInsertValues = ") values (@ListId,@ActiveFileGUID"
 
-            Try
 
                 ' Each optional field adds its column, its placeholder and, where needed, its
                 ' parameter together, so the column list and the values list stay aligned.
@@ -297,11 +297,6 @@ Public Class QBSalesRepManagement
                     SqlCommandInsert &= ",[EditSequence]"
                     SqlCommandInsertValues &= ",@EditSequence"
                     objCmd.Parameters.AddWithValue("@EditSequence", objSalesRepRet.EditSequence.GetValue.ToString)
-                End If
-
-                If objSalesRepRet.IsActive IsNot Nothing Then
-                    SqlCommandInsert &= ",[isActive]"
-                    SqlCommandInsertValues &= ",@IsActive"
                 End If
 
 
