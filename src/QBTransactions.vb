@@ -67,12 +67,14 @@ Public Class QBTransactions
         Dim transactionQuery As ITransactionQuery = requestMsgSet.AppendTransactionQueryRq
 
         'Set the FromTxnDate & ToTxnDate to get transactions within the date range
-        With transactionQuery.ORTransactionQuery.TransactionFilter.TransactionDateRangeFilter.ORTransactionDateRangeFilter.TxnDateRange
-            ' Both dates must parse with Convert.ToDateTime under the current culture. The
-            ' empty-string defaults throw a FormatException here.
-            .FromTxnDate.SetValue(Convert.ToDateTime(strStartDate))
-            .ToTxnDate.SetValue(Convert.ToDateTime(strEndDate))
-        End With
+        If strStartDate <> "" OrElse strEndDate <> "" Then
+            With transactionQuery.ORTransactionQuery.TransactionFilter.TransactionDateRangeFilter.ORTransactionDateRangeFilter.TxnDateRange
+                ' Any date given must parse with Convert.ToDateTime under the current culture. An
+                ' empty string leaves that end of the range open.
+                If strStartDate <> "" Then .FromTxnDate.SetValue(Convert.ToDateTime(strStartDate))
+                If strEndDate <> "" Then .ToTxnDate.SetValue(Convert.ToDateTime(strEndDate))
+            End With
+        End If
 
         'Include Line Items
         transactionQuery.ORTransactionQuery.TransactionFilter.TransactionDetailLevelFilter.SetValue(QBFC13Lib.ENTransactionDetailLevelFilter.tdlfAll)
@@ -92,6 +94,9 @@ Public Class QBTransactions
             'status code = 1 doesn't trigger this - it just exits the error trapping function with false and throws us to the code below
             If nStatusCode <> 1 AndAlso nStatusCode <> 0 Then
                 Throw New Exception("Err in UpdateListofVendors: QuickBooks has returned the following important error:" & vbCrLf & vbCrLf & "StatusCode: " & nStatusCode & vbCrLf & vbCrLf & "StatusMessage: " & sStatusMessage.Replace("""""", "<empty>") & vbCrLf & vbCrLf & "StatusSeverity: " & sStatusSeverity)
+            ElseIf nStatusCode = 1 Then
+                'No matching records, so clear the TransactionData table
+                modDBFunctions.ExecuteSqlinTempDB("Delete from tblTransactions", "default")
             End If
         Else
             'Parse the response into the classes
