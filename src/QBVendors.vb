@@ -123,7 +123,7 @@ Public Class QBVendors
                     End Try
                 End If
 
-                If Response.iteratorRemainingCount > 0 Then
+                If Response.iteratorRemainingCount > 0 AndAlso Not IsCanceled Then
                     v.iteratorID.SetValue(Response.iteratorID)
                     v.iterator.SetValue(QBFC13Lib.ENiterator.itContinue)
 
@@ -137,7 +137,7 @@ Public Class QBVendors
 
         Catch ex As Exception
             writeOutToLog(ex)
-            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, MsgBoxStyle.Exclamation)
+            My.Application.Log.WriteEntry(ex.Message & vbCrLf & ex.StackTrace, System.Diagnostics.TraceEventType.Warning)
             Throw
         End Try
     End Sub
@@ -207,7 +207,7 @@ Public Class QBVendors
                                 Throw
                             Catch ex2 As Exception
                                 writeOutToLog(ex2)
-                                My.Application.Log.WriteEntry(ex2.Message & vbCrLf & ex2.StackTrace, MsgBoxStyle.Exclamation)
+                                My.Application.Log.WriteEntry(ex2.Message & vbCrLf & ex2.StackTrace, System.Diagnostics.TraceEventType.Warning)
 
                                 Throw
                             Finally
@@ -522,7 +522,7 @@ Public Class QBVendors
 
             If objVendorRet.IsSalesTaxAgency IsNot Nothing Then
                 sqlst = sqlst & ",[IsSalesTaxAgency]"
-                sqlval = fAppendString(sqlval, modStandardFunctions.ic(CObj(objVendorRet.IsSalesTaxAgency).ListID.GetValue.ToString))
+                sqlval = fAppendString(sqlval, objVendorRet.IsSalesTaxAgency.GetValue)
             End If
 
             If objVendorRet.SalesTaxReturnRef IsNot Nothing Then
@@ -597,16 +597,17 @@ Public Class QBVendors
                 sqlst = ""
                 sqlval = ""
 
+                strSQL = "Delete from tblVendorContacts where [VendorListId] = @VendorListId and ActiveFileGUID = @ActiveFileGUID"
+
+                objcmnd.CommandText = strSQL
+                objcmnd.Parameters.AddWithValue("@VendorListId", objVendorRet.ListID.GetValue.ToString)
+                objcmnd.Parameters.AddWithValue("@ActiveFileGUID", strActiveGuid)
+                objcmnd.ExecuteNonQuery()
+                objcmnd.Parameters.Clear()
+
                 If objVendorRet.ContactsRetList IsNot Nothing Then
 
                     'Add any Vendor Contacts.
-                    strSQL = "Delete from tblVendorContacts where [VendorListId] = @VendorListId and ActiveFileGUID = @ActiveFileGUID"
-
-                    objcmnd.CommandText = strSQL
-                    objcmnd.Parameters.AddWithValue("@VendorListId", objVendorRet.ListID.GetValue.ToString)
-                    objcmnd.Parameters.AddWithValue("@ActiveFileGUID", strActiveGuid)
-                    objcmnd.ExecuteNonQuery()
-                    objcmnd.Parameters.Clear()
 
                     Dim intltemp As Integer
                     For intltemp = 0 To objVendorRet.ContactsRetList.Count - 1
@@ -698,6 +699,8 @@ Public Class QBVendors
         Catch ex As Exception
             writeOutToLog(ex, False, sqlst & sqlval)
             Throw New ApplicationException("Err in UpdateVendorRecord: The update Vendor program failed so the Vendor List may be out of sync!" & vbCrLf & ex.Message & vbCrLf & ex.StackTrace, ex)
+        Finally
+            objcmnd.Dispose()
         End Try
 
     End Sub
