@@ -44,9 +44,9 @@ Public Class frmAccountDups
                 dgDups.Rows(i).Cells("descr").Value = (row("descr")).ToString
                 i += 1
             Next
-            ' Account numbers are hidden only when rows exist, so an empty table leaves that
-            ' column shown.
-            dgDups.Columns("AccountNum").Visible = False
+            ' Account numbers follow the account-number setting only when rows exist, so an
+            ' empty table leaves that column shown.
+            dgDups.Columns("AccountNum").Visible = ckAccountNumberSettings.Checked
         End If
 
         ' Any other duptype keeps the designer column order.
