@@ -72,6 +72,7 @@ Partial Public Class frmCYTEZA
                     strResult = CYTEZAMgmt.LoadCYTEZAModel(False, frmMultiStepStatus1)
                     If strResult <> "" Then
                         UpdateStatus(strResult, "Red")
+                        Me.Cursor = Cursors.Arrow
                         frmMultiStepStatus1.Dispose()
                         Return
                     End If
@@ -89,6 +90,8 @@ Partial Public Class frmCYTEZA
                     ' accounts remain.
                     If rstAccounts.Rows.Count = 0 Then
                         UpdateStatus("There are No records Found For Sql Provided", "")
+                        Me.Cursor = Cursors.Arrow
+                        frmMultiStepStatus1.Dispose()
                         Return
                     End If
                     Dim intCtr As Integer = 0
@@ -190,6 +193,7 @@ Partial Public Class frmCYTEZA
                     Me.Cursor = Cursors.Arrow
                     If strResult <> "" Then
                         UpdateStatus(strResult, "Red")
+                        frmMultiStepStatus1.Dispose()
                         Return
                     End If
                     lblMappingSourceName.Visible = False
@@ -217,11 +221,14 @@ Partial Public Class frmCYTEZA
                         Dim strResultCYTEZA1 As String = CYTEZAMgmt.loadFiletoLocalDb(strfile, "")
                         If strResultCYTEZA1 <> "" Then
                             UpdateStatus("Sorry we had an issue loading the xml file to local tables", "Red")
+                            Me.Cursor = Cursors.Arrow
+                            frmMultiStepStatus1.Dispose()
                             Return
                         End If
                         strResult = CYTEZAMgmt.LoadCYTEZAModel(False, frmMultiStepStatus1)
                         If strResult <> "" Then
                             UpdateStatus("Sorry we had an issue loading Model data from Local repository", "Red")
+                            Me.Cursor = Cursors.Arrow
                             frmMultiStepStatus1.Dispose()
                             Return
                         End If
@@ -301,6 +308,8 @@ Partial Public Class frmCYTEZA
                         Return
                     End If
                     If cboSourceFrm.errFound Then
+                        cboSourceFrm.Dispose()
+                        frmMultiStepStatus1.Dispose()
                         Return
                     End If
 
