@@ -50,6 +50,7 @@ Partial Public Class frmCYTEZA
                 myCYTEZAPointer.ModelSourceType = dt.Rows(0)("Modelsourcetype").ToString.Trim
             ElseIf dt.Rows.Count = 0 Then
                 UpdateStatus("No models available", "red")
+                If mahaMultistepStatus IsNot Nothing Then mahaMultistepStatus.Dispose()
                 Exit Sub
             Else 'select which model to use 
                 Dim frmSelect As New frmSelectValue(dt, "MODEL")
@@ -148,6 +149,8 @@ Partial Public Class frmCYTEZA
             Me.Cursor = Cursors.Arrow
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
+            If mahaMultistepStatus IsNot Nothing Then mahaMultistepStatus.Dispose()
             writeOutToLog(ex, True, strSQL)
         End Try
     End Sub
@@ -204,6 +207,7 @@ Partial Public Class frmCYTEZA
                 If strReturn <> "" Then
                     UpdateStatus("Sorry we had an issue loading the xml file to local tables", "Red")
                     MultiStepStatus.Dispose()
+                    Me.Cursor = Cursors.Arrow
                     Exit Sub
                 End If
 
@@ -211,6 +215,7 @@ Partial Public Class frmCYTEZA
                 If strReturn <> "" Then
                     UpdateStatus("Sorry we had an issue loading Model data from Local repository - " & strReturn, "Red")
                     MultiStepStatus.Dispose()
+                    Me.Cursor = Cursors.Arrow
                     Exit Sub
                 End If
                 MultiStepStatus.UpdateStepstatus("Pulling data from Source", "Complete")
@@ -249,6 +254,7 @@ Partial Public Class frmCYTEZA
             End If
         Catch ex As Exception
             Me.Cursor = Cursors.Arrow
+            MultiStepStatus.Dispose()
             writeOutToLog(ex, True, ex.Message)
 
         End Try
@@ -338,7 +344,7 @@ Partial Public Class frmCYTEZA
         End If
 
         ' Partner ids 0 and 1 get the file and QQube options whatever CYTEZAOnly is set to.
-        If ipartnerid = 0 Or ipartnerid = 1 Then
+        If (ipartnerid = 0 Or ipartnerid = 1) AndAlso Not lPartnerSettings.CYTEZAOnly Then
             cboSource.Items.Add("From a file")
             cboSource.Items.Add("QQube Accounts")
             cboSource.Items.Add("QQube Companies")
@@ -400,6 +406,7 @@ Partial Public Class frmCYTEZA
             ' trees from stale tables.
             If dtCYTEZA IsNot Nothing Then dtCYTEZA.Clear()
             dtCYTEZA = getCytezaMappingData()
+            If dtCYTEZA Is Nothing Then Throw New System.Exception("Error in LoadCYTEZAMappingToMemory")
             If ovCYTEZAMappings IsNot Nothing Then ovCYTEZAMappings.Clear()
             ovCYTEZAMappings = GetListforMappings(dtCYTEZA)
 
@@ -655,6 +662,7 @@ Partial Public Class frmCYTEZA
         Try
             If dtCYTEZARollup IsNot Nothing Then dtCYTEZARollup.Clear()
             dtCYTEZARollup = getCytezaRollupData()
+            If dtCYTEZARollup Is Nothing Then Throw New System.Exception("Error in LoadCYTEZARollupsToMemory")
             If ovCYTEZARollupMappings IsNot Nothing Then ovCYTEZARollupMappings.Clear()
             ovCYTEZARollupMappings = GetListforRollups(dtCYTEZARollup)
 
