@@ -41,7 +41,7 @@ Public Class frmCYTEZAModel
             Return
         End If
 
-        Me.lblExportDir.Text = strCYTEZADir
+        Me.lblExportDir.Text = GetSysParm("RdefExportFileSaveDir", "MACHINE", strCYTEZADir, False)
         writeOutToLog("Creating Temp db: " & dbToUse)
         CreateTempDataBase(dbToUse)
         CYTEZAMgmt = New CYTEZAManagement(lpartnersettings, dbToUse)
@@ -263,6 +263,8 @@ Public Class frmCYTEZAModel
             UpdateStatus("Source File Loaded")
 
         Catch ex As Exception
+            tvMapping.EndUpdate()
+            Me.Cursor = Cursors.Arrow
             writeOutToLog(ex, True)
         End Try
 
@@ -480,7 +482,7 @@ Public Class frmCYTEZAModel
                 sourceFile = oAHArollupDef.Rows(0).Item("Modelname").ToString
             End If
 
-            ExecuteNonQuerySql_inMSSQL("Delete from rollupdef where modelname = '" & ic(sourceFile) & "' and modelversion = '" & ic(oAHArollupDef.Rows(0).Item("Modelversion").ToString) & "'", strCYTEZARepositoryConnectionString, True)
+            ExecuteNonQuerySql_inMSSQL("Delete from rollupdef where modelname = '" & ic(sourceFile) & "' and modelversion = '" & iversion & "'", strCYTEZARepositoryConnectionString, True)
             For Each r In oAHArollupDef.Rows
                 ExecuteNonQuerySql_inMSSQL("Insert into rollupdef ([ModelName] ,[ModelVersion] ,[Standardpk] ,[StandardName] ,[Modelfilter],[DatalinkAccount] ,[StandardRollup1] ,[StandardRollup2] ,[StandardRollup3] ,[Active]) " &
                                         "Values('" & ic(r("ModelName").ToString) & "'," & iversion & ",'" & ic((r("standardpk").ToString)) & "','" & ic(r("StandardName").ToString) & "','" & ic(r("Modelfilter").ToString) & "','" & ic(r("Alternatemapping").ToString) & "','" & ic(r("standard-rollup-1").ToString) & "','" & ic(r("standard-rollup-2").ToString) & "','" & ic(r("standard-rollup-3").ToString) & "','" & r("ActiveFlag") & "')", strCYTEZARepositoryConnectionString, True)
@@ -545,11 +547,13 @@ Public Class frmCYTEZAModel
 
             If CStr(CYTEZAMgmt.loadRollUpDefFromServer(strCYTEZARepositoryConnectionString, strmodelName)) <> 0 Then
                 UpdateStatus("Sorry we had an issue loading Model data from repository", "Red")
+                Me.Cursor = Cursors.Arrow
                 Return
             End If
 
             If CYTEZAMgmt.LoadCYTEZAModel(True, Nothing) <> "" Then
                 UpdateStatus("Sorry we had an issue loading Model data from Local repository", "Red")
+                Me.Cursor = Cursors.Arrow
                 Return
             End If
 
@@ -558,6 +562,7 @@ Public Class frmCYTEZAModel
             Dim dtModel As DataTable = getDatabaseRecords(strQuery, dbToUse)
             If dtModel.Rows.Count = 0 Then
                 UpdateStatus("Sorry we had an issue determining Model Version", "Red")
+                Me.Cursor = Cursors.Arrow
                 Return
             Else
                 Me.lblModelVersion.Text = dtModel.Rows(0)("ModelVersion").ToString
@@ -858,7 +863,8 @@ Public Class frmCYTEZAModel
 
 
                                 End If
-                                If Not CBool(sActiveFlag) And (CBool(sActiveFlag) <> 0) Then
+                                Dim bActive As Boolean
+                                If Not Boolean.TryParse(sActiveFlag, bActive) And Not IsNumeric(sActiveFlag) Then
                                     iflag = True
                                     odsError.Rows.Add("Line " & irowCounter & " - " & ic(stdPk), ic(Sname), sActiveFlag, "Invalid value for Active Field")
                                 End If
@@ -957,12 +963,16 @@ Public Class frmCYTEZAModel
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnExport.Click
-        savedatatoXMLFile(lblExportDir.Text & "\" & txtModelName.Text & ".rdef")
+        Try
+            savedatatoXMLFile(lblExportDir.Text & "\" & txtModelName.Text & ".rdef")
+        Catch ex As Exception
+            writeOutToLog(ex, True)
+        End Try
     End Sub
     Private Sub savedatatoXMLFile(strFName As String)
 
         Try
-            Dim writer As New XmlTextWriter(strFName, System.Text.Encoding.UTF8)
+            Using writer As New XmlTextWriter(strFName, System.Text.Encoding.UTF8)
             writer.WriteStartDocument(True)
             writer.Formatting = Formatting.Indented
             writer.Indentation = 2
@@ -976,11 +986,13 @@ Public Class frmCYTEZAModel
 
             writer.WriteEndDocument()
             writer.Close()
+            End Using
             My.Computer.FileSystem.WriteAllText(strFName, My.Computer.FileSystem.ReadAllText(strFName).Replace("/_x002E_vdb4 xmlns=""VistaDB""", "/_x002E_vdb4"), False)
 
             UpdateStatus(strFName & " Saved to Disk...")
         Catch ex As Exception
-            writeOutToLog(ex, True)
+            writeOutToLog(ex, False)
+            Throw
         End Try
 
 

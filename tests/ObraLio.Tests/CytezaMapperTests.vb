@@ -379,12 +379,14 @@ Public Class CytezaMapperTests
             frm.Close()
         End Using
         Assert.Equal(4, LicensedSession.Query(oSession.CytezaDsn, "Select * from RollupDef where ModelName = 'Retail' and ModelVersion = 2").Rows.Count)
+        ' the version it was opened from stays in the repository
+        Assert.Equal(4, LicensedSession.Query(oSession.CytezaDsn, "Select * from RollupDef where ModelName = 'Retail' and ModelVersion = 1").Rows.Count)
     End Sub
 
     <Fact>
     Public Sub ModelDefinitionCsvWithFaultsShowsItsLoadErrorsAndLoadsNothing()
         Dim oSession As LicensedSession = newSession()
-        Dim strCsv As String = writeCsv("Faulty.csv", "1000,Cash,Balance Sheet,,Assets,,,True", "1000,Cash again,Balance Sheet,,Assets,,,True", "2000,Loans,Cash Flow,,Liabilities,,,True", "3000,Equity,Balance Sheet,,Capital,Assets,,True")
+        Dim strCsv As String = writeCsv("Faulty.csv", "1000,Cash,Balance Sheet,,Assets,,,True", "1000,Cash again,Balance Sheet,,Assets,,,True", "2000,Loans,Cash Flow,,Liabilities,,,True", "3000,Equity,Balance Sheet,,Capital,Assets,,True", "5000,Other,Balance Sheet,,Other,,,maybe")
         Dim oErrors As New List(Of String)
         Using oWatcher As New DialogWatcher
             oWatcher.InDialog(Of frmShowLoadErrors)(
@@ -401,7 +403,7 @@ Public Class CytezaMapperTests
             Assert.Empty(frm.tvMapping.Nodes)
             frm.Close()
         End Using
-        Assert.Equal({"Line 3 - 1000|Looks like a duplicate record", "Line 4 - 2000|Invalid Model Filter Entered", "3000|Level 2 Rollup name duplicated be in Level 1"}, oErrors)
+        Assert.Equal({"Line 3 - 1000|Looks like a duplicate record", "Line 4 - 2000|Invalid Model Filter Entered", "Line 6 - 5000|Invalid value for Active Field", "3000|Level 2 Rollup name duplicated be in Level 1"}, oErrors)
 
         ' a file without the eight columns is refused as a whole
         Using oWatcher As New DialogWatcher
