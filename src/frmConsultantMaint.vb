@@ -106,6 +106,7 @@ Public Class frmConsultantMaint
         Dim iConsultantid As Integer = 0
         ' The isConsult column is read-only, so a click never toggles it; any cell click flips the
         ' row's state here, judged by the tick before the click.
+        If e.RowIndex < 0 OrElse dgCustomers.CurrentRow Is Nothing Then Exit Sub
         If dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("isConsult").Value = True Then
             Try
                 strsql = "Select * from tblConsultants where consultantid = " & dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("Consultantid").Value
@@ -120,8 +121,7 @@ Public Class frmConsultantMaint
 
                 strsql = "Delete from tblconsultants where consultantid = " & dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("Consultantid").Value
                 modDBFunctions.ExecuteNonQuerySql_inMSSQL(strsql, modSQLFunctions.License.strLicenseServerdsn, True)
-                ' Only the tick is changed here; the hidden Consultantid cell keeps the value from
-                ' the last getpartnerCustomers load.
+                ' Only the tick is changed here; the hidden Consultantid cell keeps its last value.
                 dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("isConsult").Value = False
 
             Catch ex As Exception
@@ -142,6 +142,7 @@ Public Class frmConsultantMaint
                 strsql = "update tblcustomers set consultantid = " & iConsultantid & " where customerid = " & dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("Customerid").Value
                 modDBFunctions.ExecuteNonQuerySql_inMSSQL(strsql, modSQLFunctions.License.strLicenseServerdsn, True)
                 dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("isConsult").Value = True
+                dgCustomers.Rows(dgCustomers.CurrentRow.Index).Cells("Consultantid").Value = iConsultantid
             Catch ex As Exception
                 WriteOutToLog(ex, True, "Error saving Consulultant")
             End Try

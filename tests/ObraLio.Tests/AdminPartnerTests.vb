@@ -410,6 +410,8 @@ Public Class AdminPartnerTests
                     f.dgCustomers.CurrentCell = oRow.Cells("CompanyName")
                     CallMethod(f, "dgCustomers_CellMouseClick", f.dgCustomers, New DataGridViewCellMouseEventArgs(0, oRow.Index, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                     Assert.True(CBool(oRow.Cells("isConsult").Value))
+                    ' the row keeps the new number, which removing the consultant again deletes by
+                    Assert.Equal(1, CInt(oRow.Cells("Consultantid").Value))
                 End Sub)
             clickMenu(oMain, "ConsultantMaintToolStripMenuItem_Click")
             Assert.True(noErrorShown(oWatch))
