@@ -111,7 +111,7 @@ Public Class frmCounts
             btnAdd.Enabled = False
             btnUpdate.Enabled = True
             btnCancel.Enabled = True
-            ' Locks the key fields for update and delete; InitForm unlocks the date picker again.
+            ' Locks the key fields for update and delete; InitForm unlocks both again.
             cboValueName.Enabled = False
             DateTimePicker1.Enabled = False
         End If
@@ -133,7 +133,7 @@ Public Class frmCounts
         ' Initialize all fields for adds
         txtValue.Text = ""
         cboValueName.Text = ""
-        ' Now carries a time of day, but every query uses ToShortDateString, so only the date part
+        ' Now carries a time of day, but every query formats only the date, so only the date part
         ' matters.
         DateTimePicker1.Value = Now()
         btnDelete.Enabled = False
@@ -141,6 +141,7 @@ Public Class frmCounts
         btnUpdate.Enabled = False
         btnCancel.Enabled = False
         DateTimePicker1.Enabled = True
+        cboValueName.Enabled = True
 
         Dim strSQL As String
         Dim drow As Object
@@ -199,7 +200,7 @@ Public Class frmCounts
         Try
             ' Company, value name and date together must be unique, so an add with an existing
             ' triple is refused here before the insert.
-            strInsertSQL = "Select * from miscCounts where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToShortDateString & "'"
+            strInsertSQL = "Select * from miscCounts where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'"
 
             Dim dt As DataTable = getDatabaseRecordsSQL(strCYTEZADsn, strInsertSQL)
             If dt.Rows.Count > 0 Then
@@ -209,7 +210,7 @@ Public Class frmCounts
             ' Value is parsed with the user's culture by CDbl but written with the invariant
             ' culture, so the SQL always gets a dot decimal, e.g. "1234,5" typed under a
             ' comma-decimal locale is sent as 1234.5.
-            strInsertSQL = "Insert into misccounts(peercomparisonGuid,valuename,date,value) values('" & ic(cboCompanies.SelectedValue) & "','" & ic(cboValueName.Text) & "','" & DateTimePicker1.Value.ToShortDateString & "'," & CDbl(txtValue.Text).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
+            strInsertSQL = "Insert into misccounts(peercomparisonGuid,valuename,date,value) values('" & ic(cboCompanies.SelectedValue) & "','" & ic(cboValueName.Text) & "','" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'," & CDbl(txtValue.Text).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
             ExecuteNonQuerySql_inMSSQL(strInsertSQL, strCYTEZADsn, True)
 
             buildValueGrid()
@@ -242,7 +243,7 @@ Public Class frmCounts
             ' The row is found by company, value name and date only, which is why the name and
             ' date fields are locked after a double click; changing either would point this at a
             ' different row.
-            strSQL = "delete from misccounts where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToShortDateString & "'"
+            strSQL = "delete from misccounts where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'"
             ExecuteNonQuerySql_inMSSQL(strSQL, strCYTEZADsn, True)
 
             buildValueGrid()
@@ -284,7 +285,7 @@ Public Class frmCounts
         Try
 
             ' Same three-field key as delete and the duplicate check; only the value is changed.
-            strSQL = "update misccounts set value = '" & CDbl(txtValue.Text).ToString(Globalization.CultureInfo.InvariantCulture) & "' where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToShortDateString & "'"
+            strSQL = "update misccounts set value = '" & CDbl(txtValue.Text).ToString(Globalization.CultureInfo.InvariantCulture) & "' where peercomparisonGuid = '" & ic(cboCompanies.SelectedValue) & "' and valuename = '" & ic(cboValueName.Text) & "' and date = '" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'"
 
             ExecuteNonQuerySql_inMSSQL(strSQL, strCYTEZADsn, True)
 

@@ -283,6 +283,7 @@ Public Class AdminPartnerTests
                     CallMethod(f, "dgValues_DoubleClick", f.dgValues, EventArgs.Empty)
                     f.txtValue.Text = "15"
                     f.btnUpdate.PerformClick()
+                    Assert.True(f.cboValueName.Enabled)
                     strGrid = GridColumn(f.dgValues, "ValueName") & "/" & GridColumn(f.dgValues, "Value")
                 End Sub)
             clickMenu(oMain, "MiscCountsToolStripMenuItem_Click")

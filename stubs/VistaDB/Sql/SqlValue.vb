@@ -6,8 +6,9 @@ Namespace VistaDB.Sql
 
     ''' <summary>
     ''' A declared T-SQL type split into its parts, e.g. "decimal(18,2)" gives decimal, 18, 2. Tables
-    ''' keep their types in SQLite as "t_" + the T-SQL type (plus "_identity"), which gives SQLite the
-    ''' right affinity and keeps Mono.Data.Sqlite from converting values on its own.
+    ''' keep their types in SQLite as "t_" + the T-SQL type (plus "_identity", or "_text" for dates), which
+    ''' gives SQLite the right affinity (text for dates, so a 'yyyyMMdd' literal stays a date string) and
+    ''' keeps Mono.Data.Sqlite from converting values on its own.
     ''' </summary>
     Friend Class SqlTypeInfo
         Public Base As String = "nvarchar"
@@ -30,6 +31,7 @@ Namespace VistaDB.Sql
                     t.IsIdentity = True
                     s = s.Substring(0, s.Length - 9)
                 End If
+                If s.EndsWith("_text") Then s = s.Substring(0, s.Length - 5)
                 Dim args() As String = {}
                 Dim p As Integer = s.IndexOf("("c)
                 If p >= 0 Then
@@ -103,6 +105,7 @@ Namespace VistaDB.Sql
             If Size > 0 Then s &= "(" & Size & ")"
             If Base = "decimal" Then s &= "(" & Precision & "," & Scale & ")"
             If bIdentity OrElse IsIdentity Then s &= "_identity"
+            If Kind = "date" Then s &= "_text"
             Return s
         End Function
     End Class
