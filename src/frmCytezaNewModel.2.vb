@@ -27,6 +27,7 @@ Partial Public Class frmCYTEZA
                         frm.Dispose()
                     Else
                         frm.ShowDialog()
+                        frm.Dispose()
                     End If
                 End If
 
@@ -52,6 +53,7 @@ Partial Public Class frmCYTEZA
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
         Dim frmCytezaNewModel As New frmCytezaNewModel
         frmCytezaNewModel.ShowDialog()
+        frmCytezaNewModel.Dispose()
     End Sub
 
 End Class
