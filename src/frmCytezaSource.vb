@@ -98,15 +98,20 @@ Public Class FrmCYTEZASource
         Dim dsnList As New List(Of String)()
         Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software")
         If regKey IsNot Nothing Then
+            Dim parentKey As RegistryKey = regKey
             regKey = regKey.OpenSubKey("ODBC")
+            parentKey.Close()
             If regKey IsNot Nothing Then
+                parentKey = regKey
                 regKey = regKey.OpenSubKey("ODBC.INI")
+                parentKey.Close()
                 If regKey IsNot Nothing Then
                     For Each dsn In regKey.GetSubKeyNames()
                         If UCase(dsn) <> "ODBC DATA SOURCES" Then
                             dsnList.Add(dsn)
                         End If
                     Next
+                    regKey.Close()
                 End If
             End If
         End If
@@ -521,7 +526,7 @@ Public Class FrmCYTEZASource
 
             End If
         Catch ex As Exception
-            MsgBox("Oops, that SQL statement failed. Hopefully this helps:" & vbCrLf & vbCrLf & ex.InnerException.Message.ToString(), MsgBoxStyle.SystemModal, "SQL Syntax error")
+            MsgBox("Oops, that SQL statement failed. Hopefully this helps:" & vbCrLf & vbCrLf & If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message).ToString(), MsgBoxStyle.SystemModal, "SQL Syntax error")
             Exit Sub
         End Try
         Try
