@@ -58,9 +58,9 @@ Public Class frmEmail
     Sub btnSend_Click(sender As System.Object, e As System.EventArgs) Handles btnSend.Click
 
         Try
-            ' Only an empty box is rejected, so the placeholder text set on load passes. Logs are
+            ' An empty box or the placeholder text set on load is rejected. Logs are
             ' uploaded before any email, and a nonzero result stops the send.
-            If txtMessage.Text.Length = 0 Then
+            If txtMessage.Text.Length = 0 OrElse txtMessage.Text = "Enter your message here..." Then
                 UpdateStatus("A Message is required", "Red")
                 Exit Sub
             ElseIf sendErrorFilesToServer(lPartnerSettings, "Logs sent from email form:" & cboSubj.Text.ToString) <> 0 Then
@@ -88,13 +88,14 @@ Public Class frmEmail
                 'Build the email
                 oEmail.To = strTo
 
-                ' A subject set by the caller wins; otherwise the combo text is stored here and
-                ' reused by later sends from this form.
-                If strSubj = "" Then
-                    strSubj = cboSubj.Text
+                ' A subject set by the caller wins; otherwise the combo text is used for
+                ' this send only.
+                Dim strSendSubj As String = strSubj
+                If strSendSubj = "" Then
+                    strSendSubj = cboSubj.Text
                 End If
 
-                oEmail.Subject = strSubj
+                oEmail.Subject = strSendSubj
 
                 oEmail.HTMLBody = txtMessage.Text + vbCrLf
                 Dim intTextlength As Integer = oEmail.Body.Length + 1
