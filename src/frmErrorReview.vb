@@ -118,8 +118,8 @@ Public Class frmErrorReview
     End Sub
 
     Private Sub buildPartnerList()
-        Dim tmpPartnerid As Integer = GetSysParm("iPartnerId", "MACHINE", "", False)
         Try
+            Dim tmpPartnerid As Integer = GetSysParm("iPartnerId", "MACHINE", "", False)
             Dim strSql As String
             ' Partner id 1 lists every customer that has a partner; any other id lists only its
             ' own customers.
