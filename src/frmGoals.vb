@@ -30,7 +30,7 @@ Public Class frmGoals
             dgMetrics.AutoResizeColumns()
             dgMetrics.RowHeadersVisible = False
         Catch ex As Exception
-
+            writeOutToLog(ex, True)
         End Try
     End Sub
     Private Sub dgMetrics_DoubleClick(sender As Object, e As EventArgs) Handles dgMetrics.DoubleClick
@@ -72,7 +72,7 @@ Public Class frmGoals
                 Exit Sub
             End If
 
-            strSQL = "Insert into MetricGoals(MeasureName,period,goal) values('" & ic(txtMeasureName.Text) & "','" & DateTimePicker1.Value.ToShortDateString & "'," & txtGoal.Text & ")"
+            strSQL = "Insert into MetricGoals(MeasureName,period,goal) values('" & ic(txtMeasureName.Text) & "','" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'," & CDec(txtGoal.Text).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
             ExecuteNonQuerySql_inMSSQL(strSQL, strCYTEZADsn, True)
             buildMetricList()
             InitForm()
@@ -148,7 +148,7 @@ Public Class frmGoals
             Exit Sub
         End If
         Try
-            Dim strSQL As String = "update metricGoals set goal = '" & txtGoal.Text & "', period = '" & DateTimePicker1.Value.ToShortDateString & "' where MeasureName = '" & ic(txtMeasureName.Text) & "'"
+            Dim strSQL As String = "update metricGoals set goal = '" & CDec(txtGoal.Text).ToString(Globalization.CultureInfo.InvariantCulture) & "', period = '" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "' where MeasureName = '" & ic(txtMeasureName.Text) & "'"
             ExecuteNonQuerySql_inMSSQL(strSQL, strCYTEZADsn, True)
             buildMetricList()
             InitForm()
