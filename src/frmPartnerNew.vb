@@ -31,19 +31,18 @@ Public Class frmPartnerNew
 
             cdt = getDatabaseRecordsSQL(modSQLFunctions.License.strLicenseServerdsn, strsql)
 
+            ' DataSource is cleared first because Items cannot be cleared while the combo box
+            ' is bound.
+            cboCustomer.DataSource = Nothing
+            cboCustomer.Items.Clear()
             If cdt.Rows.Count <> 0 Then
-                ' DataSource is cleared first because Items cannot be cleared while the combo box
-                ' is bound.
-                cboCustomer.DataSource = Nothing
-                cboCustomer.Items.Clear()
                 cboCustomer.DataSource = cdt
                 cboCustomer.ValueMember = "customerid"
                 cboCustomer.DisplayMember = "CompanyName"
+                cboCustomer.SelectedIndex = 0
             Else
                 UpdateStatus("No Authorized Companies Found", "Red")
             End If
-
-            cboCustomer.SelectedIndex = 0
 
         Catch ex As Exception
             writeOutToLog(ex, True, strsql)
@@ -74,9 +73,8 @@ Public Class frmPartnerNew
 
             ' The picture is re-encoded as JPEG whatever its source format was.
             PictureBox1.Image.Save(msImage, System.Drawing.Imaging.ImageFormat.Jpeg)
-            ' GetBuffer returns the stream's internal array, whose length can exceed the bytes
-            ' written; lTotalSize keeps the written count.
-            bImagedata = msImage.GetBuffer
+            ' ToArray copies only the bytes written; lTotalSize keeps the written count.
+            bImagedata = msImage.ToArray
             lTotalSize = msImage.Length
             msImage.Close()
 
