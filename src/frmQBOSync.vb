@@ -46,14 +46,14 @@ Public Class frmQBOSync
         lblGUID.Text = _realmID
 
         Dim dtPrevMonth As Date = DateAdd(DateInterval.Month, -1, Now())
-        ' The date string is built month-day-year and parsed with CDate, so the result depends on
+        ' The first of the current month is built from its parts, so the result does not depend on
         ' the current culture's date order.
-        Dim dtBeginMonth As Date = CDate(DatePart(DateInterval.Month, Now()) & "-01" & "-" & DatePart(DateInterval.Year, Now()))
+        Dim dtBeginMonth As Date = New Date(Now().Year, Now().Month, 1)
 
         ' The default range is the whole previous month: its first day through the day before the
         ' first of this month. In January, DateAdd moves the start into December of the prior
         ' year.
-        dtfrom.Text = DatePart(DateInterval.Month, dtPrevMonth) & "/01" & "/" & DatePart(DateInterval.Year, dtPrevMonth)
+        dtfrom.Text = New Date(dtPrevMonth.Year, dtPrevMonth.Month, 1).ToShortDateString()
         dtto.Text = DateAdd(DateInterval.Day, -1, dtBeginMonth)
         ' Upload stays disabled when either the partner cloud name or the server type is empty.
         If lblCloud.Text = "" Or lblServerType.Text = "" Then
@@ -179,6 +179,8 @@ Public Class frmQBOSync
                                     Exit Sub
 
                                 End If
+                            Else
+                                Throw New Exception("General ledger data was not loaded")
                             End If
                             UpdateStatus("The Data Successfully updated")
 
@@ -191,6 +193,10 @@ Public Class frmQBOSync
 
                     Catch ex As Exception
                         writeOutToLog("There was an error updating QuickBooks Online information. If this persists contact support ", True)
+                        If Not lMultistepStatus.IsDisposed Then
+                            lMultistepStatus.Close()
+                            lMultistepStatus.Dispose()
+                        End If
 
                     End Try
                 End If
@@ -214,8 +220,9 @@ Public Class frmQBOSync
     '     Returns the legal name of the company (for business transactions use CompanyName.)
     Public Function GetCompanyInformation(_authTicketInfo As QBOnlineHelper.AuthTicketInfo) As String
 
-        ' Failures are shown in a message box and not rethrown, so the caller moves on to the next
-        ' step. The return value is the form's CompanyName property, not data read from QBO.
+        ' Failures are shown in a message box and not rethrown; the function then returns
+        ' "NoCompanyDataReturned" so the caller stops. Otherwise the return value is the form's
+        ' CompanyName property, not data read from QBO.
         Try
             If Not String.IsNullOrEmpty(qboConnection.ClientID) Then
                 Dim qboReportsHelper As New QBOnlineHelper(qboConnection.ClientID, qboConnection.ClientSecret,
@@ -243,7 +250,7 @@ Public Class frmQBOSync
         Catch ex As Exception
             MessageBox.Show("There was an error accessing QuickBooks Online " & vbCrLf & vbCrLf & ex.Message,
                             "File Selection", MessageBoxButtons.OK)
-
+            Return "NoCompanyDataReturned"
         End Try
 
         Return Me.CompanyName
@@ -328,9 +335,11 @@ Public Class frmQBOSync
                 End If
 
             Catch ex As Exception
-                ' Errors while parsing or saving are kept only in gErr. The caller marks Step 3
-                ' complete regardless.
+                ' Errors while parsing or saving are logged and rethrown, so the caller does not
+                ' mark Step 3 complete.
                 Dim gErr = ex.Message
+                writeOutToLog(ex)
+                Throw
             End Try
         End If
 
@@ -362,7 +371,7 @@ Public Class frmQBOSync
                           endDate.ToShortDateString() & " starting at " & Now().ToShortTimeString())
 
             ' Errors are logged and rethrown to the caller's Catch.
-            If GetGeneralLedgerData(_authTicketInfo, startDate.ToShortDateString(), endDate.ToShortDateString(), mMultistepStatus) Then
+            If GetGeneralLedgerData(_authTicketInfo, startDate.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture), endDate.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture), mMultistepStatus) Then
                 ' write to the log
                 writeOutToLog("Extract Quickbooks transactions finished at " & Now.ToLongTimeString())
                 UpdateStatus("Completed General Ledger update")
@@ -600,13 +609,15 @@ Public Class frmQBOSync
                             ' The header row's own summary should read "Total for <account>"; for
                             ' a header "Checking" that is "Total for Checking". If it does not,
                             ' the inner rows are searched for it, and if none matches, the last
-                            ' inner row's summary is used.
+                            ' inner summary found is used.
                             If _summaryString <> firstSummaryString Then
                                 ' try another row to find the summary we need, there should be an associated line below
                                 ' get the inner rows and loop again
                                 Dim innerRows() As Row = CType(GetRowProperty(row, ItemsChoiceType1.Rows), Rows).Row
                                 For rIndex = 0 To innerRows.Length - 1
-                                    summary = CType(GetRowProperty(innerRows(rIndex), ItemsChoiceType1.Summary), Summary)
+                                    Dim innerSummary As Summary = CType(GetRowProperty(innerRows(rIndex), ItemsChoiceType1.Summary), Summary)
+                                    If innerSummary Is Nothing Then Continue For
+                                    summary = innerSummary
                                     _summaryString = summary.ColData(0).value
                                     If _summaryString = firstSummaryString Then
                                         Exit For
@@ -614,7 +625,7 @@ Public Class frmQBOSync
                                 Next
                             End If
 
-                            Dim summaryBalance As String = GetColumnValue("Amount", summary.ColData)
+                            Dim summaryBalance As String = If(summary Is Nothing, Nothing, GetColumnValue("Amount", summary.ColData))
 
                             If Decimal.TryParse(summaryBalance, _summaryBalance) Then
                                 ' Only the first summary seen for a ledger id is kept; later ones
@@ -670,7 +681,7 @@ Public Class frmQBOSync
                 Next
             Catch ex As Exception
                 writeOutToLog(ex)
-
+                Throw
             End Try
         End If
 
@@ -813,6 +824,7 @@ Public Class frmQBOSync
             Catch ex As Exception
                 MessageBox.Show("There was an error accessing QuickBooks Online " & vbCrLf & vbCrLf & ex.Message,
                                 "File Selection", MessageBoxButtons.OK)
+                Exit Sub
             End Try
         End If
 
