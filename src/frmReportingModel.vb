@@ -67,6 +67,9 @@ Public Class frmReportingModel
             UpdateStatus("Source File Loaded")
         Catch ex As Exception
             writeOutToLog(ex)
+            tvMapping.EndUpdate()
+            Me.Cursor = Cursors.Arrow
+            UpdateStatus("Sorry we had an issue loading the mapping tree", "Red")
         End Try
 
     End Sub
@@ -190,9 +193,9 @@ Public Class frmReportingModel
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        ' If the input box is cancelled it returns an empty string, and the item is still added
-        ' with empty text.
+        ' If the input box is cancelled it returns an empty string, and no item is added.
         Dim strnodename As String = InputBox("Name of new category")
+        If strnodename = "" Then Exit Sub
         ' Each new item gets a GUID as its Name, so it can be saved and found by key like the
         ' loaded nodes.
         Dim strnodekey As String = Guid.NewGuid.ToString
@@ -273,6 +276,7 @@ Public Class frmReportingModel
             ' Each node's errors are caught here with the failing SQL, so one bad row does not
             ' stop the rest of the traversal.
             writeOutToLog(ex, True, strsql)
+            UpdateStatus("Sorry we had an issue saving the reporting model", "Red")
         End Try
 
     End Sub
@@ -297,12 +301,14 @@ Public Class frmReportingModel
                     Dim apath As String = CYTEZAMgmt.loadFiletoLocalDb(l_OpenFileDialog1, "RDEF")
                     ' A non-empty result from loadFiletoLocalDb means the load failed.
                     If apath <> "" Then
+                        Me.Cursor = Cursors.Arrow
                         UpdateStatus("Sorry we had an issue loading the xml file to local tables", "Red")
                         Exit Sub
                     Else
 
                     End If
                     If strError <> "" Then
+                        Me.Cursor = Cursors.Arrow
                         UpdateStatus(strError, "Red")
                         Exit Sub
                     End If
