@@ -96,8 +96,8 @@ Public Class frmRollup
                 ' A mapping saved earlier is loaded first, so its accounts already have rows and
                 ' keep their chosen numbers instead of getting blank ones. The name is the model
                 ' name plus the active GUID, the same pattern btnSave_Click writes.
-                If My.Computer.FileSystem.FileExists(My.Application.Log.DefaultFileLogWriter.CustomLocation & "\" & strXmlFile) Then
-                    sResponse = loadXMLFiletoTempDB(My.Application.Log.DefaultFileLogWriter.CustomLocation & "\" & strXmlFile, "StandardCOAMapping", "default")
+                If My.Computer.FileSystem.FileExists(strRoamPath & "\" & strXmlFile) Then
+                    sResponse = loadXMLFiletoTempDB(strRoamPath & "\" & strXmlFile, "StandardCOAMapping", "default")
                 End If
                 ' Adds a mapping row with an empty StandardAccountNum for each account of this
                 ' company file that has none for the selected model. The outer join with "is null"
@@ -118,6 +118,7 @@ Public Class frmRollup
                                         "' and " &
                                         " ActivefileGUID='" & getActiveGuid() & "'", My.Settings.dsTmpFile)
                 Me.Cursor = Cursors.WaitCursor
+                dgValues.Rows.Clear()
                 If dt.Rows.Count > 0 Then
 
                     ' Rows(iRow) points at the row just added only when the grid was empty before
@@ -144,6 +145,7 @@ Public Class frmRollup
                 dgValues.Columns("Balance").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 Me.Cursor = Cursors.Arrow
             Catch ex As Exception
+                Me.Cursor = Cursors.Arrow
                 writeOutToLog(ex, False)
                 MsgBox("Error On Save: " & ex.Message, MsgBoxStyle.Critical)
             End Try
