@@ -159,6 +159,9 @@ Public Class frmSQLServers
                 Security = New SecurityManagement()
                 txtPassword1.Text = Security.DecryptData(dgServers.Rows(dgServers.CurrentRow.Index).Cells("Password").Value.ToString)
                 origpWord = txtPassword1.Text
+            Else
+                txtPassword1.Text = ""
+                origpWord = ""
             End If
 
             strPartnerid_Orig = dgServers.Rows(dgServers.CurrentRow.Index).Cells("PartnerId").Value.ToString
@@ -402,6 +405,7 @@ Public Class frmSQLServers
 
             If ExecuteNonQuerySql_inMSSQL(strSQL, License.strLicenseServerdsn, True) <> 0 Then
                 UpdateStatus("Sorry we seem to be having an issue updating your server changes", "")
+                Exit Sub
             End If
             btnCancel_Click(sender, e)
             buildform()
