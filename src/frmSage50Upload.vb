@@ -94,8 +94,8 @@ Public Class frmSage50Upload
             Dim lStartDate As Date
             Dim lEndDate As Date
             Dim lSageEndDate As Date
-            lStartDate = CDate(dtpFrom.Text.ToString)
-            lEndDate = CDate(dtpTo.Text.ToString)
+            lStartDate = dtpFrom.Value.Date
+            lEndDate = dtpTo.Value.Date
             Dim ldatDefaultMaxDate As Date
             Dim lblnDone As Boolean = False
 
@@ -113,18 +113,26 @@ Public Class frmSage50Upload
 
             If LoadSageAcctToLocal(dt, _ActivefileGUID, lMultistepStatus) <> 0 Then
                 Me.Cursor = Cursors.Arrow
+                If lMultistepStatus.getIsCanceled = True Then
+                    UpdateStatus("Process Cancelled by user...")
+                Else
+                    UpdateStatus("Error Loading ChartofAccounts - Contact Support", "Red")
+                End If
+                lMultistepStatus.Dispose()
                 Exit Sub
             End If
             lMultistepStatus.UpdateStepstatus("Retrieving COA", "Complete")
             lMultistepStatus.Refresh()
 
-            If UpdateDestinationdb(lMultistepStatus, "COA") <> 0 Then
+            Dim lCoaResult As Integer = UpdateDestinationdb(lMultistepStatus, "COA")
+            If lCoaResult <> 0 Then
+                If lCoaResult = -2 AndAlso lMultistepStatus.IsDisposed Then Exit Sub
                 UpdateStatus("Error Loading ChartofAccounts - Contact Support", "Red")
                 lMultistepStatus.Dispose()
                 Exit Sub
             End If
-            lStartDate = CDate(dtpFrom.Text.ToString)
-            ldatDefaultMaxDate = DateAdd("d", -1, (DateAdd("m", 1, (DatePart("m", lStartDate) & "/01/" & DatePart("yyyy", lStartDate)))))
+            lStartDate = dtpFrom.Value.Date
+            ldatDefaultMaxDate = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(lStartDate), Month(lStartDate), 1)))
             lSageEndDate = lEndDate
 
 
@@ -147,8 +155,10 @@ Public Class frmSage50Upload
                 lMultistepStatus.UpdateStepstatus("Extract Sage transactions - " & FormatDateTime(lStartDate, 2).ToString & " : " & FormatDateTime(lSageEndDate, 2).ToString, "Complete")
                 lMultistepStatus.Refresh()
                 writeOutToLog("Pushing data to repository for dates: " & lStartDate & " to " & lSageEndDate)
-                If UpdateDestinationdb(lMultistepStatus, "GLData", lStartDate, lSageEndDate) <> 0 Then
+                Dim lPushResult As Integer = UpdateDestinationdb(lMultistepStatus, "GLData", lStartDate, lSageEndDate)
+                If lPushResult <> 0 Then
                     okToRunTransformation = False
+                    If lPushResult = -2 AndAlso lMultistepStatus.IsDisposed Then Exit Sub
                     UpdateStatus("Error Loading General Ledger for " & FormatDateTime(lStartDate, 2).ToString & " : " & FormatDateTime(lSageEndDate, 2).ToString & " - Contact Support", "Red")
                     lMultistepStatus.Dispose()
                     Exit Sub
@@ -163,7 +173,7 @@ Public Class frmSage50Upload
                 If lStartDate > lEndDate Then
                     lblnDone = True
                 Else
-                    lSageEndDate = CDate(getEndDate("MONTH", lStartDate))
+                    lSageEndDate = DateAdd("d", -1, DateAdd("m", 1, lStartDate))
 
                     If lSageEndDate > lEndDate Then
                         lSageEndDate = lEndDate
@@ -190,6 +200,7 @@ Public Class frmSage50Upload
         Catch ex As Exception
             Me.Cursor = Cursors.Arrow
             writeOutToLog(ex, True, "Error Retrieving data from Sage")
+            lMultistepStatus.Dispose()
         End Try
 
     End Sub
@@ -199,7 +210,7 @@ Public Class frmSage50Upload
         Dim lEndDate As Date
         Dim lSageEndDate As Date
         Dim ldatDefaultMaxDate As Date
-        lEndDate = CDate(dtpTo.Text.ToString)
+        lEndDate = dtpTo.Value.Date
         Dim lblnDone As Boolean = False
 
         Try
@@ -207,16 +218,16 @@ Public Class frmSage50Upload
                 lMultistepStatus = New frmMultiStepStatus
             End If
             lMultistepStatus.AddStep("Retrieving COA")
-            lStartDate = CDate(dtpFrom.Text.ToString)
+            lStartDate = dtpFrom.Value.Date
             Do Until lblnDone = True
 
-                ldatDefaultMaxDate = DateAdd("d", -1, (DateAdd("m", 1, (DatePart("m", lStartDate) & "/01/" & DatePart("yyyy", lStartDate)))))
+                ldatDefaultMaxDate = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(lStartDate), Month(lStartDate), 1)))
                 If ldatDefaultMaxDate >= lEndDate Then
                     lSageEndDate = lEndDate
                     lblnDone = True
                     lMultistepStatus.AddStep("Extract Sage transactions - " & FormatDateTime(lStartDate, 2).ToString & " : " & FormatDateTime(lSageEndDate, 2).ToString)
                 Else
-                    lSageEndDate = DateAdd("d", -1, (DateAdd("m", 1, (DatePart("m", lStartDate) & "/01/" & DatePart("yyyy", lStartDate)))))
+                    lSageEndDate = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(lStartDate), Month(lStartDate), 1)))
                     lMultistepStatus.AddStep("Extract Sage transactions - " & FormatDateTime(lStartDate, 2).ToString & " : " & FormatDateTime(lSageEndDate, 2).ToString)
 
                     lStartDate = DateAdd("d", 1, ldatDefaultMaxDate)
@@ -328,9 +339,11 @@ Public Class frmSage50Upload
                 End If
             Next
         Catch ainv As ApplicationException
-            writeOutToLog(ainv.Message.ToString, True, Warningtype.Warning)
+            writeOutToLog(ainv.Message.ToString, False, Warningtype.Warning)
+            Throw
         Catch ex As Exception
-            writeOutToLog(ex.Message.ToString, True)
+            writeOutToLog(ex.Message.ToString, False)
+            Throw
         End Try
     End Sub
 
