@@ -163,6 +163,7 @@ Public Class frmSelectValue
             writeOutToLog("Model Ver   : " & iSelectedModelVersion)
             writeOutToLog("####### END MODEL ######## ")
             writeOutToLog(" ")
+            isCanceled = False
             Me.Close()
         Catch ex As Exception
             writeOutToLog(ex, True, "Error in : btnSelect_Click - No Grid Value Selected")
