@@ -87,6 +87,7 @@ Public Class frmServers
         ' Cells(0) to Cells(6) are read by position. They rely on BuildServers adding DSNName,
         ' Server, ServerType, Port, Database, UserName and isTrusted in that order, after
         ' buildform has cleared the designer's Servername column.
+        If dgServers.CurrentRow Is Nothing Then Exit Sub
         txtDSNName.Text = dgServers.Rows(dgServers.CurrentRow.Index).Cells(0).Value.ToString
         txtServer.Text = dgServers.Rows(dgServers.CurrentRow.Index).Cells(1).Value.ToString
         cboServerType.SelectedValue = dgServers.Rows(dgServers.CurrentRow.Index).Cells(2).Value.ToString
@@ -96,9 +97,7 @@ Public Class frmServers
 
         ' isTrusted is stored as the text of a Boolean, "True" or "False", because the insert
         ' concatenates ckTrusted.Checked. Only the exact text "True" ticks the box.
-        If dgServers.Rows(dgServers.CurrentRow.Index).Cells(6).Value.ToString = "True" Then
-            ckTrusted.Checked = True
-        End If
+        ckTrusted.Checked = (dgServers.Rows(dgServers.CurrentRow.Index).Cells(6).Value.ToString = "True")
         strOrigdb = dgServers.Rows(dgServers.CurrentRow.Index).Cells(4).Value.ToString
         strOrigServer = dgServers.Rows(dgServers.CurrentRow.Index).Cells(1).Value.ToString
 
@@ -255,8 +254,11 @@ Public Class frmServers
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
         Try
 
-            ExecuteNonQuerySql_inVistaDB("update tblServers set servername = '" & ic(txtServer.Text.Trim) & "', port = '" &
-                                         ic(txtPort.Text.Trim) & "', defaultdatabase = '" & ic(txtDB.Text.Trim) & "',  username='" & ic(txtUserName.Text.Trim) & "', servertype='" & cboServerType.SelectedValue & "', isTrusted = " & ckTrusted.Checked & " where dsnName  = '" & ic(txtDSNName.Text) & "'", My.Settings.dsInformationWarehouse)
+            If ExecuteNonQuerySql_inVistaDB("update tblServers set servername = '" & ic(txtServer.Text.Trim) & "', port = '" &
+                                         ic(txtPort.Text.Trim) & "', defaultdatabase = '" & ic(txtDB.Text.Trim) & "',  username='" & ic(txtUserName.Text.Trim) & "', servertype='" & cboServerType.SelectedValue & "', isTrusted = " & ckTrusted.Checked & " where dsnName  = '" & ic(txtDSNName.Text) & "'", My.Settings.dsInformationWarehouse) <> 0 Then
+                UpdateStatus("Error: Unable to Update Server Entered.", "Red")
+                Exit Sub
+            End If
 
 
             btnCancel_Click(sender, e)
