@@ -90,10 +90,10 @@ Public Class frmValidation
         If UCase(getSelectedValidation()) = "TBL_VALUES" Then
             ' validationName is stored from the combo text, not the lookup value, because
             ' BuildForm filters rows by that text.
-            strSql = "insert into TBL_VALUES (validationName, valueQB, valueDCL, valuedesc) values('" & ic(getSelectedText()) & "','" & ic(txtValueQB.Text) & "','" & ic(txtValueDCL.Text) & "','" & ic(txtDesc.Text) & "')"
+            strSql = "insert into TBL_VALUES (validationName, valueQB, valueDCL, valuedesc) values('" & getSelectedText() & "','" & ic(txtValueQB.Text) & "','" & ic(txtValueDCL.Text) & "','" & ic(txtDesc.Text) & "')"
 
         Else
-            strSql = "insert into TBL_VALUEPAIRS (validationName, value1, value2, valuedesc) values('" & ic(getSelectedText()) & "','" & ic(txtValueQB.Text) & "','" & ic(txtValueDCL.Text) & "','" & ic(txtDesc.Text) & "')"
+            strSql = "insert into TBL_VALUEPAIRS (validationName, value1, value2, valuedesc) values('" & getSelectedText() & "','" & ic(txtValueQB.Text) & "','" & ic(txtValueDCL.Text) & "','" & ic(txtDesc.Text) & "')"
         End If
 
         Try
@@ -245,7 +245,7 @@ Public Class frmValidation
         End If
 
         vSelectedValidation = cboValidations.SelectedValue.ToString
-        strTabletoValidate = getValidationTable(vSelectedValidation)
+        strTabletoValidate = getValidationTable(cboValidations.Text)
         Dim dt As DataTable
         Dim dr As DataRow
         Dim vCtr As Integer = 0
@@ -337,10 +337,10 @@ Public Class frmValidation
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Me.OpenFileDialog1.ShowDialog()
-            ' The dialog result is not checked; a cancel is detected only by FileName still
+            Dim dlgResult As System.Windows.Forms.DialogResult = Me.OpenFileDialog1.ShowDialog()
+            ' A cancel is detected from the dialog result, or by FileName still
             ' holding the default set in InitializeComponent.
-            If OpenFileDialog1.FileName = "OpenFileDialog1" Then
+            If dlgResult <> System.Windows.Forms.DialogResult.OK OrElse OpenFileDialog1.FileName = "OpenFileDialog1" Then
                 MsgBox("Please select a File to be loaded", MsgBoxStyle.Information)
 
                 Exit Sub
@@ -363,8 +363,6 @@ Public Class frmValidation
 
         Catch ex As Exception
             writeOutToLog(ex, True, "Unable to open  database! Check to ensure you have permissions to the C:\ProgramData\BrameVel\ directory")
-            ' After logging, the exception is rethrown out of the click handler.
-            Throw
         End Try
     End Sub
 
