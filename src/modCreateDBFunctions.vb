@@ -29,6 +29,8 @@ Module modCreateDBFunctions
             'extract usef section from connection string
             strDatabaseName = Mid(My.MySettings.Default.dsInformationWarehouse, 13, 46)
             Dim fs As IO.FileStream = IO.File.Create(strDatabaseName & "permissionstest.txt")
+            fs.Close()
+            IO.File.Delete(strDatabaseName & "permissionstest.txt")
         Catch ex As Exception
             ' Any failure here ends the whole application with End, before any database work
             ' starts.
@@ -231,6 +233,9 @@ Module modCreateDBFunctions
             ' The first failing procedure stops the rest. The error is logged but not rethrown, so
             ' CreateTempDataBase still loads the temp data.
             writeOutToLog(ex, True, "Critical Error - unable to create Stored Proc in Temp DB")
+        Finally
+            db.Close()
+            db.Dispose()
         End Try
 
     End Sub
