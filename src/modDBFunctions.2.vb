@@ -77,6 +77,7 @@ Partial Module modDBFunctions
 
         Catch ex As Exception
             writeOutToLog(ex, False, Sqltxt & sqlval)
+            Throw
         End Try
     End Sub
 
@@ -106,6 +107,7 @@ Partial Module modDBFunctions
 
         Catch vdbEx As VistaDB.Diagnostic.VistaDBException
             writeOutToLog(vdbEx, True)
+            Throw
         Finally
             cn.Close()
             cn.Dispose()
@@ -169,6 +171,7 @@ Partial Module modDBFunctions
             End Try
         Catch ex As Exception
             writeOutToLog(ex, True, sqltxt & SqlVal)
+            Throw
         End Try
 
     End Sub
@@ -291,28 +294,29 @@ Partial Module modDBFunctions
 
 
         Try
-            Dim sqlcn As New OdbcConnection(strConnection)
-            Dim sqlcmd As New OdbcCommand(strSql, sqlcn)
-            Dim drs As OdbcDataReader
-            Dim bConnected = False
+            Using sqlcn As New OdbcConnection(strConnection)
+                Dim sqlcmd As New OdbcCommand(strSql, sqlcn)
+                Dim bConnected = False
 
-            sqlcn.Open()
-            drs = sqlcmd.ExecuteReader
+                sqlcn.Open()
+                Using drs As OdbcDataReader = sqlcmd.ExecuteReader
 
-            While drs.Read()
-                If drs.HasRows And bConnected = False Then
-                    writeOutToLog("Successfully opened " & dbToVerify & " using " & strConnection)
-                    bConnected = True
-                    Return True
-                Else
-                    sqlcn.Close()
-                    sqlcn.Dispose()
-                    Return False
-                End If
+                    While drs.Read()
+                        If drs.HasRows And bConnected = False Then
+                            writeOutToLog("Successfully opened " & dbToVerify & " using " & strConnection)
+                            bConnected = True
+                            Exit While
+                        Else
+                            sqlcn.Close()
+                            sqlcn.Dispose()
+                            Return False
+                        End If
 
-            End While
-            sqlcn.Close()
-            sqlcn.Dispose()
+                    End While
+                End Using
+                sqlcn.Close()
+                sqlcn.Dispose()
+            End Using
         Catch ex As Exception
             If UCase(dbToVerify) <> UCase("qodbc") Then
                 writeOutToLog(ex)
@@ -325,7 +329,7 @@ Partial Module modDBFunctions
         If strTestSql IsNot Nothing Then
             If strTestSql <> "NA" Then
                 Try
-                    Dim sqlcn As New OdbcConnection(strConnection)
+                    Using sqlcn As New OdbcConnection(strConnection)
 
                     sqlcn.Open()
                     Dim sqlcmd As New OdbcCommand(strTestSql, sqlcn)
@@ -343,6 +347,7 @@ Partial Module modDBFunctions
                     End While
                     sqlcn.Close()
                     sqlcn.Dispose()
+                    End Using
 
                 Catch ex As Exception
                     writeOutToLog(ex)
