@@ -114,9 +114,10 @@ Partial Friend Module modDBFunctions
         Dim SecondPart As String = ""
         Dim strConnection As String = "Server=tcp: sqlserver.example, 1433;Database=mySampleDatabase;Uid=appuser;Pwd=<password>;Encrypt=yes;TrustServerCertificate=no;Connection Timeout=30;"
 
+        Dim vcon As New VistaDB.Provider.VistaDBConnection
+        vcon.ConnectionString = strTempdbDatasourceName
+
         Try
-            Dim vcon As New VistaDB.Provider.VistaDBConnection
-            vcon.ConnectionString = strTempdbDatasourceName
 
             strQuery = "Select * from tblVendors"
             dt = getDatabaseRecords(strQuery, My.Settings.dsInformationWarehouse)
@@ -126,7 +127,7 @@ Partial Friend Module modDBFunctions
             strQuery = ""
             If WhereTo = "SQL" Then
                 Dim cmd As SqlCommand
-                Dim sqlCon As New SqlConnection(strConnection)
+                Using sqlCon As New SqlConnection(strConnection)
                 cmd = sqlCon.CreateCommand
                 ' The delete runs before any insert. The inserts are separate commands, so a
                 ' failure partway leaves only the rows inserted so far.
@@ -136,6 +137,7 @@ Partial Friend Module modDBFunctions
                 cmd.ExecuteReader()
                 sqlCon.Close()
                 sqlCon.Dispose()
+                End Using
             ElseIf WhereTo = "VISTA" Then
                 ExecuteSqlinTempDB("Delete from tblVendors", "default")
 
@@ -146,7 +148,7 @@ Partial Friend Module modDBFunctions
                 If WhereTo = "SQL" Then
                     Dim cmd As SqlCommand
                     ' Each row opens and disposes its own SQL connection.
-                    Dim sqlCon As New SqlConnection(strConnection)
+                    Using sqlCon As New SqlConnection(strConnection)
                     cmd = sqlCon.CreateCommand
                     cmd.CommandText = strQuery & SecondPart
                     ' ToString turns DBNull into an empty string, so null vendor fields arrive as
@@ -158,6 +160,7 @@ Partial Friend Module modDBFunctions
                     cmd.ExecuteReader()
                     sqlCon.Close()
                     sqlCon.Dispose()
+                    End Using
                 ElseIf WhereTo = "VISTA" Then
 
                     Using cmd As New VistaDB.Provider.VistaDBCommand()
@@ -169,7 +172,6 @@ Partial Friend Module modDBFunctions
                         cmd.ExecuteNonQuery() 'execute your insertion query to database
 
                         vcon.Close()
-                        vcon.Dispose()
 
                     End Using
 
@@ -184,6 +186,9 @@ Partial Friend Module modDBFunctions
             ' Errors are logged and swallowed. The caller gets no exception, and the success
             ' message is skipped.
             writeOutToLog(ex, False, strQuery & SecondPart)
+        Finally
+            vcon.Close()
+            vcon.Dispose()
         End Try
     End Sub
 
@@ -263,7 +268,6 @@ Partial Friend Module modDBFunctions
                     cmd.ExecuteNonQuery() 'execute your insertion query to database
 
                     vcon.Close()
-                    vcon.Dispose()
                 End Using
 
             Next
