@@ -59,9 +59,10 @@ Partial Module modDBFunctions
                 Throw
             End Try
         Catch ex As Exception
-            ' This outer handler logs and does not rethrow, so callers carry on as if the copy had
-            ' finished. The inner handler has already logged the same failure once.
+            ' This outer handler logs and rethrows, so callers see that the copy did not
+            ' finish. The inner handler has already logged the same failure once.
             writeOutToLog(ex, False, sSQL & sValues)
+            Throw
         End Try
     End Sub
 
@@ -104,7 +105,6 @@ Partial Module modDBFunctions
                     addInsertParameters(cmd, rowValues)
                     cmd.ExecuteNonQuery()
                     dbConn.Close()
-                    dbConn.Dispose()
                 End Using
 
             Next
@@ -148,7 +148,6 @@ Partial Module modDBFunctions
                     addInsertParameters(cmd, rowValues)
                     cmd.ExecuteNonQuery()
                     dbConn.Close()
-                    dbConn.Dispose()
                 End Using
 
             Next
@@ -196,7 +195,6 @@ Partial Module modDBFunctions
                     addInsertParameters(cmd, rowValues)
                     cmd.ExecuteNonQuery()
                     dbConn.Close()
-                    dbConn.Dispose()
                 End Using
 
             Next
@@ -244,7 +242,6 @@ Partial Module modDBFunctions
                     addInsertParameters(cmd, rowValues)
                     cmd.ExecuteNonQuery()
                     dbConn.Close()
-                    dbConn.Dispose()
                 End Using
 
 
@@ -290,7 +287,6 @@ Partial Module modDBFunctions
                     addInsertParameters(cmd, rowValues)
                     cmd.ExecuteNonQuery()
                     dbConn.Close()
-                    dbConn.Dispose()
                 End Using
 
             Next
@@ -391,9 +387,10 @@ Partial Module modDBFunctions
                 Throw
             End Try
         Catch ex As Exception
-            ' This outer handler logs and does not rethrow, so a failed payroll copy does not
-            ' reach the caller.
+            ' This outer handler logs and rethrows, so a failed payroll copy reaches the
+            ' caller.
             writeOutToLog(ex, False, sSQL & sValues)
+            Throw
         End Try
 
 
