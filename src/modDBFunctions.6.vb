@@ -35,7 +35,6 @@ Partial Module modDBFunctions
                     cmdToExecute.CommandText = strExecuteText
                     cmdToExecute.ExecuteNonQuery()
                     cnnVistaDB.Close()
-                    cnnVistaDB.Dispose()
                 End Using
             Next
 
@@ -81,7 +80,6 @@ Partial Module modDBFunctions
                     cmdToExecute.CommandText = strExecuteText
                     cmdToExecute.ExecuteNonQuery()
                     cnnVistaDB.Close()
-                    cnnVistaDB.Dispose()
                 End Using
             Next
 
@@ -123,7 +121,6 @@ Partial Module modDBFunctions
                     cmdToExecute.CommandText = strExecuteText
                     cmdToExecute.ExecuteNonQuery()
                     cnnVistaDB.Close()
-                    cnnVistaDB.Dispose()
                 End Using
             Next
 
