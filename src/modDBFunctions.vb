@@ -129,7 +129,7 @@ Partial Module modDBFunctions
     '   19jun2008
     '*************************************************************************************************************************
     Public Sub ExecuteSqlInPermDB(ByVal sqlcmd As String, Optional ByVal showCnt As Boolean = False)
-        Dim sqlResult As Short
+        Dim sqlResult As Integer
         Dim myVistaDBConnection As New Provider.VistaDBConnection 'our data connection variable
         myVistaDBConnection.ConnectionString = My.Settings.dsInformationWarehouse
         Try
@@ -144,6 +144,9 @@ Partial Module modDBFunctions
         Catch ex As Exception
             writeOutToLog(ex)
             Throw
+        Finally
+            myVistaDBConnection.Close()
+            myVistaDBConnection.Dispose()
         End Try
     End Sub
     '*************************************************************************************************************************
@@ -291,6 +294,9 @@ Partial Module modDBFunctions
             ' Errors are shown and logged here, not rethrown, so callers must check for a non-zero
             ' result.
             ExecuteNonQuerySql_inVistaDB = -1
+        Finally
+            myVistaDBConnection.Close()
+            myVistaDBConnection.Dispose()
         End Try
     End Function
     Public Function ExecuteNonQuerySql_inMSSQL(ByVal strSQL As String, ByVal strdsn As String, Optional strShowError As Boolean = True) As Integer
@@ -394,7 +400,7 @@ Partial Module modDBFunctions
     ''' </summary>
     Public Function loadValidations(ByVal fname As String, Optional ByVal strtemptempdb As String = "default") As Integer
 
-        Dim src As XmlTextReader
+        Dim src As XmlTextReader = Nothing
         If strtemptempdb = "default" Then
             strTempdbDatasourceName = My.Settings.dsTmpFile
         Else
@@ -437,6 +443,7 @@ Partial Module modDBFunctions
                     writeOutToLog(x, True, "Critical Error - Loadvalidations: unable to initialize Temp data")
                     Return 98
                 Finally
+                    If src IsNot Nothing Then src.Dispose()
                     vBd.Close()
                     vBd.Dispose()
                 End Try
@@ -580,8 +587,9 @@ WHERE	OEMType = 'GLX'  and s.ServerType = N'Prod'
             End Try
         Catch ex As Exception
             writeOutToLog(ex, False, strSQL & params)
+            Throw
         End Try
-        ' This runs whether or not the update above succeeded.
+        ' This runs only after the update above succeeds.
         updateTmpTblFilesInUse("", "default")
     End Sub
 End Module
