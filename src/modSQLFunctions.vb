@@ -36,7 +36,7 @@ Module modSQLFunctions
         'Runs any SQL Command.
         'Saves detail errors to our error log
         Try
-            Dim lcn As New SqlConnection(connString)
+            Using lcn As New SqlConnection(connString)
             lcn.CreateCommand()
             Dim cmd As SqlCommand = lcn.CreateCommand
 
@@ -46,6 +46,7 @@ Module modSQLFunctions
 
             iReturnValuefromSQl = i
             runSQLCommand = False
+            End Using
 
         Catch ex As Exception
             writeOutToLog(ex, True, sqlStr)
@@ -260,13 +261,14 @@ Module modSQLFunctions
         'Acepts a string containing a SQL select statement and returns the records using a datatable
         Dim lDt As New DataTable
         Try
-            Dim lCn As New SqlConnection(connString)
+            Using lCn As New SqlConnection(connString)
             lCn.Open()
 
             Dim myAd As New SqlDataAdapter(sqlStr, lCn)
             myAd.Fill(lDt)
             lCn.Close()
             lCn.Dispose()
+            End Using
 
         Catch ex As Exception
             writeOutToLog(ex, False, sqlStr)
@@ -299,7 +301,7 @@ Module modSQLFunctions
     End Function
     Public Sub DeleteSQLRecords(ByVal connstring As String, ByVal strSql As String)
         Try
-            Dim lcn As New SqlConnection(connstring)
+            Using lcn As New SqlConnection(connstring)
             Dim cmd As SqlCommand = lcn.CreateCommand
 
             cmd.CommandText = strSql
@@ -307,6 +309,7 @@ Module modSQLFunctions
             cmd.ExecuteReader()
             lcn.Close()
             lcn.Dispose()
+            End Using
         Catch Ex As Exception
             writeOutToLog(Ex, False, strSql)
             Throw
@@ -472,6 +475,8 @@ Module modSQLFunctions
                         lstr = "Unexpected result from FilesInUse"
                     Case -2
                         lstr = "Invalid ModuleId Found"
+                    Case -3
+                        lstr = "Error saving Company details"
                     Case -99
                         lstr = "Error updating Company information"
                 End Select
@@ -494,7 +499,17 @@ Module modSQLFunctions
         Dim strSqlQBO As String = ""
         Try
 
-            Dim lcn As New SqlConnection(strDestinationdsn)
+            If strModuleId = "2" Then
+                ''check data available in FilesinUse
+                updateTmpTblFilesInUse("", "default")
+                strSql = "Select * From tblFilesInUse where ActiveFileGUID = '" & getActiveGuid() & "'"
+                lrequestedData = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
+
+                If lrequestedData.Rows.Count <> 1 Then
+                    Return -1
+                End If
+            End If
+            Using lcn As New SqlConnection(strDestinationdsn)
             Dim cmd As SqlCommand = lcn.CreateCommand
             strSql = "Delete from company where ActiveFileGUID = @ActiveFileGUID"
             cmd.CommandText = strSql
@@ -503,18 +518,10 @@ Module modSQLFunctions
             cmd.ExecuteReader()
             lcn.Close()
             lcn.Dispose()
+            End Using
             Dim lUpdate As Boolean = True
             Select Case strModuleId
                 Case "2"
-
-                    ''check data available in FilesinUse
-                    updateTmpTblFilesInUse("", "default")
-                    strSql = "Select * From tblFilesInUse where ActiveFileGUID = '" & getActiveGuid() & "'"
-                    lrequestedData = getDatabaseRecords(strSql, My.Settings.dsTmpFile)
-
-                    If lrequestedData.Rows.Count <> 1 Then
-                        Return -1
-                    End If
 
                     strSql = "INSERT INTO [dbo].[company] ([ActiveFileGUID],[CompanyName] ,[QBClosingDate] ,[IsUsingAccountNumbers], [IsRequiringAccounts] ,[IsUsingClassTracking] ,[IsUsingAuditTrail]  ,[ReportBasis],[ReportType],[QBCountry],[QBCurrency],[GuidType])"
                     strSqlQBO = " values ('" & ic(lrequestedData.Rows(0)("ActiveFileGUID").ToString) & "','" & ic(lrequestedData.Rows(0)("CompanyName").ToString) & "','" &
@@ -543,7 +550,7 @@ Module modSQLFunctions
 
             End Select
             If lUpdate = True Then
-                Dim lcn1 As New SqlConnection(strDestinationdsn)
+                Using lcn1 As New SqlConnection(strDestinationdsn)
                 Dim cmd1 As SqlCommand = lcn1.CreateCommand
                 strSql = strSql & strSqlQBO
                 cmd1.CommandText = strSql
@@ -552,6 +559,7 @@ Module modSQLFunctions
                 cmd1.ExecuteReader()
                 lcn1.Close()
                 lcn1.Dispose()
+                End Using
             End If
             Application.DoEvents()
             Return 0
@@ -703,7 +711,7 @@ Module modSQLFunctions
             lMultistepStatus.MyProgressBar.Step = 1
             lMultistepStatus.MyProgressBar.Maximum = lrequestedData.Rows.Count
             lMultistepStatus.lblMaximumRecord.Text = lrequestedData.Rows.Count
-            lMultistepStatus.MyProgressBar.Value = 1
+            lMultistepStatus.MyProgressBar.Value = If(lrequestedData.Rows.Count > 0, 1, 0)
             lMultistepStatus.Refresh()
 
             For Each rpt In lrequestedData.Rows
@@ -861,7 +869,7 @@ Module modSQLFunctions
             End If
             Dim bytes() As Byte = File.ReadAllBytes(strFile)
 
-            Dim sqlConn As New SqlConnection(lpartnerettings.errRepositoryConnectionString)
+            Using sqlConn As New SqlConnection(lpartnerettings.errRepositoryConnectionString)
 
             sqlConn.Open()
             Dim Command As SqlCommand
@@ -878,6 +886,7 @@ Module modSQLFunctions
             Command.Parameters.AddWithValue("@Product", "ElveNix").DbType = DbType.String
             Command.ExecuteNonQuery()
             sqlConn.Close()
+            End Using
             Return False
         Catch ex As Exception
             writeOutToLog(ex, True, "Unable To send files at this time")
@@ -900,7 +909,7 @@ Module modSQLFunctions
             strSql = ic(dt.Rows(0)("Modelname").ToString)
             '''then rebuild from scratch - only true for baseline models.
 
-            ExecuteNonQuerySql_inMSSQL("Delete from rollupdef where modelname = '" & strSql & "' and modelversion = '" & ic(dt.Rows(0)("Modelversion").ToString) & "'", strCYTEZARepositoryConnectionString, True)
+            ExecuteNonQuerySql_inMSSQL("Delete from rollupdef where modelname = '" & strSql & "' and modelversion = '" & ic(strIversion) & "'", strCYTEZARepositoryConnectionString, True)
 
             For Each lRow In dt.Rows
                 ExecuteNonQuerySql_inMSSQL("Insert into rollupdef " &
@@ -951,7 +960,7 @@ Module modSQLFunctions
 
             lMultistepStatus.MyProgressBar.Minimum = 0
             lMultistepStatus.lblDataType.Text = "Updating your accounts...."
-            lMultistepStatus.lblDataType.Visible = False
+            lMultistepStatus.lblDataType.Visible = True
             lMultistepStatus.MyProgressBar.Value = 1
             ' The cancel button is hidden for this stage.
             lMultistepStatus.btnCancel.Visible = False

@@ -123,5 +123,11 @@ Public Class DataLayerTests
         ' errors reach the caller; a server nobody answers on is -99
         Assert.Throws(Of Exception)(Function() ExecuteSqlScalar(strGlx, "Select count(*) from NoSuchTable"))
         Assert.Equal(-99, verifySQLConnection("Server=127.0.0.1,1;Database=x;Uid=a;Pwd=b;Connection Timeout=2;"))
+
+        ' a Desktop send refused because the file is not in use here keeps the company's row
+        UseNewLocalDatabases()
+        ExecuteNonQuery(strGlx, "Insert into company (ActiveFileGUID, CompanyName, GuidType) values (@g, 'Kept Co', 'F')", New List(Of SqlParameter) From {New SqlParameter("@g", "KEEP-1")})
+        Assert.Equal(-1, Update_CompanyInformationinDestination(strGlx, "2", "KEEP-1"))
+        Assert.Equal(1, getDatabaseRecordsSQL(strGlx, "Select * from company where ActiveFileGUID = 'KEEP-1'").Rows.Count)
     End Sub
 End Class
