@@ -291,7 +291,7 @@ Module modStandardFunctions
         Try
 
 
-            Dim sqlConnection1 As New SqlClient.SqlConnection(strErrRepository)
+            Using sqlConnection1 As New SqlClient.SqlConnection(strErrRepository)
 
             sqlConnection1.Open()
             Dim sqlStr As String = "select sentFiles from [tblErrors] where ErrId=@ErrId"
@@ -314,6 +314,7 @@ Module modStandardFunctions
             End Using
             sqlConnection1.Close()
             saveErrorFileToDisk = 0
+            End Using
 
         Catch ex As Exception
 
@@ -390,11 +391,12 @@ Module modStandardFunctions
 
 
             If Directory.Exists(sPath) Then
-                If My.Computer.FileSystem.FileExists(sFile) Then
+                If My.Computer.FileSystem.FileExists(strFullPath) Then
                     ' I will use this function when I create the export function, for now just overwrite
                     If MsgBox("That file exists, okay to overwrite?", MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                         Try
-                            My.Computer.FileSystem.DeleteFile(sFile)
+                            My.Computer.FileSystem.DeleteFile(strFullPath)
+                            OutputfilePathok = True
                         Catch ex As Exception
                             OutputfilePathok = False
                             Exit Function
@@ -525,10 +527,11 @@ Module modStandardFunctions
 
         ' Get a local File handle
         Dim _LocalFileHandle As System.IO.FileStream = _FileInfo.OpenRead()
+        Dim _RequestStream As System.IO.Stream = Nothing
         Try
 
             ' Get a Stream Handle
-            Dim _RequestStream As System.IO.Stream = _FtpWebRequest.GetRequestStream()
+            _RequestStream = _FtpWebRequest.GetRequestStream()
             ' Setup initial values needed before our file transfer
             Dim contentLength As Integer = _LocalFileHandle.Read(buff, 0, buffLength)
 
@@ -551,6 +554,11 @@ Module modStandardFunctions
 
         Catch ex As Exception
             'error hit on FTP connection
+            _LocalFileHandle.Dispose()
+            Try
+                If _RequestStream IsNot Nothing Then _RequestStream.Dispose()
+            Catch
+            End Try
             UploadFTPFile = -99
         End Try
 
@@ -714,14 +722,14 @@ Module modStandardFunctions
                 strtoProcess = strtoProcess & "," & Q(CStr(CDate(objIncoming.getvalue)))
 
             Else
-                strtoProcess = strtoProcess & "," & Q(CStr(objIncoming.Getvalue))
+                strtoProcess = strtoProcess & "," & Q(ic(CStr(objIncoming.Getvalue)))
 
 
             End If
 
         Catch
             ' On any failure, the literal 'err' is appended in place of the value.
-            strtoProcess = strtoProcess & Q("err")
+            strtoProcess = strtoProcess & "," & Q("err")
         End Try
     End Sub
 
@@ -748,6 +756,7 @@ Module modStandardFunctions
                 objHelp = New frmHelp
                 objHelp.SetHelpfield("pcInitializeQB")
                 objHelp.ShowDialog()
+                objHelp.Dispose()
             End If
         Catch ex As Exception
 
