@@ -110,7 +110,7 @@ Public Class frmReleaseNoteAdmin
         Try
             ' CInt throws on a list order that is not a number. The Catch below logs it and
             ' nothing is inserted.
-            Call ExecuteNonQuerySql_inMSSQL("Insert into tblReleaseNotes(Product,Version,ReleaseDate,listorder,note,DontShowUser) values('ElveNix','" & Replace(cboVersion.Text, "'", "''") & "','" & DateTimePicker1.Value.ToShortDateString & "'," & CInt(txtlistOrder.Text) & ",'" & ic(txtNote.Text) & "'," & numshow & ")", modSQLFunctions.License.strLicenseServerdsn, True)
+            Call ExecuteNonQuerySql_inMSSQL("Insert into tblReleaseNotes(Product,Version,ReleaseDate,listorder,note,DontShowUser) values('ElveNix','" & Replace(cboVersion.Text, "'", "''") & "','" & DateTimePicker1.Value.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "'," & CInt(txtlistOrder.Text) & ",'" & ic(txtNote.Text) & "'," & numshow & ")", modSQLFunctions.License.strLicenseServerdsn, True)
             ' Rebuilt so that a newly added version appears in the list.
             createVersionlist()
             initform()
