@@ -239,6 +239,7 @@ Public Class frmElveNixUpload
             Exit Sub
         Catch ex As Exception
             writeOutToLog(ex, True)
+            lMultistepStatus.Dispose()
         End Try
     End Sub
     Protected Sub SaveData(sender As Object, e As EventArgs)
