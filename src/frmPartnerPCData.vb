@@ -233,7 +233,7 @@ Public Class frmPartnerPCData
             Dim ms As New MemoryStream()
             PictureBox1.Image.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
 
-            Dim data As Byte() = ms.GetBuffer()
+            Dim data As Byte() = ms.ToArray()
             Dim fs As Double = ms.Length
 
             ms.Close()
@@ -247,7 +247,7 @@ Public Class frmPartnerPCData
 
             ExecuteNonQuery(License.strLicenseServerdsn, strsql, params)
 
-            Dim bm As Bitmap = New Bitmap(PictureBox1.Image)
+            Using bm As Bitmap = New Bitmap(PictureBox1.Image)
             Dim strImagePath As String = Path.Combine(My.Application.Log.DefaultFileLogWriter.CustomLocation, strImagename)
 
             If File.Exists(strImagePath) Then
@@ -268,7 +268,7 @@ Public Class frmPartnerPCData
                 writeOutToLog("Unable to determine Image Type to save to Disk")
             End If
 
-            bm.Dispose()
+            End Using
 
             Dim fstream As New FileStream(My.Application.Log.DefaultFileLogWriter.CustomLocation _
                             + "\" + strImagename, FileMode.Open, FileAccess.Read)
