@@ -169,9 +169,9 @@ Public Class frmPeerComparison
             ' last day of February. Run in January, both fall in December of the year before.
             Dim LastMonth As Date = DateAdd(DateInterval.Month, -1, Now)
 
-            Dim asofdate As Date = DatePart(DateInterval.Month, Now) & "-01-" & DatePart(DateInterval.Year, Now)
+            Dim asofdate As Date = New Date(Now.Year, Now.Month, 1)
 
-            dtfrom.Text = DatePart(DateInterval.Month, LastMonth) & "/01/" & DatePart(DateInterval.Year, LastMonth)
+            dtfrom.Text = New Date(LastMonth.Year, LastMonth.Month, 1).ToShortDateString()
             dtto.Text = DateAdd(DateInterval.Day, -1, asofdate)
 
 
@@ -385,7 +385,7 @@ Public Class frmPeerComparison
                 '       a. first blanking out the the month trans
                 '       b. loading the month trans
                 '       c. update the CompanyInformation to show a successful pull
-                sdtCurr = DateAdd("d", -1, DateAdd("m", 1, CStr(DatePart("m", sdtCopy) & "/01/" & DatePart("yyyy", sdtCopy))))
+                sdtCurr = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(sdtCopy), Month(sdtCopy), 1)))
                 ' sdtTrailingMonth is just the TO date. The second loop below uses it as the
                 ' last day to extract, so both loops must cut the range at the same month
                 ' ends.
@@ -395,7 +395,7 @@ Public Class frmPeerComparison
                     bisComplete = True
                     lMultistepStatus.AddStep("Extract Quickbooks transactions - " & FormatDateTime(sdtCopy, DateFormat.ShortDate).ToString & " : " & FormatDateTime(edtCurr, DateFormat.ShortDate).ToString)
                 Else
-                    edtCurr = DateAdd("d", -1, DateAdd("m", 1, CStr(DatePart("m", sdtCopy) & "/01/" & DatePart("yyyy", sdtCopy))))
+                    edtCurr = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(sdtCopy), Month(sdtCopy), 1)))
                     lMultistepStatus.AddStep("Extract Quickbooks transactions - " & FormatDateTime(sdtCopy, DateFormat.ShortDate).ToString & " : " & FormatDateTime(edtCurr, DateFormat.ShortDate).ToString)
                     sdtCopy = DateAdd("d", 1, sdtCurr)
 
@@ -443,7 +443,7 @@ Public Class frmPeerComparison
                 lMultistepStatus.Refresh()
 
                 sdtCopy = CDate(dtfrom.Text.ToString)
-                sdtCurr = DateAdd("d", -1, DateAdd("m", 1, CStr(DatePart("m", sdtCopy) & "/01/" & DatePart("yyyy", sdtCopy))))
+                sdtCurr = DateAdd("d", -1, DateAdd("m", 1, DateSerial(Year(sdtCopy), Month(sdtCopy), 1)))
 
                 ' The first chunk ends at the end of the FROM month or on the TO date,
                 ' whichever comes first.
@@ -503,7 +503,7 @@ Public Class frmPeerComparison
                         If sdtCopy > sdtTrailingMonth Then
                             bisComplete = True
                         Else
-                            edtCurr = CDate(getEndDate("MONTH", sdtCopy))
+                            edtCurr = DateAdd("d", -1, DateAdd("m", 1, sdtCopy))
 
                             If edtCurr > sdtTrailingMonth Then
                                 edtCurr = sdtTrailingMonth
@@ -805,7 +805,7 @@ Public Class frmPeerComparison
             actualData = getDatabaseRecords(sqllocThere, My.Settings.dsTmpFile)
             lMultistepStatus.MyProgressBar.Maximum = actualData.Rows.Count()
             lMultistepStatus.lblMaximumRecord.Text = actualData.Rows.Count()
-            lMultistepStatus.MyProgressBar.Value = 1
+            lMultistepStatus.MyProgressBar.Value = If(actualData.Rows.Count > 0, 1, 0)
             lMultistepStatus.Refresh()
             For Each sqlRow In actualData.Rows
 
