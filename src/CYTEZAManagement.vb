@@ -1123,7 +1123,7 @@ skipEnd:
             End If
             lMultistepStatus.MyProgressBar.Maximum = iRowCount
             lMultistepStatus.lblMaximumRecord.Text = iRowCount
-            lMultistepStatus.MyProgressBar.Value = 1
+            lMultistepStatus.MyProgressBar.Value = If(iRowCount > 0, 1, 0)
             lMultistepStatus.MyProgressBar.Step = 1
             lMultistepStatus.Refresh()
             For Each tRecord In tbl.Rows
