@@ -23,7 +23,6 @@ Partial Module modDBFunctions
                     Command.CommandText = strSQL1
                     Command.ExecuteNonQuery()
                     s.Close()
-                    s.Dispose()
                 End Using
             Next
         Catch ex As Exception
@@ -62,7 +61,6 @@ Partial Module modDBFunctions
                     Command.CommandText = strSQL1
                     Command.ExecuteNonQuery()
                     s.Close()
-                    s.Dispose()
                 End Using
             Next
         Catch ex As Exception
@@ -105,7 +103,6 @@ Partial Module modDBFunctions
                     Command.CommandText = strSQL1
                     Command.ExecuteNonQuery()
                     s.Close()
-                    s.Dispose()
                 End Using
             Next
         Catch ex As Exception
