@@ -787,7 +787,7 @@ Partial Class frmCYTEZA
         Me.SplitForm.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
-        ' frmCYTEZA_Activated (frmCytezaNewModel.2.vb) has no Handles clause; it shows the
+        ' frmCYTEZA_Activated (frmCYTEZA.ActivatedAndHelp.vb) has no Handles clause; it shows the
         ' new-model introduction once when the mapper first becomes active.
         AddHandler Me.Activated, AddressOf Me.frmCYTEZA_Activated
 
