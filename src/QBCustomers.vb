@@ -930,7 +930,6 @@ Public Class QBCustomers
     End Function
 
     Public Function AddCustomerfromFishbowl(trow As DataRow) As String
-        Dim oreturn As Boolean
         Try
 
 

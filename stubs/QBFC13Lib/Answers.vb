@@ -300,14 +300,6 @@ Namespace QBFC13Lib
         Public ReadOnly Property JobTypeRef As IQBBaseRef = Nd(Of IQBBaseRef)("JobTypeRef")
         Public ReadOnly Property Notes As QBStr = Str("Notes")
         Public ReadOnly Property DataExtRetList As QBList(Of IDataExtRet) = Ls(Of QBList(Of IDataExtRet))("DataExtRetList")
-
-        ' The program reads the answer of CustomerAdd as a list of one customer.
-        Public Function Count() As Integer
-            Return 1
-        End Function
-        Public Function GetAt(index As Integer) As ICustomerRet
-            Return Me
-        End Function
     End Class
     Public Class ICreditCardInfo : Inherits QBNode
         Public ReadOnly Property CreditCardNumber As QBStr = Str("CreditCardNumber")
