@@ -77,7 +77,7 @@ Public Class frmElveNixUpload
                 End If
                 Dim dtTable As DataTable
 
-                Dim lstr As String = System.IO.File.OpenText(strFileFullPath).ReadToEnd()
+                Dim lstr As String = System.IO.File.ReadAllText(strFileFullPath)
 
                 ' Lines end in CRLF or LF; CRLF is made LF first, so the text splits on line
                 ' feeds alone and no value keeps a carriage return.
@@ -319,7 +319,7 @@ Public Class frmElveNixUpload
                     ' {a""b, c}.
                     Do While String2Parse.Substring(foundQual, 1) = Qualifier
                         foundQual = InStr(foundQual + 2, String2Parse, Qualifier)
-                        If foundQual = String2Parse.Length Then Exit Do
+                        If foundQual = 0 Or foundQual = String2Parse.Length Then Exit Do
                     Loop
                 End If
                 If foundQual = 0 Then

@@ -112,8 +112,13 @@ Public Class UploadTests
         Using oWatcher As New DialogWatcher
             Dim oForm As frmElveNixUpload = openUpload(oSession, "company-a")
             ' the ledger needs eleven columns, TxnNumber last
-            validate(oForm, 1, writeCsv(vbLf, GlHeader.Replace(",TxnNumber", ""), "T1,100,D,01/15/2024,R,N,,,m,5"))
+            Dim strFile As String = writeCsv(vbLf, GlHeader.Replace(",TxnNumber", ""), "T1,100,D,01/15/2024,R,N,,,m,5")
+            validate(oForm, 1, strFile)
             Assert.Equal("File being uploaded does not have the correct number of columns", GetField(oForm, "_statusbar").Text)
+            ' the file corrected in place is read again; a row that opens a quote and never closes it is one field, skipped as a blank line
+            File.WriteAllText(strFile, GlHeader & vbLf & """T1,100,D,01/15/2024,R,N,,,m,5,1" & vbLf)
+            validate(oForm, 1, strFile)
+            Assert.Equal("Uploaded, 0 With no issues found.", GetField(oForm, "_statusbar").Text)
             ' the first header names the file type
             validate(oForm, 0, writeCsv(vbLf, CoaHeader.Replace("Accountpk", "Id"), "100,1000,Cash,Bank,Cash,x,,5,01/31/2024,true"))
             Assert.True(oWatcher.SawText("Expected the first column header to be Accountpk but it is: Id"))
