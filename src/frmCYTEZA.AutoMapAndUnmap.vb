@@ -99,8 +99,8 @@ Partial Public Class frmCYTEZA
                     ' literal.
                     strFilter = "where modelfilter = '" & Replace(cboFilter.Text, "'", "''") & "'"
                 End If
-                If UCase(cboSourceFilter.Text) = "NONE" Then
-                    If strFilter = "" Then
+                If cboSourceFilter.Text <> "No Filter" Then
+                    If strFilter <> "" Then
                         strFilter = "where modelfilter = '" & Replace(cboFilter.Text, "'", "''") & "' and accountType = '" & Replace(cboSourceFilter.Text, "'", "''") & "'"
                     Else
                         strFilter = "where accountType = '" & Replace(cboSourceFilter.Text, "'", "''") & "'"
@@ -143,10 +143,9 @@ Partial Public Class frmCYTEZA
                         dtAcct = getDatabaseRecords("Select AccountListID,  accountType, TaxLineInfoRetTaxLineName  from tblAccounts  ", My.Settings.dsTmpFile)
                         For Each dRow In dtAcct.Rows
                             For Each dRowR In dtRollupAcct.Rows
-                                ' ToString turns a null into an empty string. An account with no
-                                ' tax line therefore matches any rollup whose AlternateMapping is
-                                ' also blank.
-                                If dRow("accountType") <> "TOH" AndAlso Trim(UCase(dRow("TaxLineInfoRetTaxLineName").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
+                                ' An account with no tax line is left unmapped, even where a
+                                ' rollup's AlternateMapping is also blank.
+                                If dRow("accountType") <> "TOH" AndAlso Trim(dRow("TaxLineInfoRetTaxLineName").ToString) <> "" AndAlso Trim(UCase(dRow("TaxLineInfoRetTaxLineName").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
                                     ExecuteSqlinTempDB("Update CYTEZAMappingdata set standardpk = '" & Replace(dRowR("standardpk").ToString, "'", "''") & "' where rowpk = '" & Replace(dRow("accountlistid").ToString, "'", "''") & "'", "default")
                                 End If
                             Next
@@ -176,7 +175,7 @@ Partial Public Class frmCYTEZA
  ", My.Settings.dsTmpFile)
                         For Each dRow In dtTestoParent.Rows
                             For Each dRowR In dtRollupAcct.Rows
-                                If dRow("accountType") <> "TOH" AndAlso Trim(UCase(dRow("acctnumberofparent").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
+                                If dRow("accountType") <> "TOH" AndAlso Trim(dRow("acctnumberofparent").ToString) <> "" AndAlso Trim(UCase(dRow("acctnumberofparent").ToString)) = Trim(UCase(dRowR("AlternateMapping").ToString)) Then
                                     ExecuteSqlinTempDB("Update CYTEZAMappingdata set standardpk = '" & Replace(dRowR("standardpk").ToString, "'", "''") & "' where rowpk = '" & Replace(dRow("accountlistid").ToString, "'", "''") & "'", "default")
                                 End If
                             Next

@@ -214,14 +214,21 @@ Public Class CytezaMapperTests
             frm.cboFilter.Text = "None"
             runConfirmed(frm, oWatcher, "ByAccountTypeToolStripMenuItem_Click")
             Assert.Equal({"A1=1000", "A2=0", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            ' a source account type chosen matches only accounts of that type
+            frm.cboFilter.Text = "None"
+            frm.cboSourceFilter.Text = "Expense"
+            runConfirmed(frm, oWatcher, "ByAccountTypeToolStripMenuItem_Click")
+            Assert.Equal({"A1=0", "A2=0", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            frm.cboSourceFilter.Text = "No Filter"
 
-            ' by tax line: the line's alternate mapping; an account without a tax line meets the line without one
+            ' by tax line: the line's alternate mapping; an account without a tax line stays unmapped, also beside a line without one
             ExecuteSqlinTempDB("Update tblAccounts set TaxLineInfoRetTaxLineName = 'Rent expense' where AccountListID = 'A4'")
             frm.cboFilter.Text = "None"
             runConfirmed(frm, oWatcher, "ByTaxLineToolStripMenuItem_Click")
-            Assert.Equal({"A1=1000", "A2=1000", "A3=1000", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
+            Assert.Equal({"A1=0", "A2=0", "A3=0", "A4=6000"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
 
-            ' by parent: the parent's account number (the account's own at the top) against the alternate mapping
+            ' by parent: the parent's account number (the account's own at the top) against the alternate mapping; an account without a number stays unmapped
+            ExecuteSqlinTempDB("Update tblAccounts set AccountNumber = '' where AccountListID = 'A1'")
             frm.cboFilter.Text = "None"
             runConfirmed(frm, oWatcher, "ByParentToolStripMenuItem_Click")
             Assert.Equal({"A1=0", "A2=4000", "A3=4000", "A4=0"}, localMappings().OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
