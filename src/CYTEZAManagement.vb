@@ -162,7 +162,7 @@ Public Class CYTEZAManagement
                     LoadMappingSourceFromQB("QBCOA", QBSource)  ' here we are just loading the mapping source, not the mapping data. That comes in a different step.
 
                 Case "PARTNER"
-                    LoadCYTEZAModel = LoadahaMappingSource(dsnName, SourceSql, Sourcepk, lMultistepStatus)
+                    LoadCYTEZAModel = LoadahaMappingSource(dsnName, SQLSourceName, Sourcepk, lMultistepStatus, lpartnersettings.cytezaRepositoryConnectionString, lpartnersettings.glxRepositoryConnectionString)
                     Exit Function
                 Case "USERDEFINED"
                     If SourcePkSql <> "" Then
@@ -198,12 +198,12 @@ Public Class CYTEZAManagement
                         End If
 
                         If tblMappingDataSource.Rows.Count = 1 Then ''there is only one company, so we then need to ensure that is our source pk
-                            If SourceName <> "" And SourceName <> ic(tblMappingDataSource.Rows(0)("CompanyName").ToString) Then
-                                MsgBox(ic(tblMappingDataSource.Rows(0)("CompanyName").ToString) & "<> " & SourceName & " so we are not loading")
+                            If SourceName <> "" And SourceName <> tblMappingDataSource.Rows(0)("CompanyName").ToString Then
+                                MsgBox(tblMappingDataSource.Rows(0)("CompanyName").ToString & "<> " & SourceName & " so we are not loading")
                                 Return "Company currently loaded is not the same as the one previously saved in this mapping file. Danger - Mappings will be lost."
                             End If
                             Sourcepk = tblMappingDataSource.Rows(0)("SourcePk").ToString
-                            SelectedSourceName = ic(tblMappingDataSource.Rows(0)("CompanyName").ToString)
+                            SelectedSourceName = tblMappingDataSource.Rows(0)("CompanyName").ToString
                         Else
                             If tmpBool = False Then
                                 Dim strSelectguid As New frmCYTEZAGuidSelect(tblMappingDataSource, "SRC")
@@ -418,7 +418,7 @@ Public Class CYTEZAManagement
 
         Catch ex As Exception
             writeOutToLog(ex, True, "")
-            Return strerrmsg
+            Return "Unexpected Error in: loadCYTEZAModelFromCloud"
         End Try
 
     End Function

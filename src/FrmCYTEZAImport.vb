@@ -150,6 +150,17 @@ Public Class FrmCYTEZAImport
                 strSourceDataLoaded = cbQBooks.Text
                 mMultistepStatus.Dispose()
             End If
+            If rbFile.Checked Then
+                ' The file goes to the local tables first; the model is then read from them.
+                strResults = CYTEZAMgmt.loadFiletoLocalDb(txtFileLocation.Text)
+                If strResults = "" Then strResults = CYTEZAMgmt.LoadCYTEZAModel(False)
+                If strResults <> "" Then
+                    UpdateStatus(strResults, "Red")
+                    okToExit = False
+                    Exit Sub
+                End If
+                strSourceDataLoaded = txtFileLocation.Text
+            End If
             If rbPartner.Checked Then
                 Dim mymultistepstatus As New frmMultiStepStatus
                 mymultistepstatus.Show()

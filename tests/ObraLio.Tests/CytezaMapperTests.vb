@@ -176,6 +176,12 @@ Public Class CytezaMapperTests
                                                      f.btnSelect.PerformClick()
                                                  End Sub)
             Dim frm As frmCYTEZA = openMapper(oSession)
+            ' a model line that the repository holds without its active flag cannot be copied: the open stops with a message
+            LicensedSession.Run(oSession.CytezaDsn, "Update RollupDef set Active = NULL where ModelVersion = 1 and Standardpk = '6000'")
+            frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
+            Assert.Equal("Unexpected Error in: loadCYTEZAModelFromCloud", frm.Statusbar.Text)
+            LicensedSession.Run(oSession.CytezaDsn, "Update RollupDef set Active = 1 where Active is NULL")
+            oWatcher.Seen.Clear()
             frm.OpenExistingModelFromCloudToolStripMenuItem_Click(frm.mnuOpenExistingModelFromCloud, EventArgs.Empty)
             Assert.True(oWatcher.SawText("A Model Change has been detected"))
             Assert.Equal("Acme Co", frm.lblMappingSourceName.Text)
@@ -622,6 +628,38 @@ Public Class CytezaMapperTests
             Assert.Equal({"Ingredients"}, NodePaths(frm.tvDataSource.Nodes))
             Assert.Single(Directory.GetFiles(Path.Combine(strDir, "Backups"), "Bakery-Harbor Point Bakery.cyteza_*"))
             Assert.Equal("Bakery-Harbor Point Bakery.cyteza", frm.txtMappingFile.Text)
+            Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
+            frm.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The import dialog's file option loads a source definition file into the mapper: a file that is not
+    ''' there keeps the dialog open with its message; the single company's name keeps its apostrophe.
+    ''' </summary>
+    <Fact>
+    Public Sub SourceFileImportedThroughTheImportDialogShowsItsCompanysAccounts()
+        Dim oSession As LicensedSession = newSession(bCytezaOnly:=True)
+        Dim strDir As String = GetSysParm("CYTEZA File-Directory", "MACHINE")
+        writeRdef(strDir, "Bakery", 1, "1000,Cash,Balance Sheet,Assets", "4000,Revenue,Income Statement,Income", "6000,Utilities,Income Statement,Expenses")
+        Dim strSrc As String = writeSrc(strDir, strPkSql:="select 2 as SourcePk, 'Harbor Point''s Bakery' as CompanyName, '' as PCCustomerid")
+        Dim strStatus As String = ""
+        Using oWatcher As New DialogWatcher
+            Dim frm As frmCYTEZA = openMapper(oSession)
+            pickModel(frm, "Bakery.rdef")
+            oWatcher.InDialog(Of FrmCYTEZAImport)(
+                Sub(f)
+                    f.rbFile.Checked = True
+                    f.txtFileLocation.Text = Path.Combine(strDir, "Missing.src")
+                    f.BtnImport.PerformClick()
+                    strStatus = f.Statusbar.Text
+                    f.txtFileLocation.Text = strSrc
+                    f.BtnImport.PerformClick()
+                End Sub)
+            CallMethod(frm, "LoadNewMappingModelToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.Equal("File not found", strStatus)
+            Assert.Equal({"Bakery Sales", "Ingredients", "Utilities"}, NodePaths(frm.tvDataSource.Nodes))
+            Assert.Equal("Harbor Point's Bakery", frm.lblMappingSourceName.Text)
             Assert.Empty(oWatcher.Seen.Where(Function(s) s.StartsWith("ErrorMessage")))
             frm.Close()
         End Using
